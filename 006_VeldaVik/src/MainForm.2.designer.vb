@@ -1,0 +1,53 @@
+Partial Class MainForm
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents ToolStripChangeWorkingDirectory As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripUpDirectory As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripSeparator4 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripSettings As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripPrintScreen As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripHelp As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripSign As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripSpacer As System.Windows.Forms.ToolStripLabel
+    Friend WithEvents ToolStripEncrypt As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripDecrypt As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripKeyFile As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripSeparator6 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripSeparator7 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents FileMenuKeyFile As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator8 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripSeparator9 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents SettingsMenuChangePassword As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripClearProcessing As System.Windows.Forms.ToolStripButton
+    Friend WithEvents SmallImageList As System.Windows.Forms.ImageList
+    Friend WithEvents ToolStripRefresh As System.Windows.Forms.ToolStripButton
+    Friend WithEvents StatusProgressBar As System.Windows.Forms.ToolStripProgressBar
+    Friend WithEvents ProgressTimer As System.Windows.Forms.Timer
+    Friend WithEvents FileListContextDelete As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents AutoActionTimer As System.Windows.Forms.Timer
+    Friend WithEvents FileMenuKeyFileSend As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents NotifyIcon As System.Windows.Forms.NotifyIcon
+    Friend WithEvents ToolStripSignMail As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripSeparator10 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripEncryptMail As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripSeparator11 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripKeyFileMail As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripSeparator12 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents Email As System.Windows.Forms.ColumnHeader
+    Friend WithEvents EmailInputBox As System.Windows.Forms.TextBox
+    Friend WithEvents ContactListContextMenu As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents ContactListMenuDelete As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparatorNotepad As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents FileListContextNotepad As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents WorkingDirectoryWatcher As System.IO.FileSystemWatcher
+    Friend WithEvents LargeImageList As System.Windows.Forms.ImageList
+    Friend WithEvents ToolStripSeparatorAdd As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents FileListContextCopy As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents FileListContextCopyPath As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents FileListContextCut As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents FileListContextOpen As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ContactListMenuSendKeyFile As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents FileMenuExportContacts As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator13 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents FileMenuImportContacts As System.Windows.Forms.ToolStripMenuItem
+End Class

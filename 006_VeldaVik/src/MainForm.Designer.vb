@@ -1,0 +1,49 @@
+Partial Class MainForm
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents MenuStrip As System.Windows.Forms.MenuStrip
+    Friend WithEvents StatusStrip As System.Windows.Forms.StatusStrip
+    Friend WithEvents StatusArea As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents StatusDate As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents StatusTimer As System.Windows.Forms.Timer
+    Friend WithEvents FileMenu As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents FileMenuExit As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents HelpMenu As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents HelpMenuAbout As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents HelpMenuContents As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents FileMenuPrint As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripSeparator2 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents FileMenuPrinterSetup As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents PageSetupDialog As System.Windows.Forms.PageSetupDialog
+    Friend WithEvents SettingsMenu As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents SettingsMenuSettings As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents SettingsMenuSave As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents FileMenuLogin As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents SplitContainer As System.Windows.Forms.SplitContainer
+    Friend WithEvents FileListBox As System.Windows.Forms.ListView
+    Friend WithEvents FilesCaptionBox As System.Windows.Forms.TextBox
+    Friend WithEvents FileListName As System.Windows.Forms.ColumnHeader
+    Friend WithEvents FileListSize As System.Windows.Forms.ColumnHeader
+    Friend WithEvents FileListModify As System.Windows.Forms.ColumnHeader
+    Friend WithEvents FileMenuChangeWorkingDirectory As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator5 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents SplitContainer1 As System.Windows.Forms.SplitContainer
+    Friend WithEvents ProcessingListBox As System.Windows.Forms.ListView
+    Friend WithEvents ProcessingListName As System.Windows.Forms.ColumnHeader
+    Friend WithEvents ProcessingListSize As System.Windows.Forms.ColumnHeader
+    Friend WithEvents ProcessingListModified As System.Windows.Forms.ColumnHeader
+    Friend WithEvents ProcessingLabel As System.Windows.Forms.Label
+    Friend WithEvents ContactsLabel As System.Windows.Forms.Label
+    Friend WithEvents ContactListBox As System.Windows.Forms.ListView
+    Friend WithEvents UserID As System.Windows.Forms.ColumnHeader
+    Friend WithEvents IDCode As System.Windows.Forms.ColumnHeader
+    Friend WithEvents CreateDate As System.Windows.Forms.ColumnHeader
+    Friend WithEvents FileListContextMenu As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents FileListContextAdd As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ProcessingListContextMenu As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents ProcessingListContextRemove As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStrip As System.Windows.Forms.ToolStrip
+    Friend WithEvents ToolStripExit As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripSeparator3 As System.Windows.Forms.ToolStripSeparator
+End Class

@@ -1,0 +1,53 @@
+Option Compare Text
+Option Strict On
+Option Explicit On
+
+Imports System.IO
+Imports ICSharpCode.SharpZipLib.Zip
+
+Public Class ZipFileSource
+    Implements IStaticDataSource
+
+    Sub New(ByVal FileName As String)
+        Me.FileName = FileName
+        ' Throws if the file is missing; the file stays open from here on.
+        Stream = New System.IO.FileStream(Me.FileName, FileMode.Open)
+    End Sub
+
+    Sub New(ByVal FileName As String, ByVal FileStream As System.IO.Stream)
+        Me.FileName = FileName
+        ' Only a FileStream passes this cast; any other Stream type throws InvalidCastException,
+        ' and Nothing passes through.
+        Stream = CType(FileStream, FileStream)
+    End Sub
+
+    Sub New(ByVal Path As String, ByVal FileName As String)
+        ' Adds a backslash only when missing: "C:\Data" with "a.txt" gives "C:\Data\a.txt".
+        If Path.EndsWith("\") Then
+            Me.FileName = Path & FileName
+        Else
+            Me.FileName = Path & "\" & FileName
+        End If
+        Stream = New System.IO.FileStream(Me.FileName, FileMode.Open)
+    End Sub
+
+    Sub New(ByVal Path As String, ByVal FileName As String, ByVal FileStream As IO.Stream)
+        If Path.EndsWith("\") Then
+            Me.FileName = Path & FileName
+        Else
+            Me.FileName = Path & "\" & FileName
+        End If
+        Stream = CType(FileStream, FileStream)
+    End Sub
+
+    Private Stream As System.IO.FileStream
+    Public FileName As String
+
+    ''' <summary>
+    ''' Every call returns the same stream instance.
+    ''' </summary>
+    Function GetSource() As IO.Stream Implements ICSharpCode.SharpZipLib.Zip.IStaticDataSource.GetSource
+        Return Stream
+    End Function
+
+End Class
