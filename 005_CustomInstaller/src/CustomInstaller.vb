@@ -489,6 +489,8 @@ Imports System.Threading
             File.SetAccessControl(savedState("TargetDir").ToString & MyAssembly.GetName.Name & ".InstallState", FileSecurity)
         Catch ex As UnauthorizedAccessException
             'nothing to do with this - user is not admin
+        Catch ex As PlatformNotSupportedException
+            'nothing to do with this - the file system has no access control lists (Mono on Unix)
         Catch ex As Exception
             WriteToEventLog(ex.ToString, EventLogEntryType.Error)
 
@@ -541,9 +543,13 @@ Imports System.Threading
             ' the product key.
             RegAccessRule = New RegistryAccessRule(BuiltinUsersSid, _
                                                     RegistryRights.CreateSubKey Or RegistryRights.SetValue, AccessControlType.Allow)
-            RegSec = RegKey.GetAccessControl()
-            RegSec.AddAccessRule(RegAccessRule)
-            RegKey.SetAccessControl(RegSec)
+            Try
+                RegSec = RegKey.GetAccessControl()
+                RegSec.AddAccessRule(RegAccessRule)
+                RegKey.SetAccessControl(RegSec)
+            Catch ex As Exception When TypeOf ex Is PlatformNotSupportedException OrElse TypeOf ex Is NotImplementedException
+                'nothing to do with this - the registry has no access control lists (Mono on Unix)
+            End Try
             If Trace Then
                 MyTrace("Update registry")
             End If

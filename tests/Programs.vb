@@ -1,0 +1,44 @@
+Imports System.IO
+Imports Xunit
+
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>
+''' Runs the suite's programs from the build folder as their users start them (mono, MONO_IOMAP=all).
+''' </summary>
+Public Module Programs
+    Public ReadOnly BinPath As String = Path.GetDirectoryName(New Uri(GetType(Programs).Assembly.CodeBase).LocalPath)
+
+    Public Function Run(Program As String, Arguments As String, Optional WorkingDirectory As String = Nothing, Optional TimeoutSeconds As Integer = 120) As (ExitCode As Integer, Output As String)
+        Dim StartInfo As New ProcessStartInfo("mono", """" & Path.Combine(BinPath, Program) & """ " & Arguments)
+        StartInfo.UseShellExecute = False
+        StartInfo.RedirectStandardOutput = True
+        StartInfo.RedirectStandardError = True
+        StartInfo.WorkingDirectory = If(WorkingDirectory, BinPath)
+        StartInfo.EnvironmentVariables("MONO_IOMAP") = "all"
+        Using Child As Process = Process.Start(StartInfo)
+            Dim ErrorText = Child.StandardError.ReadToEndAsync()
+            Dim Output As String = Child.StandardOutput.ReadToEnd()
+            If Not Child.WaitForExit(TimeoutSeconds * 1000) Then Child.Kill()
+            Return (Child.ExitCode, Output & ErrorText.Result)
+        End Using
+    End Function
+
+    ''' <summary>
+    ''' Installs the suite into TargetDir through the installer's host, as a user's setup does.
+    ''' </summary>
+    Public Function Install(TargetDir As String, Optional Admin As String = "1") As (ExitCode As Integer, Output As String)
+        Directory.CreateDirectory(TargetDir)
+        Dim Msi As String = Path.Combine(Path.GetTempPath(), "VeldaVik.msi")
+        File.WriteAllText(Msi, "")
+        Return Run("InstallerHost.exe", "install CustomInstaller.dll /User=tester /Admin=" & Admin & " /TargetDir=" & TargetDir & "/ /Source=" & Msi &
+                   " /Database=" & Msi & " /RestartExplorer=0 /Launch=0 /ReadMe=0 /Tutorial=0 /OutlookExpress=0 /Outlook2007=0 /AllUsers=1" &
+                   " /ProductCode={5E0B3C43-6A55-4F3A-9C1D-0D4C2A7E7A11} /ProductVersion=1.0.0 /MsiLogFile=" & Path.Combine(TargetDir, "msi.log"))
+    End Function
+
+    Public Function NewFolder() As String
+        Dim Folder As String = Path.Combine(Path.GetTempPath(), "vvtest-" & Guid.NewGuid.ToString("N").Substring(0, 8))
+        Directory.CreateDirectory(Folder)
+        Return Folder
+    End Function
+End Module
