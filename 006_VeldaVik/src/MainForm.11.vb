@@ -78,7 +78,7 @@ Partial Public Class MainForm
             ZipEx.AddEntry(Util.ZipExDataID.FileSize, Util.String2Byte(fsize.ToString))
 
 
-            Main.VaultFile.Add(SourceHandle, FileName, SharpZip.Zip.CompressionMethod.Stored, AssemblyInfoVersion(), ZipEx)
+            Main.VaultFile.Add(SourceHandle, New SharpZip.Zip.ZipEntry(FileName) With {.CompressionMethod = SharpZip.Zip.CompressionMethod.Stored, .Comment = AssemblyInfoVersion(), .ExtraData = ZipEx.GetEntryData()})
 
             If DoZipUpdate Then Main.VaultFile.CommitUpdate()
 

@@ -9,11 +9,9 @@ Partial Public Class MainForm
 #Region "Delegates"
 
     Public Delegate Sub _DisplayStatus(ByVal MsgObj As Object, ByVal ImageKey As String)
-    Friend Delegate Sub _DisplayVault(ByVal SuppressFileCount As Boolean)
     Public Delegate Sub _RefreshContactList(ByRef Contacts As List(Of Contact))
     Public Delegate Sub _StartProgressBar(ByVal Message As String, ByVal ImageKey As String)
     Public Delegate Sub _StopProgressBar()
-    Friend Delegate Sub _SwitchVault(ByVal VaultOpen As Boolean, ByVal VaultFileName As String, ByVal Lock As Boolean)
 
 #End Region
 

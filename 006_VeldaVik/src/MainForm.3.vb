@@ -165,19 +165,19 @@ Partial Public Class MainForm
                 End If
             Else
                 Select Case ProductOptionCode
-                    Case PTPFunctions.ProductOptionCodes._Free
+                    Case PTPFunctions.ProductOptionCodes.FreeEdition
                         Me.Text &= " Free Edition"
                         With New PurchaseForm
                             .FreeEdition = True
                             .Show()
                         End With
-                    Case ProductOptionCodes._VaultOnly
+                    Case ProductOptionCodes.VaultEdition
                         Me.Text &= " Data Vault Edition"
-                    Case ProductOptionCodes._Standard
+                    Case ProductOptionCodes.StandardEdition
                         Me.Text &= " Standard Edition"
-                    Case ProductOptionCodes._Email
+                    Case ProductOptionCodes.EmailEdition
                         Me.Text &= " Email Edition"
-                    Case ProductOptionCodes._Pro
+                    Case ProductOptionCodes.ProEdition
                         Me.Text &= " Pro Edition"
                         If PTPHandle <> 0 And PTPPassword.Length <> 0 Then
                             HelpMenuRegisterAdmin.Enabled = True
@@ -222,9 +222,9 @@ Partial Public Class MainForm
                 ' The role suffix depends on the original option code, independently of the
                 ' edition shown above.
                 Select Case OriginalProductOptionCode
-                    Case ProductOptionCodes._CommonAdministrator
+                    Case ProductOptionCodes.Administrator
                         Me.Text &= " (Administrator)"
-                    Case ProductOptionCodes._CommonIdSender
+                    Case ProductOptionCodes.CommonIdAdministrator
                         Me.Text &= " (Common Id Administrator)"
                         ContactListMenuSendCommonKeyFile.Enabled = True
                         ContactListMenuSendCommonKeyFile.Visible = True

@@ -107,7 +107,7 @@ Partial Public Class MainForm
             'Size
             ZipEx.AddEntry(3, String2Byte(My.Computer.FileSystem.GetFileInfo(SourcePath).Length.ToString))
 
-            ZipFile.Add(ZipSource, TargetPath, CompressionMethod.Deflated, AssemblyInfoVersion(), ZipEx)
+            ZipFile.Add(ZipSource, New ZipEntry(TargetPath) With {.CompressionMethod = CompressionMethod.Deflated, .Comment = AssemblyInfoVersion(), .ExtraData = ZipEx.GetEntryData()})
             ZipFile.CommitUpdate()
         Next
     End Sub

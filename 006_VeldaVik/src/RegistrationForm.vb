@@ -10,6 +10,15 @@ Public Class RegistrationForm
     Private UpgradeInProgress As Boolean
     Private NoFocus As Boolean = True
 
+    ''' <summary>
+    ''' The values of PTPFunctions.RegistrationStatus(); nested here, since a namespace-level name
+    ''' would hide that function from its bare callers.
+    ''' </summary>
+    Private Enum RegistrationStatus
+        NotRegistered = 0
+        Registered = 1
+    End Enum
+
     Private Sub OK_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles OK.Click
         MyTrace(3, "")
         If Not ValidateControls() Then Exit Sub

@@ -75,14 +75,14 @@ Public Class Splash
             SettingsLoaded = True
             SettingsOK = Main.LoadSettings()
             Timer.Enabled = True
-        ElseIf SettingsOK And Not PasswordOK And BRIROTECPassword.Length <> 0 Then
+        ElseIf SettingsOK And Not PasswordOK And PTPPassword.Length <> 0 Then
             DisplayStatus("Checking Password...")
             Me.MainForm.Splash.LoadStatus.Refresh()
-            OpenDataBase(BRIROTECPassword)
+            OpenDataBase(PTPPassword)
             PasswordOK = True
             Timer.Enabled = True
         Else
-            If SettingsOK And Not PasswordOK And BRIROTECPassword.Length = 0 Then
+            If SettingsOK And Not PasswordOK And PTPPassword.Length = 0 Then
                 PasswordOK = True
             End If
             If PasswordOK And Not RegistrationOK Then
