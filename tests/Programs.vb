@@ -9,14 +9,21 @@ Imports Xunit
 Public Module Programs
     Public ReadOnly BinPath As String = Path.GetDirectoryName(New Uri(GetType(Programs).Assembly.CodeBase).LocalPath)
 
-    Public Function Run(Program As String, Arguments As String, Optional WorkingDirectory As String = Nothing, Optional TimeoutSeconds As Integer = 120) As (ExitCode As Integer, Output As String)
+    ''' <param name="Input">What the program (and the programs it starts) read from standard input.</param>
+    ''' <param name="TempFolder">The program's temporary folder (TMPDIR), when not the test's own.</param>
+    Public Function Run(Program As String, Arguments As String, Optional WorkingDirectory As String = Nothing, Optional TimeoutSeconds As Integer = 120,
+                        Optional Input As String = Nothing, Optional TempFolder As String = Nothing) As (ExitCode As Integer, Output As String)
         Dim StartInfo As New ProcessStartInfo("mono", """" & Path.Combine(BinPath, Program) & """ " & Arguments)
         StartInfo.UseShellExecute = False
+        StartInfo.RedirectStandardInput = True
         StartInfo.RedirectStandardOutput = True
         StartInfo.RedirectStandardError = True
         StartInfo.WorkingDirectory = If(WorkingDirectory, BinPath)
         StartInfo.EnvironmentVariables("MONO_IOMAP") = "all"
+        If TempFolder IsNot Nothing Then StartInfo.EnvironmentVariables("TMPDIR") = TempFolder
         Using Child As Process = Process.Start(StartInfo)
+            Child.StandardInput.Write(Input)
+            Child.StandardInput.Close()
             Dim ErrorText = Child.StandardError.ReadToEndAsync()
             Dim Output As String = Child.StandardOutput.ReadToEnd()
             If Not Child.WaitForExit(TimeoutSeconds * 1000) Then Child.Kill()
