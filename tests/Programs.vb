@@ -9,13 +9,17 @@ Imports Xunit
 Public Module Programs
     Public ReadOnly BinPath As String = Path.GetDirectoryName(New Uri(GetType(Programs).Assembly.CodeBase).LocalPath)
 
-    Public Function Run(Program As String, Arguments As String, Optional WorkingDirectory As String = Nothing, Optional TimeoutSeconds As Integer = 120) As (ExitCode As Integer, Output As String)
+    Public Function Run(Program As String, Arguments As String, Optional WorkingDirectory As String = Nothing, Optional TimeoutSeconds As Integer = 120,
+                        Optional Environment As Dictionary(Of String, String) = Nothing) As (ExitCode As Integer, Output As String)
         Dim StartInfo As New ProcessStartInfo("mono", """" & Path.Combine(BinPath, Program) & """ " & Arguments)
         StartInfo.UseShellExecute = False
         StartInfo.RedirectStandardOutput = True
         StartInfo.RedirectStandardError = True
         StartInfo.WorkingDirectory = If(WorkingDirectory, BinPath)
         StartInfo.EnvironmentVariables("MONO_IOMAP") = "all"
+        For Each Variable In If(Environment, New Dictionary(Of String, String))
+            StartInfo.EnvironmentVariables(Variable.Key) = Variable.Value
+        Next
         Using Child As Process = Process.Start(StartInfo)
             Dim ErrorText = Child.StandardError.ReadToEndAsync()
             Dim Output As String = Child.StandardOutput.ReadToEnd()
