@@ -10,9 +10,9 @@ Public Module Programs
     Public ReadOnly BinPath As String = Path.GetDirectoryName(New Uri(GetType(Programs).Assembly.CodeBase).LocalPath)
 
     ''' <param name="Input">What the program (and the programs it starts) read from standard input.</param>
-    ''' <param name="TempFolder">The program's temporary folder (TMPDIR), when not the test's own.</param>
+    ''' <param name="Environment">Variables set for the program, such as its temporary folder (TMPDIR).</param>
     Public Function Run(Program As String, Arguments As String, Optional WorkingDirectory As String = Nothing, Optional TimeoutSeconds As Integer = 120,
-                        Optional Input As String = Nothing, Optional TempFolder As String = Nothing) As (ExitCode As Integer, Output As String)
+                        Optional Input As String = Nothing, Optional Environment As Dictionary(Of String, String) = Nothing) As (ExitCode As Integer, Output As String)
         Dim StartInfo As New ProcessStartInfo("mono", """" & Path.Combine(BinPath, Program) & """ " & Arguments)
         StartInfo.UseShellExecute = False
         StartInfo.RedirectStandardInput = True
@@ -20,7 +20,9 @@ Public Module Programs
         StartInfo.RedirectStandardError = True
         StartInfo.WorkingDirectory = If(WorkingDirectory, BinPath)
         StartInfo.EnvironmentVariables("MONO_IOMAP") = "all"
-        If TempFolder IsNot Nothing Then StartInfo.EnvironmentVariables("TMPDIR") = TempFolder
+        For Each Variable In If(Environment, New Dictionary(Of String, String))
+            StartInfo.EnvironmentVariables(Variable.Key) = Variable.Value
+        Next
         Using Child As Process = Process.Start(StartInfo)
             Child.StandardInput.Write(Input)
             Child.StandardInput.Close()

@@ -18,7 +18,7 @@ Public Class SelfDecryptingFileTests
     <Fact>
     Public Sub PtxFromTheInternetComesBackWholeThroughPtxLauncher()
         Dim Temp As String = NewFolder()
-        Dim Result = Run("ptxLauncher.exe", """" & AutoCrypt("ptx") & """", Input:=Password & vbLf, TempFolder:=Temp)
+        Dim Result = Run("ptxLauncher.exe", """" & AutoCrypt("ptx") & """", Input:=Password & vbLf, Environment:=New Dictionary(Of String, String) From {{"TMPDIR", Temp}})
         Assert.True(Result.ExitCode = 0, Result.Output)
         AssertSameFiles(Path.Combine(Temp, "VeldaVik"))
         Assert.Contains("explorer.exe /e," & Temp & "\VeldaVik", Result.Output)
@@ -27,7 +27,7 @@ Public Class SelfDecryptingFileTests
     <Fact>
     Public Sub PtxWithAWrongPasswordIsRefusedAndNothingIsExtracted()
         Dim Temp As String = NewFolder()
-        Dim Result = Run("ptxLauncher.exe", """" & AutoCrypt("ptx") & """", Input:="Open sesame" & vbLf, TempFolder:=Temp)
+        Dim Result = Run("ptxLauncher.exe", """" & AutoCrypt("ptx") & """", Input:="Open sesame" & vbLf, Environment:=New Dictionary(Of String, String) From {{"TMPDIR", Temp}})
         Assert.Contains("Wrong password", Result.Output)
         Assert.Empty(Directory.GetFileSystemEntries(Path.Combine(Temp, "VeldaVik")))
     End Sub
