@@ -38,9 +38,9 @@ Partial Public Class AddinModule
         MyBase.New()
 
         Me.ResultMessage = ""
-        Me.BRIROTECMessageReplacementHtml = ""
-        Me.BRIROTECMessageReplacementText = ""
-        Me.BRIROTECSfxMessageReplacementText = ""
+        Me.PTPMessageReplacementHtml = ""
+        Me.PTPMessageReplacementText = ""
+        Me.PTPSfxMessageReplacementText = ""
         Me.ClientVersion = ""
         Me.ClientCopyRight = ""
 
@@ -71,7 +71,7 @@ Partial Public Class AddinModule
         Me.VeldaVikExePath = Path.GetDirectoryName(Util.MyAssembly.Location) + "\" + Util.AssemblyProduct + ".exe"
         Me.DalveLixDllPath = Path.GetDirectoryName(Util.MyAssembly.Location) + "\" + "DalveLix.dll"
 
-        Me.BRIROTECTempDirectory = My.Computer.FileSystem.SpecialDirectories.Temp + "\" + Util.AssemblyProduct + "\"
+        Me.PTPTempDirectory = My.Computer.FileSystem.SpecialDirectories.Temp + "\" + Util.AssemblyProduct + "\"
 
         ' CreateSubKey opens the key or creates it, so the GetValue calls below always have a key.
         ' Read-write access is needed because the toggle states are written back at shutdown.
@@ -97,7 +97,7 @@ Partial Public Class AddinModule
 
         Util.MyTrace(3, "VeldaVikExePath       =" + Me.VeldaVikExePath)
         Util.MyTrace(3, "DalveLixDllPath =" + Me.DalveLixDllPath)
-        Util.MyTrace(3, "BRIROTECTempDirectory       =" + Me.BRIROTECTempDirectory)
+        Util.MyTrace(3, "BRIROTECTempDirectory       =" + Me.PTPTempDirectory)
 
         ' Defaults to False: with no registry value the add-in stays off. In that case every
         ' startup, shutdown and quit handler returns at once.
@@ -131,8 +131,8 @@ Partial Public Class AddinModule
                 Me.ExplorerMenuBar.UseForRibbon = False
             End If
 
-            Me.BRIROTECUrl = CStr(Me.UserRegistryKey.GetValue("DownloadUrl"))
-            Util.MyTrace(3, "BRIROTECUrl                 =" + Me.BRIROTECUrl)
+            Me.PTPUrl = CStr(Me.UserRegistryKey.GetValue("DownloadUrl"))
+            Util.MyTrace(3, "BRIROTECUrl                 =" + Me.PTPUrl)
 
             ' Falls back to the assembly's informational version when the installer has written no
             ' version.
@@ -224,9 +224,9 @@ Partial Public Class AddinModule
 
             ' If the temp folder cannot be created, PostException rethrows, and initialization
             ' stops with this exception.
-            If Not My.Computer.FileSystem.DirectoryExists(Me.BRIROTECTempDirectory) Then
+            If Not My.Computer.FileSystem.DirectoryExists(Me.PTPTempDirectory) Then
                 Try
-                    My.Computer.FileSystem.CreateDirectory(Me.BRIROTECTempDirectory)
+                    My.Computer.FileSystem.CreateDirectory(Me.PTPTempDirectory)
                 Catch ex As Exception
                     Me.PostException(ex)
                 End Try

@@ -386,7 +386,7 @@ Partial Public Class AddinModule
     ''' The context-menu and ribbon entries pass Nothing, since the explorer handler does not need
     ''' the sender here.
     ''' </summary>
-    Private Sub SendKeyFileContextButton_Click(ByVal Ctrl As Office.CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub SendKeyFileContextButton_Click(ByVal Ctrl As Office.CommandBarButton, ByRef CancelDefault As Boolean) Handles SendKeyFileContextButton.Click
 
         If Not (AddInEnabled) Then Return
 

@@ -26,7 +26,7 @@ Partial Public Class AddinModule
     ''' <summary>
     ''' Saves the ribbon check boxes into user properties of the open contact, one set per e-mail
     ''' slot. The slot comes from the split button's Tag. Tag 0 or 1 gives no suffix, and tag 2 or 3
-    ''' gives " 2" or " 3". For example, tag 2 writes "BRIROTEC Encrypt Contents 2".
+    ''' gives " 2" or " 3". For example, tag 2 writes "PTP Encrypt Contents 2".
     ''' </summary>
     Private Sub UpdateContact()
         Dim EmailIndex As String = String.Empty
@@ -45,24 +45,24 @@ Partial Public Class AddinModule
             End If
             Util.MyTrace(3, "emailindex=" & EmailIndex)
 
-            UserProp = NewContact.UserProperties.Find("BRIROTEC Contact" & EmailIndex)
+            UserProp = NewContact.UserProperties.Find("PTP Contact" & EmailIndex)
             If UserProp Is Nothing Then
                 ' The contact property is only created here and given an empty value. An existing
                 ' value is left as it is, while the two yes/no flags below are overwritten on
                 ' every save.
-                UserProp = NewContact.UserProperties.Add("BRIROTEC Contact" & EmailIndex, Outlook.OlUserPropertyType.olText)
+                UserProp = NewContact.UserProperties.Add("PTP Contact" & EmailIndex, Outlook.OlUserPropertyType.olText)
                 UserProp.Value = ""
             End If
 
-            UserProp = NewContact.UserProperties.Find("BRIROTEC Encrypt Contents" & EmailIndex)
+            UserProp = NewContact.UserProperties.Find("PTP Encrypt Contents" & EmailIndex)
             If UserProp Is Nothing Then
-                UserProp = NewContact.UserProperties.Add("BRIROTEC Encrypt Contents" & EmailIndex, Outlook.OlUserPropertyType.olYesNo)
+                UserProp = NewContact.UserProperties.Add("PTP Encrypt Contents" & EmailIndex, Outlook.OlUserPropertyType.olYesNo)
             End If
             UserProp.Value = Me.InspectorRTContactEncryptAll.Pressed
 
-            UserProp = NewContact.UserProperties.Find("BRIROTEC Encrypt Attachments" & EmailIndex)
+            UserProp = NewContact.UserProperties.Find("PTP Encrypt Attachments" & EmailIndex)
             If UserProp Is Nothing Then
-                UserProp = NewContact.UserProperties.Add("BRIROTEC Encrypt Attachments" & EmailIndex, Outlook.OlUserPropertyType.olYesNo)
+                UserProp = NewContact.UserProperties.Add("PTP Encrypt Attachments" & EmailIndex, Outlook.OlUserPropertyType.olYesNo)
             End If
             UserProp.Value = Me.InspectorRTContactEncryptAttachments.Pressed
 
@@ -294,7 +294,7 @@ Partial Public Class AddinModule
     ''' <summary>
     ''' Passes Nothing as the sender, so the shared decrypt handler must not depend on it here.
     ''' </summary>
-    Private Sub DecryptMessageContextButton_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub DecryptMessageContextButton_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles DecryptMessageContextButton.Click
         If AddInEnabled = False Then Exit Sub
         Util.MyTrace(3, "")
         ExplorerTBDecryptMessage_Click(Nothing)

@@ -35,7 +35,7 @@ Partial Public Class AddinModule
 			End Try
 			MyTrace(3, "class  =" & System.Enum.GetName(GetType(OlObjectClass), obj.class))
 
-			If Not obj.class = OlObjectClass.olMailItem Then Return
+			If Not obj.class = OlObjectClass.olMail Then Return
 			System.Runtime.InteropServices.Marshal.ReleaseComObject(obj)
 			Try
 				objMail = OutLookNS.GetItemFromID(entryIDCollection)
