@@ -71,6 +71,7 @@ Public Class OutlookNameSpace
     Private ReadOnly Stores As New OutlookFolders
     Public ReadOnly Store, Inbox, Outbox, SentMail, Drafts, Contacts, Calendar As OutlookFolder
     Public ReadOnly User As New OutlookRecipient("Example User", "user@example.org")
+    Public ReadOnly Account As New OutlookAccount With {.DisplayName = "user@example.org", .UserName = "Example User", .SmtpAddress = "user@example.org", .AccountType = 2}
 
     Public Sub New(App As OutlookApplication)
         Me.App = App
@@ -410,6 +411,7 @@ Public Class OutlookMailItem
         SaveSentMessageFolderValue = Folder.NameSpace.SentMail
         SenderName = Folder.NameSpace.User.Name
         SenderEmailAddress = Folder.NameSpace.User.Address
+        SendUsingAccount = Folder.NameSpace.Account
     End Sub
 
     Public ReadOnly Property [Class] As Outlook.OlObjectClass = Outlook.OlObjectClass.olMail

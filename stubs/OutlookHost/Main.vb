@@ -115,6 +115,7 @@ Module Main
                     Click("ExplorerRTCSendKeyFile")
                 End If
             Case "send"
+                Click(If(Major() >= 14, "ExplorerRTSaveOriginal", "ExplorerMBSaveOriginal"))
                 Dim Mail As OutlookMailItem = Compose(Bob)
                 Mail.Files.Add(TempFile("Report.txt", "quarterly figures"))
                 Click(If(Major() >= 12, "InspectorRTEncryptContents", "InspectorTBEncryptContents"))
