@@ -401,7 +401,7 @@ Public Class OutlookMailItem
     Inherits OutlookItem
     Implements Outlook.MailItem
 
-    Public ReadOnly To_ As New OutlookRecipients
+    Public ReadOnly Addressees As New OutlookRecipients
     Public ReadOnly Files As OutlookAttachments
     Private HTMLText As String = ""
 
@@ -456,12 +456,12 @@ Public Class OutlookMailItem
     ''' </summary>
     Public Property [To] As String Implements Outlook.MailItem.To
         Get
-            Return String.Join("; ", To_.List.Select(Function(Recipient) Recipient.Name))
+            Return String.Join("; ", Addressees.List.Select(Function(Recipient) Recipient.Name))
         End Get
         Set(value As String)
-            To_.List.Clear()
+            Addressees.List.Clear()
             For Each Name As String In If(value, "").Split(";"c).Select(Function(Part) Part.Trim).Where(Function(Part) Part.Length > 0)
-                To_.Add(Name)
+                Addressees.Add(Name)
             Next
         End Set
     End Property
@@ -480,7 +480,7 @@ Public Class OutlookMailItem
 
     Public ReadOnly Property Recipients As Outlook.Recipients Implements Outlook.MailItem.Recipients
         Get
-            Return To_
+            Return Addressees
         End Get
     End Property
 
@@ -536,8 +536,8 @@ Public Class OutlookMailItem
     Public Function Copy() As Object Implements Outlook.MailItem.Copy
         Dim Duplicate As New OutlookMailItem(Folder) With {.Subject = Subject, .Body = Body, .HTMLText = HTMLText, .BodyFormat = BodyFormat,
             .SenderName = SenderName, .SenderEmailAddress = SenderEmailAddress, .SendUsingAccount = SendUsingAccount}
-        For Each Recipient As OutlookRecipient In To_.List
-            Duplicate.To_.Add(Recipient.Name, Recipient.Address)
+        For Each Recipient As OutlookRecipient In Addressees.List
+            Duplicate.Addressees.Add(Recipient.Name, Recipient.Address)
         Next
         For Each File As OutlookAttachment In Files.List
             Duplicate.Files.List.Add(File.CopyTo(Duplicate))

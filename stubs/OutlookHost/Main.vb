@@ -56,7 +56,7 @@ Module Main
         Received.Subject = "Encrypted"
         Received.SenderName = Bob.FullName
         Received.SenderEmailAddress = Bob.Email1Address
-        Received.To_.Add(App.Session.User.Name, App.Session.User.Address)
+        Received.Addressees.Add(App.Session.User.Name, App.Session.User.Address)
         Received.HTMLBody = "<p>This message is encrypted.</p>"
         Received.Files.Add(TempFile("MessageContent.ptp", "encrypted body"))
         Received.Files.Add(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "ptp32.png"), Outlook.OlAttachmentType.olEmbeddeditem, 0, "PTP32.png")
@@ -160,7 +160,7 @@ Module Main
     Private Function Compose(Contact As OutlookContactItem) As OutlookMailItem
         Dim Mail As OutlookMailItem = App.Session.Drafts.NewMail
         Mail.Subject = "Figures"
-        Mail.To_.Add(Contact.Email1DisplayName, Contact.Email1Address)
+        Mail.Addressees.Add(Contact.Email1DisplayName, Contact.Email1Address)
         Mail.Body = "Here are the figures."
         Mail.HTMLBody = "<p>Here are the figures.</p>"
         Open(Mail)
@@ -249,10 +249,11 @@ Module Main
     End Sub
 
     Private Function State(Target As Object) As String
-        If TypeOf Target Is ADXCommandBarButton Then Return CType(Target, ADXCommandBarButton).State.ToString.Replace("adxMsoButton", "") & If(Target.Visible, "", "(hidden)")
-        If TypeOf Target Is ADXRibbonCheckBox OrElse TypeOf Target Is ADXRibbonButton AndAlso Target.ToggleButton Then Return If(Target.Pressed, "Pressed", "Released") & If(Target.Visible, "", "(hidden)")
-        If TypeOf Target Is ADXRibbonSplitButton Then Return Target.Caption & "(" & Target.Tag & ")"
-        Return If(Target.Visible, "Shown", "Hidden")
+        Dim Hidden As String = If(Shown(Target), "", "(hidden)")
+        If TypeOf Target Is ADXCommandBarButton Then Return CType(Target, ADXCommandBarButton).State.ToString.Replace("adxMsoButton", "") & Hidden
+        If TypeOf Target Is ADXRibbonCheckBox OrElse TypeOf Target Is ADXRibbonButton AndAlso Target.ToggleButton Then Return If(Target.Pressed, "Pressed", "Released") & Hidden
+        If TypeOf Target Is ADXRibbonSplitButton Then Return Target.Caption & "(" & Target.Tag & ")" & Hidden
+        Return If(Hidden = "", "Shown", "Hidden")
     End Function
 
     Private Sub ShowMail(Mail As OutlookMailItem)
