@@ -18,9 +18,8 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub CheckVersion(ByVal State As Object)
-        Dim Newest As Version = Version.Parse(AssemblyInfoVersion())
-
         Try
+            Dim Newest As Version = Version.Parse(AssemblyInfoVersion())
             Dim Page As HtmlDocument = New HtmlWeb().Load(If(DownloadUrl.Contains("://"), DownloadUrl, "http://" & DownloadUrl))
 
             For Each Named As System.Text.RegularExpressions.Match In System.Text.RegularExpressions.Regex.Matches(Page.DocumentNode.InnerText, "\b\d+\.\d+\.\d+(\.\d+)?\b")

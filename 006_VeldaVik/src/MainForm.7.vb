@@ -393,17 +393,21 @@ Partial Public Class MainForm
         e.DrawDefault = True
     End Sub
 
+    ''' <summary>
+    ''' A sub-item's colour is set only when it changes: setting it repaints the item, and under
+    ''' Mono even an unchanged value does, which would draw the list again without end.
+    ''' </summary>
     Private Sub ContactListBox_DrawSubItem(ByVal sender As Object, ByVal e As System.Windows.Forms.DrawListViewSubItemEventArgs) Handles ContactListBox.DrawSubItem
         Dim SourcePoint As New Point
         e.DrawDefault = True
         Dim MyImage As Image
         If e.SubItem.Name = "private" Then
             If Not e.Item.Selected Then
-                e.SubItem.BackColor = ContactListBox.BackColor
+                If e.SubItem.BackColor <> ContactListBox.BackColor Then e.SubItem.BackColor = ContactListBox.BackColor
             ElseIf ContactListBox.Focused Then
-                e.SubItem.BackColor = SystemColors.Highlight
+                If e.SubItem.BackColor <> SystemColors.Highlight Then e.SubItem.BackColor = SystemColors.Highlight
             Else
-                e.SubItem.BackColor = SystemColors.ButtonFace
+                If e.SubItem.BackColor <> SystemColors.ButtonFace Then e.SubItem.BackColor = SystemColors.ButtonFace
             End If
             e.DrawBackground()
             If e.SubItem.Text = "Yes" Then
@@ -417,11 +421,11 @@ Partial Public Class MainForm
         End If
         If e.SubItem.Name = "idcode" And e.SubItem.Text.Length <> 0 Then
             If Not e.Item.Selected Then
-                e.SubItem.BackColor = ContactListBox.BackColor
+                If e.SubItem.BackColor <> ContactListBox.BackColor Then e.SubItem.BackColor = ContactListBox.BackColor
             ElseIf ContactListBox.Focused Then
-                e.SubItem.BackColor = SystemColors.Highlight
+                If e.SubItem.BackColor <> SystemColors.Highlight Then e.SubItem.BackColor = SystemColors.Highlight
             Else
-                e.SubItem.BackColor = SystemColors.ButtonFace
+                If e.SubItem.BackColor <> SystemColors.ButtonFace Then e.SubItem.BackColor = SystemColors.ButtonFace
             End If
             e.DrawBackground()
             e.DrawDefault = False
