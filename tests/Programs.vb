@@ -36,13 +36,13 @@ Public Module Programs
     ''' <summary>
     ''' Installs the suite into TargetDir through the installer's host, as a user's setup does.
     ''' </summary>
-    Public Function Install(TargetDir As String, Optional Admin As String = "1") As (ExitCode As Integer, Output As String)
+    Public Function Install(TargetDir As String, Optional Admin As String = "1", Optional Environment As Dictionary(Of String, String) = Nothing) As (ExitCode As Integer, Output As String)
         Directory.CreateDirectory(TargetDir)
         Dim Msi As String = Path.Combine(Path.GetTempPath(), "VeldaVik.msi")
         File.WriteAllText(Msi, "")
         Return Run("InstallerHost.exe", "install CustomInstaller.dll /User=tester /Admin=" & Admin & " /TargetDir=" & TargetDir & "/ /Source=" & Msi &
                    " /Database=" & Msi & " /RestartExplorer=0 /Launch=0 /ReadMe=0 /Tutorial=0 /OutlookExpress=0 /Outlook2007=0 /AllUsers=1" &
-                   " /ProductCode={5E0B3C43-6A55-4F3A-9C1D-0D4C2A7E7A11} /ProductVersion=1.0.0 /MsiLogFile=" & Path.Combine(TargetDir, "msi.log"))
+                   " /ProductCode={5E0B3C43-6A55-4F3A-9C1D-0D4C2A7E7A11} /ProductVersion=1.0.0 /MsiLogFile=" & Path.Combine(TargetDir, "msi.log"), Environment:=Environment)
     End Function
 
     Public Function NewFolder() As String

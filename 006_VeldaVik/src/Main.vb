@@ -501,7 +501,7 @@ Module Main
         My.Settings.Save()
 
         SaveDecryptToWD = DecryptToWD
-        SystemRegistryKey.SetValue("DecryptToWD", DecryptToWD, Microsoft.Win32.RegistryValueKind.String)
+        SystemRegistryKey.SetValue("DecryptToWD", DecryptToWD.ToString, Microsoft.Win32.RegistryValueKind.String)
         UserRegistryKey.SetValue("EmailEnabled", My.Settings.EmailEnabled)
         UserRegistryKey.SetValue("SendKeyFileDefault", My.Settings.SendKeyFileDefault)
         UserRegistryKey.SetValue("OLContactLookUp", My.Settings.OutlookContactLookupEnabled)
