@@ -552,7 +552,7 @@ Partial Module Util
     ''' </summary>
     Public Sub SendEmail(ByVal Recipient As String, ByVal Subject As String, ByVal Body As String, ByVal Attachments As Object)
         Dim Settings As Net.Configuration.SmtpSection = CType(Configuration.ConfigurationManager.GetSection("system.net/mailSettings/smtp"), Net.Configuration.SmtpSection)
-        Dim Sender As String = NullString(Settings?.From)
+        Dim Sender As String = NullString(Settings.From)
 
         MyTrace(3, Recipient & ": " & Subject)
         If Sender.Length = 0 AndAlso PTPFunctions.OwnerContact IsNot Nothing Then Sender = PTPFunctions.OwnerContact.EmailAddress
@@ -568,8 +568,8 @@ Partial Module Util
                     Message.Attachments.Add(New Net.Mail.Attachment(Attachment))
                 Next
             End If
-            If Client.DeliveryMethod = Net.Mail.SmtpDeliveryMethod.SpecifiedPickupDirectory OrElse Recipient.Trim.Length = 0 Then
-                Dim Folder As String = NullString(Client.PickupDirectoryLocation)
+            If Settings.DeliveryMethod = Net.Mail.SmtpDeliveryMethod.SpecifiedPickupDirectory OrElse Recipient.Trim.Length = 0 Then
+                Dim Folder As String = NullString(Settings.SpecifiedPickupDirectory.PickupDirectoryLocation)
 
                 If Folder.Length = 0 Then Folder = "Mail"
                 If Not Path.IsPathRooted(Folder) Then Folder = DataPath & "\" & Folder
