@@ -21,7 +21,7 @@ Partial Module Util
         Dim Caller As Reflection.MethodBase = New StackFrame(1).GetMethod
         Dim CallerName As String = ""
 
-        If Caller IsNot Nothing Then CallerName = Caller.DeclaringType.Name & "." & Caller.Name
+        If Caller IsNot Nothing AndAlso Caller.DeclaringType IsNot Nothing Then CallerName = Caller.DeclaringType.Name & "." & Caller.Name
         Trace.WriteLine(Now.ToString("yyyy-MM-dd HH:mm:ss.fff") & " [" & Threading.Thread.CurrentThread.ManagedThreadId.ToString & "] " & Level.ToString & " " & CallerName & ": " & Message)
     End Sub
 
