@@ -1,0 +1,286 @@
+Imports System.IO
+Imports System.Reflection
+Imports System.Threading
+
+''' <summary>
+''' A user's run of the client (006), started in this test process the way the user starts it:
+''' the setup is run first (through the installer's host), then the client's own Sub Main runs
+''' with the given arguments on a UI thread of its own, in an application domain of its own (so
+''' every run starts with fresh module state, like a new process), with a user data folder, user
+''' settings folder and machine registry of its own. The test drives the windows that the client
+''' opens through <see cref="ClientDriver"/>, as a user does: it fills in boxes, clicks buttons and
+''' menu items, and reads what the windows show.
+''' </summary>
+Public NotInheritable Class ClientSession
+    Implements IDisposable
+
+    Public ReadOnly UserFolder As String
+    Public ReadOnly Driver As ClientDriver
+    Private ReadOnly Domain As AppDomain
+    Private ReadOnly SavedEnvironment As New Dictionary(Of String, String)
+
+    Public Sub New(ParamArray Arguments() As String)
+        Me.New(Programs.NewFolder(), Arguments)
+    End Sub
+
+    ''' <summary>Starts the client again for the user of UserFolder (whose setup has run).</summary>
+    Public Sub New(UserFolder As String, ParamArray Arguments() As String)
+        Me.UserFolder = UserFolder
+        For Each Variable In {("XDG_DATA_HOME", DataHome), ("XDG_CONFIG_HOME", Path.Combine(UserFolder, ".config")), ("MONO_REGISTRY_PATH", Path.Combine(UserFolder, "registry"))}
+            SavedEnvironment(Variable.Item1) = Environment.GetEnvironmentVariable(Variable.Item1)
+            Environment.SetEnvironmentVariable(Variable.Item1, Variable.Item2)
+        Next
+        If Not Directory.Exists(Path.Combine(UserFolder, "VeldaVik")) Then
+            Dim Installed = Programs.Install(Path.Combine(UserFolder, "VeldaVik"))
+            If Installed.ExitCode <> 0 Then Throw New InvalidOperationException(Installed.Output)
+        End If
+        Dim Setup As New AppDomainSetup With {.ApplicationBase = Programs.BinPath, .ApplicationName = "VeldaVik",
+                                              .ConfigurationFile = Path.Combine(Programs.BinPath, "VeldaVik.exe.config")}
+        Domain = AppDomain.CreateDomain("VeldaVik " & UserFolder, Nothing, Setup)
+        Driver = CType(Domain.CreateInstanceAndUnwrap(GetType(ClientDriver).Assembly.FullName, GetType(ClientDriver).FullName), ClientDriver)
+        Driver.Start(Arguments)
+    End Sub
+
+    ''' <summary>The user's data folder, under which the client keeps its database (DataPath).</summary>
+    Public ReadOnly Property DataHome As String
+        Get
+            Return Path.Combine(UserFolder, ".local", "share")
+        End Get
+    End Property
+
+    ''' <summary>Closes the client's windows as File > Exit does and ends its run.</summary>
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Try
+            Driver.Exit()
+        Finally
+            ' A run that didn't end is left behind rather than waited for.
+            Dim Unloading As New Thread(Sub() AppDomain.Unload(Domain)) With {.IsBackground = True}
+            Unloading.Start()
+            Unloading.Join(30000)
+            For Each Variable In SavedEnvironment
+                Environment.SetEnvironmentVariable(Variable.Key, Variable.Value)
+            Next
+        End Try
+    End Sub
+End Class
+
+''' <summary>
+''' Lives in the client's application domain and acts on its windows on their UI thread. Windows,
+''' controls and members are named as the client's code names them.
+''' </summary>
+Public NotInheritable Class ClientDriver
+    Inherits MarshalByRefObject
+
+    Private ReadOnly Client As Assembly = Assembly.Load("VeldaVik")
+    Private UIThread As Thread
+    Private Failure As Exception
+    Private Const Members As BindingFlags = BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.IgnoreCase
+
+    Public Sub Start(Arguments() As String)
+        UIThread = New Thread(Sub()
+                                  Try
+                                      Client.GetType("VeldaVik.Main").GetMethod("Main").Invoke(Nothing, New Object() {Arguments})
+                                  Catch ex As TargetInvocationException
+                                      Failure = ex.InnerException
+                                  End Try
+                              End Sub)
+        UIThread.SetApartmentState(ApartmentState.STA)
+        UIThread.IsBackground = True
+        UIThread.Start()
+    End Sub
+
+    ''' <summary>True once the client's Sub Main has returned.</summary>
+    Public ReadOnly Property Ended As Boolean
+        Get
+            If Failure IsNot Nothing Then Throw New InvalidOperationException("The client failed: " & Failure.ToString)
+            Return Not UIThread.IsAlive
+        End Get
+    End Property
+
+    Public Function WaitForEnd(Optional TimeoutSeconds As Integer = 60) As Boolean
+        Return UIThread.Join(TimeoutSeconds * 1000)
+    End Function
+
+    ''' <summary>Waits until the named window is open and shown.</summary>
+    Public Function WaitForForm(FormName As String, Optional TimeoutSeconds As Integer = 60) As Boolean
+        Dim Until As Date = Now.AddSeconds(TimeoutSeconds)
+        Do
+            If FindForm(FormName) IsNot Nothing Then Return True
+            If Ended OrElse Now > Until Then Return False
+            Thread.Sleep(200)
+        Loop
+    End Function
+
+    ''' <summary>Waits until Condition (evaluated on the UI thread against the window) holds.</summary>
+    Public Function WaitFor(FormName As String, MemberPath As String, Expected As Object, Optional TimeoutSeconds As Integer = 60) As Boolean
+        Dim Until As Date = Now.AddSeconds(TimeoutSeconds)
+        Do
+            If FindForm(FormName) IsNot Nothing AndAlso Object.Equals(GetValue(FormName, MemberPath), Expected) Then Return True
+            If Ended OrElse Now > Until Then Return False
+            Thread.Sleep(200)
+        Loop
+    End Function
+
+    Public Function OpenForms() As String()
+        Return OnUI(Function() Application.OpenForms.Cast(Of Form).Select(Function(Open) Open.Name).ToArray)
+    End Function
+
+    ''' <summary>Reads a member of a window, a control or a module: "MainForm.ContactListBox.Items.Count", or "PTPFunctions.WorkingPath".</summary>
+    Public Function GetValue(FormName As String, MemberPath As String) As Object
+        Return OnUI(Function() Resolve(Owner(FormName), MemberPath))
+    End Function
+
+    Public Sub SetValue(FormName As String, MemberPath As String, Value As Object)
+        OnUI(Function()
+                 Dim Parts() As String = MemberPath.Split("."c)
+                 Dim Target As Object = Resolve(Owner(FormName), String.Join(".", Parts, 0, Parts.Length - 1))
+                 SetMember(Target, Parts.Last, Value)
+                 Return Nothing
+             End Function)
+    End Sub
+
+    ''' <summary>
+    ''' Clicks a button, check box, menu or tool-strip item of a window, as a user does; returns at
+    ''' once, since the click may open a modal window.
+    ''' </summary>
+    Public Sub Click(FormName As String, ControlName As String)
+        Dim Target As Object = OnUI(Function() Resolve(Owner(FormName), ControlName))
+        Dim Form As Form = FindForm(FormName)
+        Form.BeginInvoke(New MethodInvoker(Sub()
+                                               If TypeOf Target Is ToolStripItem Then
+                                                   CType(Target, ToolStripItem).PerformClick()
+                                               ElseIf TypeOf Target Is ButtonBase AndAlso Not TypeOf Target Is Button Then
+                                                   CType(Target, ButtonBase).Focus()
+                                                   Target.Checked = Not Target.Checked
+                                               Else
+                                                   CType(Target, Button).PerformClick()
+                                               End If
+                                           End Sub))
+    End Sub
+
+    ''' <summary>
+    ''' Calls a method of a window or module on the UI thread (for what a user does with the mouse
+    ''' or keyboard that no single control click stands for); returns at once.
+    ''' </summary>
+    Public Sub Invoke(FormName As String, MethodName As String, ParamArray Arguments() As Object)
+        Dim Target As Object = Owner(FormName)
+        Dim Form As Form = If(FindForm(FormName), Application.OpenForms.Cast(Of Form).First)
+        Form.BeginInvoke(New MethodInvoker(Sub() CallMember(Target, MethodName, Arguments)))
+    End Sub
+
+    ''' <summary>Calls a method of a window or module on the UI thread and returns its result.</summary>
+    Public Function CallAndWait(FormName As String, MethodName As String, ParamArray Arguments() As Object) As Object
+        Return OnUI(Function() CallMember(Owner(FormName), MethodName, Arguments))
+    End Function
+
+    ''' <summary>Ends the run as File > Exit does, answering any window still open with Cancel.</summary>
+    Public Sub [Exit]()
+        Dim Until As Date = Now.AddSeconds(60)
+        Do While UIThread.IsAlive AndAlso Now < Until
+            Try
+                ' One step a time, as a user does: first the topmost dialog is cancelled, then
+                ' the last window is closed.
+                OnUI(Function()
+                         Dim Open As Form = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(Candidate) Candidate.Modal)
+                         If Open IsNot Nothing Then
+                             Open.DialogResult = DialogResult.Cancel
+                         Else
+                             Application.OpenForms.Cast(Of Form).Last.Close()
+                         End If
+                         Return Nothing
+                     End Function)
+            Catch ex As Exception When TypeOf ex Is InvalidOperationException OrElse TypeOf ex Is TimeoutException
+            End Try
+            UIThread.Join(1000)
+        Loop
+    End Sub
+
+    Private Function FindForm(FormName As String) As Form
+        Try
+            Return OnUI(Function() Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(Open) Open.Name = FormName AndAlso Open.Visible))
+        Catch ex As InvalidOperationException
+            Return Nothing
+        End Try
+    End Function
+
+    ''' <summary>A window by its name, or else a module of the client by its name.</summary>
+    Private Function Owner(Name As String) As Object
+        Dim Form As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(Open) Open.Name = Name)
+        If Form IsNot Nothing Then Return Form
+        Dim [Module] As Type = Client.GetType("VeldaVik." & Name, False, True)
+        If [Module] Is Nothing Then Throw New InvalidOperationException(Name & " is neither an open window nor a module; open: " & String.Join(", ", OpenForms))
+        Return [Module]
+    End Function
+
+    Private Shared Function Resolve(Target As Object, MemberPath As String) As Object
+        For Each Name As String In MemberPath.Split(New Char() {"."c}, StringSplitOptions.RemoveEmptyEntries)
+            Dim Index As Integer = -1
+            If Name.EndsWith(")") Then
+                Index = Integer.Parse(Name.Substring(Name.IndexOf("("c) + 1).TrimEnd(")"c))
+                Name = Name.Substring(0, Name.IndexOf("("c))
+            End If
+            Target = GetMember(Target, Name)
+            If Index >= 0 Then Target = Target(Index)
+        Next
+        Return Target
+    End Function
+
+    Private Shared Function GetMember(Target As Object, Name As String) As Object
+        Dim TargetType As Type = If(TypeOf Target Is Type, CType(Target, Type), Target.GetType)
+        Dim Instance As Object = If(TypeOf Target Is Type, Nothing, Target)
+        Dim [Property] As PropertyInfo = TargetType.GetProperty(Name, Members)
+        If [Property] IsNot Nothing AndAlso [Property].GetIndexParameters.Length = 0 Then Return [Property].GetValue(Instance)
+        Dim Field As FieldInfo = TargetType.GetField(Name, Members)
+        If Field IsNot Nothing Then Return Field.GetValue(Instance)
+        If TypeOf Target Is Control Then
+            Dim Found() As Control = CType(Target, Control).Controls.Find(Name, True)
+            If Found.Length > 0 Then Return Found(0)
+        End If
+        Throw New MissingMemberException(TargetType.Name, Name)
+    End Function
+
+    Private Shared Sub SetMember(Target As Object, Name As String, Value As Object)
+        Dim TargetType As Type = If(TypeOf Target Is Type, CType(Target, Type), Target.GetType)
+        Dim Instance As Object = If(TypeOf Target Is Type, Nothing, Target)
+        Dim [Property] As PropertyInfo = TargetType.GetProperty(Name, Members)
+        If [Property] IsNot Nothing Then
+            [Property].SetValue(Instance, Value)
+        Else
+            TargetType.GetField(Name, Members).SetValue(Instance, Value)
+        End If
+    End Sub
+
+    Private Shared Function CallMember(Target As Object, Name As String, Arguments() As Object) As Object
+        Dim TargetType As Type = If(TypeOf Target Is Type, CType(Target, Type), Target.GetType)
+        Dim Method As MethodInfo = TargetType.GetMethods(Members).First(Function(Candidate) String.Equals(Candidate.Name, Name, StringComparison.OrdinalIgnoreCase) AndAlso
+                                                                          Candidate.GetParameters.Length >= Arguments.Length AndAlso
+                                                                          Candidate.GetParameters.Skip(Arguments.Length).All(Function(Parameter) Parameter.IsOptional))
+        Dim Values As Object() = Arguments.Concat(Method.GetParameters.Skip(Arguments.Length).Select(Function(Parameter) Parameter.DefaultValue)).ToArray
+        Try
+            Return Method.Invoke(If(TypeOf Target Is Type, Nothing, Target), Values)
+        Catch ex As TargetInvocationException
+            Throw New InvalidOperationException(ex.InnerException.GetType.Name & ": " & ex.InnerException.Message, ex.InnerException)
+        End Try
+    End Function
+
+    ''' <summary>Runs Work on the client's UI thread (through its main window or any open window).</summary>
+    Private Function OnUI(Of T)(Work As Func(Of T)) As T
+        Dim Form As Form = Nothing
+        Dim Until As Date = Now.AddSeconds(60)
+        Do
+            Try
+                Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(Open) Open.IsHandleCreated)
+            Catch ex As InvalidOperationException
+            End Try
+            If Form IsNot Nothing Then Exit Do
+            If Not UIThread.IsAlive Then Throw New InvalidOperationException("The client has ended." & If(Failure IsNot Nothing, " " & Failure.ToString, ""))
+            If Now > Until Then Throw New TimeoutException("The client opened no window.")
+            Thread.Sleep(100)
+        Loop
+        Return CType(Form.Invoke(Work), T)
+    End Function
+
+    Public Overrides Function InitializeLifetimeService() As Object
+        Return Nothing
+    End Function
+End Class
