@@ -504,8 +504,8 @@ Partial Module PTPFunctions
             ' command.
             AutoAction = ParsedCommand(0).Trim(Chr(47))         'trim beginning "/"
             If HasParameter Then
-                ' This trims "/" from both ends of the whole value, not just the start.
-                AutoActionTargetList = ParsedCommand(1).Trim(Chr(47))       'was Chr(34), now trim beginning "/0 for LOADFROMINBOX handling
+                ' Only a trailing "/" is trimmed: a leading one starts an absolute path here.
+                AutoActionTargetList = ParsedCommand(1).TrimEnd(Chr(47))
             End If
         Catch ex As IndexOutOfRangeException
             Throw New ProgramException("command " & AutoAction & " is incorrectly formed.")
