@@ -3,9 +3,10 @@ Option Compare Text
 ''' <summary>
 ''' An error the program reports to the user. ExceptionCode is the library's return code (or 1
 ''' for the program's own refusals); 0 marks a warning rather than an error (see DisplayStatus).
-''' Every one is traced when raised, except user errors.
+''' Every one is traced when raised, except user errors. It reaches a remote caller (SyncAccess)
+''' with its message.
 ''' </summary>
-Public Class ProgramException
+<Serializable()> Public Class ProgramException
     Inherits System.Exception
 
     Public Enum ErrorType
@@ -34,6 +35,10 @@ Public Class ProgramException
     Public Sub New(ByVal Message As String, ByVal Type As ErrorType)
         MyBase.New(Message)
         If Type <> ErrorType.UserErrorNoTrace Then MyTrace(1, Message)
+    End Sub
+
+    Protected Sub New(ByVal Info As Runtime.Serialization.SerializationInfo, ByVal Context As Runtime.Serialization.StreamingContext)
+        MyBase.New(Info, Context)
     End Sub
 
 End Class

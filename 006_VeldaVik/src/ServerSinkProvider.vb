@@ -5,7 +5,7 @@ Imports System.Runtime.Remoting.Messaging
 
 ''' <summary>
 ''' Server channel sink provider for the sharing channel: its sink puts the caller's address into
-''' the call context as "ClientIP" (read by SyncAccess.Connect) before the call goes on.
+''' the call context as "ClientIP", as text (read by SyncAccess.Connect) before the call goes on.
 ''' </summary>
 Public Class ServerSinkProvider
     Implements IServerChannelSinkProvider
@@ -53,7 +53,7 @@ Public Class ServerSinkProvider
 
         Public Function ProcessMessage(ByVal SinkStack As IServerChannelSinkStack, ByVal RequestMsg As IMessage, ByVal RequestHeaders As ITransportHeaders, ByVal RequestStream As IO.Stream,
                                        ByRef ResponseMsg As IMessage, ByRef ResponseHeaders As ITransportHeaders, ByRef ResponseStream As IO.Stream) As ServerProcessing Implements IServerChannelSink.ProcessMessage
-            CallContext.SetData("ClientIP", RequestHeaders(CommonTransportKeys.IPAddress))
+            CallContext.SetData("ClientIP", Convert.ToString(RequestHeaders(CommonTransportKeys.IPAddress)))
             Return _NextChannelSink.ProcessMessage(SinkStack, RequestMsg, RequestHeaders, RequestStream, ResponseMsg, ResponseHeaders, ResponseStream)
         End Function
 
