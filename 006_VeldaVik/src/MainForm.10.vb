@@ -216,6 +216,13 @@ Partial Public Class MainForm
         End Try
     End Sub
 
+    ''' <summary>
+    ''' In download mode each previewed contact has a check box; a checked one is downloaded.
+    ''' </summary>
+    Private Sub ContactListBox_ItemChecked(ByVal sender As Object, ByVal e As ItemCheckedEventArgs) Handles ContactListBox.ItemChecked
+        If DownloadButton.Enabled Then SyncAccessObject.DownLoadContactList.Find(Function(Contact) Contact.UserID.Equals(e.Item.Text, StringComparison.CurrentCulture)).IsSelected = e.Item.Checked
+    End Sub
+
 #End Region
 
 #Region "Search Handlers"

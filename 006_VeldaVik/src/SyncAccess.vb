@@ -218,9 +218,9 @@ Partial Public Class SyncAccess
     Private Function ImportContact(ByRef Contact As Contact, ByVal ContactRecord As String) As Boolean
         Util.MyTrace(3, Contact.UserID)
 
-        'check for a matching contact in the sync file
+        'import unless the matching contact is the owner or one the user created (index 0)
         Dim MatchedContact As Contact = PTPFunctions.GetContact(Contact.UserID)
-        If Not MatchedContact Is Nothing AndAlso MatchedContact.Index = 0 Then
+        If MatchedContact Is Nothing OrElse MatchedContact.Index <> 0 Then
 
             Main.SaveContacts()                         'save contacts to ptp file
             Try                                     'try to import the contact
