@@ -1,5 +1,8 @@
 Imports System.IO
 Imports System.Reflection
+Imports System.Runtime.Remoting
+Imports System.Runtime.Remoting.Channels
+Imports System.Runtime.Remoting.Channels.Ipc
 Imports System.Threading
 
 ''' <summary>
@@ -17,6 +20,7 @@ Public NotInheritable Class ClientSession
     Public ReadOnly UserFolder As String
     Public ReadOnly Driver As ClientDriver
     Private ReadOnly Domain As AppDomain
+    Private ReadOnly Host As Process
     Private ReadOnly SavedEnvironment As New Dictionary(Of String, String)
 
     Public Sub New(ParamArray Arguments() As String)
@@ -25,6 +29,16 @@ Public NotInheritable Class ClientSession
 
     ''' <summary>Starts the client again for the user of UserFolder (whose setup has run).</summary>
     Public Sub New(UserFolder As String, ParamArray Arguments() As String)
+        Me.New(UserFolder, False, Arguments)
+    End Sub
+
+    ''' <param name="OwnProcess">
+    ''' Runs the client in a process of its own (tests/ClientHost), as the user's client runs: found by
+    ''' its name by the other parts and a second start, reached over its remoting channel, and running
+    ''' the programs beside it (sfx.exe), none of which a run inside the test process gives. What the
+    ''' programs it starts read from standard input is written to <see cref="Input"/>.
+    ''' </param>
+    Public Sub New(UserFolder As String, OwnProcess As Boolean, ParamArray Arguments() As String)
         Me.UserFolder = UserFolder
         For Each Variable In {("XDG_DATA_HOME", DataHome), ("XDG_CONFIG_HOME", Path.Combine(UserFolder, ".config")), ("MONO_REGISTRY_PATH", Path.Combine(UserFolder, "registry"))}
             SavedEnvironment(Variable.Item1) = Environment.GetEnvironmentVariable(Variable.Item1)
@@ -34,12 +48,48 @@ Public NotInheritable Class ClientSession
             Dim Installed = Programs.Install(Path.Combine(UserFolder, "VeldaVik"))
             If Installed.ExitCode <> 0 Then Throw New InvalidOperationException(Installed.Output)
         End If
+        If OwnProcess Then
+            Dim Channel As String = "VeldaVik-" & Guid.NewGuid.ToString("N")
+            Dim StartInfo As New ProcessStartInfo(Path.Combine(Programs.BinPath, "VeldaVik"),
+                String.Join(" ", {"ClientHost.exe", Channel, DomainName}.Concat(Arguments).Select(Function(Argument) """" & Argument.Replace("""", "\""") & """")))
+            StartInfo.UseShellExecute = False
+            StartInfo.RedirectStandardInput = True
+            StartInfo.WorkingDirectory = Programs.BinPath
+            StartInfo.EnvironmentVariables("MONO_IOMAP") = "all"
+            Host = Process.Start(StartInfo)
+            If Not ChannelServices.RegisteredChannels.OfType(Of IpcClientChannel).Any Then ChannelServices.RegisterChannel(New IpcClientChannel(), False)
+            Driver = CType(Activator.GetObject(GetType(ClientDriver), "ipc://" & Channel & "/ClientDriver"), ClientDriver)
+            Dim Until As Date = Now.AddSeconds(60)
+            Do
+                Try
+                    Dim Ended As Boolean = Driver.Ended
+                    Exit Do
+                Catch ex As RemotingException When Now < Until AndAlso Not Host.HasExited
+                    Thread.Sleep(200)
+                End Try
+            Loop
+            Return
+        End If
         Dim Setup As New AppDomainSetup With {.ApplicationBase = Programs.BinPath, .ApplicationName = "VeldaVik",
                                               .ConfigurationFile = Path.Combine(Programs.BinPath, "VeldaVik.exe.config")}
-        Domain = AppDomain.CreateDomain("VeldaVik " & UserFolder, Nothing, Setup)
+        Domain = AppDomain.CreateDomain(DomainName, Nothing, Setup)
         Driver = CType(Domain.CreateInstanceAndUnwrap(GetType(ClientDriver).Assembly.FullName, GetType(ClientDriver).FullName), ClientDriver)
         Driver.Start(Arguments)
     End Sub
+
+    ''' <summary>Named after the user, as the client's user settings are kept under its application domain's name.</summary>
+    Private ReadOnly Property DomainName As String
+        Get
+            Return "VeldaVik " & UserFolder
+        End Get
+    End Property
+
+    ''' <summary>Standard input of a client run in its own process, which the programs it starts read.</summary>
+    Public ReadOnly Property Input As StreamWriter
+        Get
+            Return Host.StandardInput
+        End Get
+    End Property
 
     ''' <summary>The user's data folder, under which the client keeps its database (DataPath).</summary>
     Public ReadOnly Property DataHome As String
@@ -54,7 +104,8 @@ Public NotInheritable Class ClientSession
             Driver.Exit()
         Finally
             ' A run that didn't end is left behind rather than waited for.
-            Dim Unloading As New Thread(Sub() AppDomain.Unload(Domain)) With {.IsBackground = True}
+            If Host IsNot Nothing AndAlso Not Host.WaitForExit(30000) Then Host.Kill()
+            Dim Unloading As New Thread(Sub() If Domain IsNot Nothing Then AppDomain.Unload(Domain)) With {.IsBackground = True}
             Unloading.Start()
             Unloading.Join(30000)
             For Each Variable In SavedEnvironment
@@ -75,6 +126,18 @@ Public NotInheritable Class ClientDriver
     Private UIThread As Thread
     Private Failure As Exception
     Private Const Members As BindingFlags = BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.IgnoreCase
+
+    ''' <summary>
+    ''' Run by ClientHost.exe in the client's own process: offers this driver on the IPC channel named
+    ''' Channel and runs the client until it ends.
+    ''' </summary>
+    Public Shared Sub Serve(Channel As String, Arguments() As String)
+        ChannelServices.RegisterChannel(New IpcServerChannel(Channel), False)
+        Dim Driver As New ClientDriver
+        RemotingServices.Marshal(Driver, "ClientDriver")
+        Driver.Start(Arguments)
+        Driver.UIThread.Join()
+    End Sub
 
     Public Sub Start(Arguments() As String)
         UIThread = New Thread(Sub()
@@ -148,7 +211,11 @@ Public NotInheritable Class ClientDriver
         Dim Form As Form = FindForm(FormName)
         Form.BeginInvoke(New MethodInvoker(Sub()
                                                If TypeOf Target Is ToolStripItem Then
+                                                   ' An item of a context menu is reached by opening the menu on its control first.
+                                                   Dim Menu = TryCast(CType(Target, ToolStripItem).Owner, ContextMenuStrip)
+                                                   If Menu IsNot Nothing Then Menu.Show(AllControls(Form).First(Function(Found) Found.ContextMenuStrip Is Menu), Point.Empty)
                                                    CType(Target, ToolStripItem).PerformClick()
+                                                   If Menu IsNot Nothing Then Menu.Close()
                                                ElseIf TypeOf Target Is ButtonBase AndAlso Not TypeOf Target Is Button Then
                                                    CType(Target, ButtonBase).Focus()
                                                    Target.Checked = Not Target.Checked
@@ -194,6 +261,10 @@ Public NotInheritable Class ClientDriver
             UIThread.Join(1000)
         Loop
     End Sub
+
+    Private Shared Function AllControls(Parent As Control) As IEnumerable(Of Control)
+        Return Parent.Controls.Cast(Of Control).SelectMany(Function(Child) {Child}.Concat(AllControls(Child)))
+    End Function
 
     Private Function FindForm(FormName As String) As Form
         Try
