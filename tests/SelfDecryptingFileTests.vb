@@ -20,7 +20,7 @@ Public Class SelfDecryptingFileTests
         Dim Temp As String = NewFolder()
         Dim Result = Run("ptxLauncher.exe", """" & AutoCrypt("ptx") & """", Input:=Password & vbLf, Environment:=New Dictionary(Of String, String) From {{"TMPDIR", Temp}})
         Assert.True(Result.ExitCode = 0, Result.Output)
-        AssertSameFiles(Path.Combine(Temp, "VeldaVik"))
+        AssertSameFiles(Source, Path.Combine(Temp, "VeldaVik"))
         Assert.Contains("explorer.exe /e," & Temp & "\VeldaVik", Result.Output)
     End Sub
 
@@ -37,7 +37,7 @@ Public Class SelfDecryptingFileTests
         Dim Target As String = NewFolder()
         Dim Result = Run(AutoCrypt("exe"), "-password """ & Password & """", WorkingDirectory:=Target)
         Assert.True(Result.ExitCode = 0, Result.Output)
-        AssertSameFiles(Target)
+        AssertSameFiles(Source, Target)
     End Sub
 
     ''' <summary>
@@ -59,7 +59,7 @@ Public Class SelfDecryptingFileTests
         Return Result
     End Function
 
-    Private Sub AssertSameFiles(Folder As String)
+    Friend Shared Sub AssertSameFiles(Source As String, Folder As String)
         Assert.Equal({"letter.txt", "photo.jpg"}, Directory.GetFileSystemEntries(Folder).Select(Function(Entry) Path.GetFileName(Entry)).OrderBy(Function(Name) Name))
         For Each Name As String In {"letter.txt", "photo.jpg"}
             Assert.Equal(File.ReadAllBytes(Path.Combine(Source, Name)), File.ReadAllBytes(Path.Combine(Folder, Name)))

@@ -69,7 +69,7 @@ Partial Public Class MainForm
                         Throw New ProgramException(Path.GetFileName(PtxFile) & " was not decrypted (" & Sfx.ExitCode.ToString & ").", 1)
                     End If
                 End Using
-                DisplayWorkingDirectory(UnzipDir, True)
+                WorkingPath = DisplayWorkingDirectory(UnzipDir, True)
             Next
             DisplayStatus("Done.", "")
         Catch ex As Exception
