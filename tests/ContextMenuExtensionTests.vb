@@ -1,4 +1,5 @@
 Imports System.IO
+Imports System.IO.Compression
 Imports System.Text.RegularExpressions
 Imports Xunit
 
@@ -7,6 +8,20 @@ Imports Xunit
 ''' failures go to the event log, which Mono keeps in a folder under MONO_EVENTLOG_TYPE=local:.
 ''' </summary>
 Public Class ContextMenuExtensionTests
+    Implements IClassFixture(Of RegisteredUser)
+
+    Private ReadOnly User As RegisteredUser
+    Private ReadOnly Selection() As String
+
+    Public Sub New(User As RegisteredUser)
+        Me.User = User
+        Dim Folder As String = Programs.NewFolder()
+        Selection = {Path.Combine(Folder, "a.txt"), Path.Combine(Folder, "b.txt")}
+        For Each Selected As String In Selection
+            File.WriteAllText(Selected, Path.GetFileName(Selected))
+        Next
+    End Sub
+
     <Fact>
     Public Sub MenuFollowsTheSelection()
         Dim One As String = Programs.Run("ExplorerHost.exe", "/tmp/a.txt").Output
@@ -47,8 +62,78 @@ Public Class ContextMenuExtensionTests
         Assert.Contains("executed encrypt: True", Result.Output)
         Dim Logged As String = String.Concat(Directory.GetFiles(Folder, "*.log", SearchOption.AllDirectories).Select(AddressOf File.ReadAllText))
         Assert.Contains("CommandLine='/encrypt+shift=""/tmp/a.txt|/tmp/b.txt""'", Logged)
-        Assert.Contains("2:" & Folder & "\VeldaVik.exe", Logged)
+        Assert.Contains("2:" & Path.Combine(Folder, "VeldaVik.exe"), Logged)
     End Sub
+
+    <Fact>
+    Public Sub EncryptVerbStartsTheClientWhichEncryptsForTheChosenContact()
+        ' With no client running, the extension starts one with the verb and the selection. Under
+        ' Mono it runs on the extension's runtime (mono), where a test can't drive it: it is seen,
+        ' through its trace, taking the selection onto its processing list and asking for the login.
+        Dim TraceFile As String = Path.Combine(Programs.BinPath, "VeldaVik.exe.tra")
+        Dim Trace As String = ""
+        Dim StartInfo As New ProcessStartInfo("mono", """" & Path.Combine(Programs.BinPath, "ExplorerHost.exe") & """ --verb=encrypt " & String.Join(" ", Selection))
+        StartInfo.UseShellExecute = False
+        StartInfo.EnvironmentVariables("MONO_IOMAP") = "all"
+        For Each Variable In User.Environment
+            StartInfo.EnvironmentVariables(Variable.Key) = Variable.Value
+        Next
+        Dim Started As Date = Now
+        Try
+            Using Explorer As Process = Process.Start(StartInfo)
+                Assert.True(Explorer.WaitForExit(60000))
+            End Using
+            Do Until Trace.Contains("LoginForm.DisplayStatus: Enter your password.") OrElse Now > Started.AddSeconds(60)
+                Threading.Thread.Sleep(500)
+                If File.GetLastWriteTime(TraceFile) >= Started Then
+                    Using Reader As New StreamReader(New FileStream(TraceFile, FileMode.Open, FileAccess.Read, FileShare.ReadWrite))
+                        Trace = Reader.ReadToEnd()
+                    End Using
+                End If
+            Loop
+        Finally
+            For Each Client As Process In Process.GetProcesses().Where(Function(Candidate) CommandLine(Candidate).Contains("/encrypt=" & Selection(0)))
+                Client.Kill()
+            Next
+        End Try
+        For Each Selected As String In Selection
+            Assert.Contains("MainForm.AddFileToProcessingList: file=" & Path.GetFileName(Selected) & ";path=" & Path.GetDirectoryName(Selected), Trace)
+        Next
+        Assert.Contains("LoginForm.DisplayStatus: Enter your password.", Trace)
+        Dim Container As String
+        ' The client started so, once logged in, asks for the contact and encrypts for it.
+        Using Client As ClientSession = User.LogIn("/encrypt=" & String.Join("|", Selection))
+            Assert.True(Client.Driver.WaitForForm("MessageForm"))
+            Client.Driver.SetValue("MessageForm", "DialogResult", DialogResult.OK)
+            Assert.True(Client.Driver.WaitForForm("ContactSelectForm"))
+            Client.Driver.SetValue("ContactSelectForm", "ContactBox.SelectedIndex", 0)
+            Client.Driver.Invoke("ContactSelectForm", "Ok_Button_Click", Nothing, Nothing)
+            Assert.True(Client.Driver.WaitFor("MainForm", "StatusArea.Text", "Encryption complete."))
+            ' The container is named after the first file, in the working folder: the one the
+            ' client remembered from its last run, which its start-up settings put back.
+            Container = Path.Combine(CStr(Client.Driver.GetValue("PTPFunctions", "WorkingPath")).Replace("\", "/"), "a.ptpz")
+        End Using
+        Using Encrypted As ZipArchive = ZipFile.OpenRead(Container)
+            Assert.Equal({"a.ptp", "b.ptp"}, Encrypted.Entries.Select(Function(Entry) Entry.Name).OrderBy(Function(Name) Name))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AddToProcessingListVerbReachesTheRunningClient()
+        Using Client As ClientSession = User.LogIn()
+            Assert.Contains("executed addpl: True", Programs.Run("ExplorerHost.exe", "--verb=addpl " & String.Join(" ", Selection)).Output)
+            Assert.True(Client.Driver.WaitFor("MainForm", "ProcessingListBox.Items.Count", 2))
+            Assert.Equal(Path.GetFileName(Selection(1)), Client.Driver.GetValue("MainForm", "ProcessingListBox.Items(1).Text"))
+        End Using
+    End Sub
+
+    Private Shared Function CommandLine(Candidate As Process) As String
+        Try
+            Return File.ReadAllText("/proc/" & Candidate.Id & "/cmdline").Replace(vbNullChar, " ")
+        Catch ex As IOException
+            Return ""
+        End Try
+    End Function
 
     Private Shared Function Verbs(Menu As String) As String
         Return String.Join(" ", Regex.Matches(Menu, "\[(.*)\]|----").Cast(Of Match).Select(Function(Found) If(Found.Value = "----", "-", Found.Groups(1).Value)))

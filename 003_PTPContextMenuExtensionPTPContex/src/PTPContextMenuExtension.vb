@@ -20,8 +20,9 @@ Imports System.Windows.Forms
     Dim VaultEnabled As Boolean
     Protected Overrides Function OnInitialize() As Boolean
 
-        ' The client exe is expected in the same folder as this DLL.
-        VeldaVikExePath = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().Location) + "\VeldaVik.exe"
+        ' The client exe is expected in the same folder as this DLL. The path is joined with the
+        ' system's separator: Mono finds the client's libraries beside a path so written only.
+        VeldaVikExePath = System.IO.Path.Combine(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().Location), "VeldaVik.exe")
         PTPContextMenuDllPath = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().Location) + "\PTPContextMenuExtension.dll"
         VaultEnabled = True
         Return True   ' The class will not get used if this returns False
