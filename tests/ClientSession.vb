@@ -159,6 +159,18 @@ Public NotInheritable Class ClientDriver
     End Sub
 
     ''' <summary>
+    ''' Raises an event of a control as the user's mouse or keyboard does: the control's On[Event]
+    ''' runs with event data made of Arguments ("MouseDoubleClick", MouseButtons.Left, 2, x, y, 0;
+    ''' "KeyUp", Keys.Enter); returns at once.
+    ''' </summary>
+    Public Sub Raise(FormName As String, ControlName As String, EventName As String, ParamArray Arguments() As Object)
+        Dim Target As Object = OnUI(Function() Resolve(Owner(FormName), ControlName))
+        Dim Handler As MethodInfo = Target.GetType.GetMethod("On" & EventName, Members)
+        Dim Data As Object = Activator.CreateInstance(Handler.GetParameters()(0).ParameterType, Arguments)
+        FindForm(FormName).BeginInvoke(New MethodInvoker(Sub() Handler.Invoke(Target, {Data})))
+    End Sub
+
+    ''' <summary>
     ''' Calls a method of a window or module on the UI thread (for what a user does with the mouse
     ''' or keyboard that no single control click stands for); returns at once.
     ''' </summary>
@@ -176,6 +188,9 @@ Public NotInheritable Class ClientDriver
     ''' <summary>Ends the run as File > Exit does, answering any window still open with Cancel.</summary>
     Public Sub [Exit]()
         Dim Until As Date = Now.AddSeconds(60)
+        ' A handler still pumping messages (DoEvents) after its last visible change returns first:
+        ' under Mono a window closed from within such a handler stays open.
+        Thread.Sleep(500)
         Do While UIThread.IsAlive AndAlso Now < Until
             Try
                 ' One step a time, as a user does: first the topmost dialog is cancelled, then
@@ -228,10 +243,16 @@ Public NotInheritable Class ClientDriver
     Private Shared Function GetMember(Target As Object, Name As String) As Object
         Dim TargetType As Type = If(TypeOf Target Is Type, CType(Target, Type), Target.GetType)
         Dim Instance As Object = If(TypeOf Target Is Type, Nothing, Target)
-        Dim [Property] As PropertyInfo = TargetType.GetProperty(Name, Members)
-        If [Property] IsNot Nothing AndAlso [Property].GetIndexParameters.Length = 0 Then Return [Property].GetValue(Instance)
-        Dim Field As FieldInfo = TargetType.GetField(Name, Members)
-        If Field IsNot Nothing Then Return Field.GetValue(Instance)
+        ' From the target's own class to its bases: a member that a class redeclares (New) or keeps
+        ' private (such as a file dialog's own boxes) is found in that class.
+        Dim Level As Type = TargetType
+        Do While Level IsNot Nothing
+            Dim [Property] As PropertyInfo = Level.GetProperty(Name, Members Or BindingFlags.DeclaredOnly)
+            If [Property] IsNot Nothing AndAlso [Property].GetIndexParameters.Length = 0 Then Return [Property].GetValue(Instance)
+            Dim Field As FieldInfo = Level.GetField(Name, Members Or BindingFlags.DeclaredOnly)
+            If Field IsNot Nothing Then Return Field.GetValue(Instance)
+            Level = Level.BaseType
+        Loop
         If TypeOf Target Is Control Then
             Dim Found() As Control = CType(Target, Control).Controls.Find(Name, True)
             If Found.Length > 0 Then Return Found(0)

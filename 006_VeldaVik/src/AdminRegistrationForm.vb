@@ -237,7 +237,7 @@ Public Class AdminRegistrationForm
             If TypeOf Control Is TextBox And Control.Enabled Then
                 Control.CausesValidation = True
                 Control.Focus()
-                If Not Me.Validate() Then
+                If Not Me.ValidateChildren() Then
                     Control.CausesValidation = False
                     Return False
                 End If

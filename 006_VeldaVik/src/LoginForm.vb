@@ -282,9 +282,9 @@ Public Class LoginForm
         'the respective sender controls to validate when control focus changes.
         'The result is typically a Validating event when control focus changes.
 
-        'When the Me.Validate method is called below, the individual Validating event
-        'methods are executed for the current control with focus. If any of these
-        'event methods fail, the Me.Validate will return false, indicating that a 
+        'When the Me.ValidateChildren method is called below, the individual Validating event
+        'methods are executed for the control whose CausesValidation is on. If any of these
+        'event methods fail, the Me.ValidateChildren will return false, indicating that a 
         'control values have failed validate. All cancelled Validating events
         'should output a message to the StatusArea to let the user know what
         'must be changed in order to avoid validate failure.
@@ -294,13 +294,13 @@ Public Class LoginForm
         'Handle textbox focus change events.
         Dim OneControl As Control
         ' CausesValidation is switched on only around this check, so ordinary focus moves never
-        ' raise Validating. Focus makes the box the active control that Me.Validate checks, and
+        ' raise Validating. ValidateChildren checks only the box switched on (Mono's Validate checks none), and
         ' both exits set CausesValidation back to False.
         For Each OneControl In Me.Controls
             If TypeOf OneControl Is TextBox Then
                 OneControl.CausesValidation = True
                 OneControl.Focus()
-                If Me.Validate() = False Then
+                If Me.ValidateChildren() = False Then
                     OneControl.CausesValidation = False
                     Return False
                 End If

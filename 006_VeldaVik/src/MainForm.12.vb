@@ -342,6 +342,42 @@ Partial Public Class MainForm
 
     End Sub
 
+    Private Sub ContactListMenuDelete_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ContactListMenuDelete.Click
+
+        'deletes the selected contacts: from the database, or from the settings if user-created
+        Dim ListItem As ListViewItem
+        Dim OldContact As Contact
+
+        Util.MyTrace(3, "")
+
+        If GlobalLock.WaitOne(1, False) = False Then Exit Sub
+        Try
+            If Util.xMsgBox("Delete \b " & ContactListBox.SelectedItems.Count.ToString & " \b0 selected Contact(s) from your Contacts List?", MessageBoxIcon.Question, MessageBoxButtons.YesNo, "", 0) <> MsgBoxResult.Yes Then
+                Throw New StatusException("Delete cancelled.")
+            End If
+            For Each ListItem In ContactListBox.SelectedItems
+                If ListItem.Text.Length AndAlso Not ListItem.Text = OwnerContact.UserID Then
+                    DisplayStatus("Deleting " & ListItem.Text & "...", "working")
+                    OldContact = PTPFunctions.GetContact(ListItem.Text)
+                    If Not (OldContact.UserCreated And OldContact.IDType = Contact.ContactIDType.NotInitialized) Then
+                        PTPFunctions.DeleteContact(ListItem.Text)
+                    End If
+                    PTPContacts.Remove(OldContact)
+                End If
+            Next
+            ' The settings are written from the remaining contacts before the list is reloaded.
+            SaveContacts()
+            PTPFunctions.LoadContacts(PTPHandle)
+            RefreshContactList(PTPContacts)
+            DisplayStatus("Done.", "")
+        Catch ex As Exception
+            DisplayStatus(ex, "")
+        Finally
+            GlobalLock.ReleaseMutex()
+        End Try
+
+    End Sub
+
     Private Sub ContactListMenuSendCommonKeyFile_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ContactListMenuSendCommonKeyFile.Click
         Dim ListItem As ListViewItem
 

@@ -513,10 +513,90 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub InputBox_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles EmailInputBox.LostFocus, _
-                                                                                                TagInputBox.LostFocus
+                                                                                                TagInputBox.LostFocus, _
+                                                                                                SDPasswordInputBox.LostFocus, _
+                                                                                                UserIdInputBox.LostFocus
         ' Late-bound calls on sender hide and disable whichever inline input box lost focus.
         sender.enabled = False
         sender.visible = False
+    End Sub
+
+    ''' <summary>
+    ''' opens the input box of the double-clicked contact cell over it: the user id of a user-created
+    ''' contact, the email address, the self-decrypt password or the user tag
+    ''' </summary>
+    Private Sub ContactListBox_MouseDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ContactListBox.MouseDoubleClick
+        Dim Hit As ListViewHitTestInfo = ContactListBox.HitTest(e.Location)
+        Dim InputBox As TextBox = Nothing
+        Dim Column As Integer
+
+        If Hit.Item Is Nothing OrElse Hit.SubItem Is Nothing Then Exit Sub
+        ContactLI = Hit.Item
+        ContactSI = Hit.SubItem
+        Column = ContactLI.SubItems.IndexOf(ContactSI)
+        MyTrace(3, ContactLI.Text & "," & Column.ToString)
+        ' The first cell is the item itself, named by the item.
+        Select Case If(Column = 0, ContactLI.Name, ContactSI.Name)
+            Case "userid"
+                If GetContact(ContactLI.Text).UserCreated Then InputBox = UserIdInputBox
+            Case "email"
+                InputBox = EmailInputBox
+            Case "sdpassword"
+                InputBox = SDPasswordInputBox
+            Case "usertag"
+                InputBox = TagInputBox
+        End Select
+        If InputBox Is Nothing Then Exit Sub
+        InputBox.SetBounds(ContactListBox.Left + ContactSI.Bounds.Left, ContactListBox.Top + ContactSI.Bounds.Top, ContactListBox.Columns(Column).Width, ContactSI.Bounds.Height)
+        If InputBox Is SDPasswordInputBox Then
+            InputBox.Text = GetContact(ContactLI.Text).SDPassword
+        Else
+            InputBox.Text = ContactSI.Text
+        End If
+        InputBox.Enabled = True
+        InputBox.Visible = True
+        InputBox.BringToFront()
+        InputBox.Focus()
+        InputBox.SelectAll()
+    End Sub
+
+    ''' <summary>
+    ''' commits an inline input box to its contact on Enter, cancels it on Escape
+    ''' </summary>
+    Private Sub InputBox_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles EmailInputBox.KeyUp, _
+                                                                                                     TagInputBox.KeyUp, _
+                                                                                                     SDPasswordInputBox.KeyUp, _
+                                                                                                     UserIdInputBox.KeyUp
+        Dim EditContact As Contact
+
+        If e.KeyCode = Keys.Enter Then
+            MyTrace(3, ContactLI.Text & "," & sender.Name)
+            EditContact = GetContact(ContactLI.Text)
+            If sender Is UserIdInputBox Then
+                EditContact.UserID = sender.Text
+                ContactLI.ToolTipText = sender.Text
+            ElseIf sender Is EmailInputBox Then
+                EditContact.EmailAddress = sender.Text
+            ElseIf sender Is SDPasswordInputBox Then
+                EditContact.SDPassword = sender.Text
+            Else
+                EditContact.UserTag = sender.Text
+            End If
+            If sender Is SDPasswordInputBox Then
+                ContactSI.Text = New String("*", EditContact.SDPassword.Length)
+            Else
+                ContactSI.Text = sender.Text
+            End If
+            EditContact.ModifyDate = Now
+            ' The settings keep the change, since a reload of the contacts reads them.
+            SaveContacts()
+        End If
+        If e.KeyCode = Keys.Enter Or e.KeyCode = Keys.Escape Then
+            sender.enabled = False
+            sender.visible = False
+            ContactListBox.Focus()
+            e.Handled = True
+        End If
     End Sub
 
     ''' <summary>

@@ -307,7 +307,7 @@ Public Class RegistrationForm
                 ' moving away from the form, all enabled controls are validated.
                 Ctrl.CausesValidation = True
                 Ctrl.Focus()
-                If Not Me.Validate() Then
+                If Not Me.ValidateChildren() Then
                     Ctrl.CausesValidation = False
                     Return False
                 Else
