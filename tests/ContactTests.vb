@@ -131,8 +131,14 @@ Public Class ContactTests
             Assert.True(Client.Driver.WaitForForm("MessageForm"))
             Assert.Contains("already exists", CStr(Client.Driver.GetValue("MessageForm", "MessageBox.Text")))
             Client.Driver.Click("MessageForm", "ButtonLayoutPanel.Controls(0)")
-            Assert.True(Client.Driver.WaitFor("MessageForm", "MessageBox.Text.Length", 0, 1) = False)
-            Assert.True(Client.Driver.WaitFor("MainForm", "StatusArea.Text", "Done. 1 Contacts updated.") = False)
+            Dim Until As Date = Now.AddSeconds(30)
+            Do Until CStr(If(Client.Driver.OpenForms.Contains("MessageForm"), Client.Driver.GetValue("MessageForm", "MessageBox.Text"), "")).Contains("do not appear to represent the same person") OrElse Now > Until
+                Threading.Thread.Sleep(200)
+            Loop
+            Assert.Contains("do not appear to represent the same person", CStr(Client.Driver.GetValue("MessageForm", "MessageBox.Text")))
+            Client.Driver.Click("MessageForm", "ButtonLayoutPanel.Controls(0)")
+            Assert.True(Client.Driver.WaitFor("MainForm", "StatusArea.Text", "Done. 1 Contacts updated."))
+            Assert.Equal(OtherCode, Client.Driver.GetValue("PTPFunctions", "PTPContacts(1).IdentityCode"))
         End Using
     End Sub
 
