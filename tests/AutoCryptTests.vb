@@ -168,23 +168,14 @@ Public NotInheritable Class RegisteredUser
     Public Sub New()
         Using Client As New ClientSession()
             Folder = Client.UserFolder
-            Assert.True(Client.Driver.WaitForForm("RegistrationForm"))
-            Client.Driver.SetValue("RegistrationForm", "UserIdentityBox.Text", "alice@example.org")
-            Client.Driver.SetValue("RegistrationForm", "PasswordBox.Text", Password)
-            Client.Driver.SetValue("RegistrationForm", "VerifyPasswordBox.Text", Password)
-            Client.Driver.SetValue("RegistrationForm", "FreeButton.Checked", True)
-            Client.Driver.Click("RegistrationForm", "OK")
-            Assert.True(Client.Driver.WaitFor("MainForm", "ContactListBox.Items.Count", 1))
+            Users.RegisterUser(Client, "alice@example.org", Password)
         End Using
     End Sub
 
     ''' <summary>Starts the user's client in a process of its own with Arguments and logs in.</summary>
     Public Function LogIn(ParamArray Arguments() As String) As ClientSession
         Dim Client As New ClientSession(Folder, True, Arguments)
-        Assert.True(Client.Driver.WaitForForm("LoginForm"))
-        Client.Driver.SetValue("LoginForm", "PasswordBox.Text", Password)
-        Client.Driver.Click("LoginForm", "OK")
-        Assert.True(Client.Driver.WaitFor("MainForm", "ContactListBox.Items.Count", 1))
+        Users.LogIn(Client, Password)
         Return Client
     End Function
 
