@@ -1,32 +1,30 @@
-Imports System.IO
 Imports Xunit
 
 ''' <summary>
 ''' Database sharing and contact synchronisation (SyncAccess) between two clients on this machine,
-''' each with its own user and database: one shares its contacts on SyncPort, the other syncs
-''' from localhost. Both run as ClientSessions in this process; neither binds port 50123 there
-''' (the client configures its remoting channel from the running program's config, here the test
-''' host's). The sharing menu and the sync button are shown only in the Pro edition, and the
-''' engine reports the Free edition, so the tests go in at their click handlers, past that check.
+''' each with its own user and database: one shares its contacts on SyncPort, the other syncs from
+''' localhost. The sharing client runs in this process, where it doesn't bind port 50123 (the client
+''' configures its remoting channel from the running program's config, here the test host's); the
+''' syncing client runs in a process of its own, with the client's channel, through which it reaches
+''' the sharing one. The sharing menu item and the sync button are shown only in the Pro edition,
+''' and the engine reports the Free edition, so the tests go in at their click handlers.
 ''' </summary>
 Public Class SyncTests
+    Private Const Password As String = "secret-one"
     Private Const SharingPassword As String = "share-pass"
 
     <Fact>
     Public Sub AContactOnlyTheSharingClientHasIsPreviewedAndDownloaded()
-        Dim KeyFolder As String = Programs.NewFolder()
-        Using Carol = Registered("carol@example.org")
-            Carol.Driver.CallAndWait("PTPFunctions", "CreatePublicKey", KeyFolder)
+        Dim KeyFile As String
+        Using Carol As ClientSession = StartClient()
+            RegisterUser(Carol, "carol@example.org", Password)
+            KeyFile = MakeKeyFile(Carol)
         End Using
-        Using Sharer = Registered("alice@example.org")
-            ' Alice takes Carol's key file (decrypting it adds Carol to her contacts).
-            Sharer.Driver.CallAndWait("PTPFunctions", "DecryptFile", Path.Combine(KeyFolder, "MyPublicKey.ptp"), KeyFolder,
-                                         [Enum].ToObject(Type.GetType("VeldaVik.PTPFunctions+ContactChangeFlag, VeldaVik"), 0), "")
-            Sharer.Driver.CallAndWait("PTPFunctions", "LoadContacts", Sharer.Driver.GetValue("PTPFunctions", "PTPHandle"))
+        Using Sharer As ClientSession = StartClient()
+            RegisterUser(Sharer, "alice@example.org", Password)
+            DecryptReceived(Sharer, KeyFile)
             Share(Sharer)
-            Using Syncer = Registered("bob@example.org")
-                SyncFrom(Syncer, SharingPassword)
-
+            Using Syncer As ClientSession = SyncingClient("bob@example.org", SharingPassword)
                 ' The preview lists what would be downloaded: Carol, not the two owners.
                 Assert.True(Syncer.Driver.WaitFor("MainForm", "DownloadButton.Visible", True))
                 Assert.Equal(1, Syncer.Driver.GetValue("MainForm", "ContactListBox.Items.Count"))
@@ -37,6 +35,7 @@ Public Class SyncTests
                 Assert.True(Syncer.Driver.WaitFor("MainForm", "DownloadButton.Visible", False))
                 Assert.Equal("Contact Sychnronization completed. 1 Contact(s) downloaded, 0 Contact(s) uploaded.", Syncer.Driver.GetValue("MainForm", "StatusArea.Text"))
                 Assert.Equal(2, Syncer.Driver.GetValue("MainForm", "ContactListBox.Items.Count"))
+                Assert.Equal("carol@example.org", Syncer.Driver.GetValue("MainForm", "ContactListBox.Items(1).Text"))
                 Assert.Equal("carol@example.org", Syncer.Driver.CallAndWait("PTPFunctions", "GetContact", "carol@example.org").UserID)
             End Using
         End Using
@@ -44,28 +43,15 @@ Public Class SyncTests
 
     <Fact>
     Public Sub AWrongSyncPasswordIsRefused()
-        Using Sharer = Registered("alice@example.org")
+        Using Sharer As ClientSession = StartClient()
+            RegisterUser(Sharer, "alice@example.org", Password)
             Share(Sharer)
-            Using Syncer = Registered("bob@example.org")
-                SyncFrom(Syncer, "wrong-pass")
+            Using Syncer As ClientSession = SyncingClient("bob@example.org", "wrong-pass")
                 Assert.True(Syncer.Driver.WaitFor("MainForm", "ExtendedStatusMsg", "Connect to remote system failed.|Synchronization password is not valid."))
                 Assert.False(CBool(Syncer.Driver.GetValue("MainForm", "DownloadButton.Visible")))
             End Using
         End Using
     End Sub
-
-    Private Shared Function Registered(UserID As String) As ClientSession
-        Dim Client As New ClientSession()
-        Assert.True(Client.Driver.WaitForForm("RegistrationForm"))
-        Client.Driver.SetValue("RegistrationForm", "UserIdentityBox.Text", UserID)
-        Client.Driver.SetValue("RegistrationForm", "PasswordBox.Text", "secret-one")
-        Client.Driver.SetValue("RegistrationForm", "VerifyPasswordBox.Text", "secret-one")
-        Client.Driver.SetValue("RegistrationForm", "FreeButton.Checked", True)
-        Client.Driver.Click("RegistrationForm", "OK")
-        ' The start is over (the contact list filled) once Logout is enabled.
-        Assert.True(Client.Driver.WaitFor("MainForm", "ToolStripLogout.Enabled", True))
-        Return Client
-    End Function
 
     ''' <summary>Settings > Database Sharing (the Pro edition's menu item), filled in and accepted; Settings > Save.</summary>
     Private Shared Sub SetSharing(Client As ClientSession, Fill As Action(Of ClientDriver))
@@ -87,16 +73,22 @@ Public Class SyncTests
                            End Sub)
     End Sub
 
-    ''' <summary>Syncs (previewing first) from the client sharing on this machine: the sync button (Pro edition).</summary>
-    Private Shared Sub SyncFrom(Client As ClientSession, Password As String)
+    ''' <summary>
+    ''' A new user's client, in a process of its own, set to sync (previewing first) from the client
+    ''' sharing on this machine, and its sync button (Pro edition) clicked.
+    ''' </summary>
+    Private Shared Function SyncingClient(UserId As String, SyncPassword As String) As ClientSession
+        Dim Client As New ClientSession(Programs.NewFolder(), True)
+        RegisterUser(Client, UserId, Password)
         ' Errors show in the status bar only, not in a message box as well (Settings: Show error dialog).
         Client.Driver.SetValue("My.MySettingsProperty", "Settings.ShowErrorDialog", False)
         SetSharing(Client, Sub(Dialog)
                                Dialog.SetValue("SharingForm", "SyncContactsBox.Checked", True)
                                Dialog.SetValue("SharingForm", "SelectSyncBox.Checked", True)
-                               Dialog.SetValue("SharingForm", "SyncPasswordBox.Text", Password)
+                               Dialog.SetValue("SharingForm", "SyncPasswordBox.Text", SyncPassword)
                                Dialog.SetValue("SharingForm", "SyncSystemBox.Text", "localhost")
                            End Sub)
         Client.Driver.Invoke("MainForm", "ToolStripSync_Click", Nothing, EventArgs.Empty)
-    End Sub
+        Return Client
+    End Function
 End Class
