@@ -159,6 +159,22 @@ Public NotInheritable Class ClientDriver
     End Sub
 
     ''' <summary>
+    ''' Drags the selected items of a list view onto a control of the same window, as the client's
+    ''' list views hand on their items (an array of ListViewItem); KeyState 8 holds Ctrl down.
+    ''' </summary>
+    Public Sub DragItems(FormName As String, SourceList As String, TargetControl As String, KeyState As Integer)
+        OnUI(Function()
+                 Dim Items() As ListViewItem = CType(Resolve(Owner(FormName), SourceList), ListView).SelectedItems.Cast(Of ListViewItem).ToArray
+                 Dim Target As Control = CType(Resolve(Owner(FormName), TargetControl), Control)
+                 Dim Drag As New DragEventArgs(New DataObject("System.Windows.Forms.ListViewItem()", Items), KeyState, 0, 0, DragDropEffects.Move Or DragDropEffects.Copy, DragDropEffects.None)
+                 For Each Handler As String In {"OnDragEnter", "OnDragDrop"}
+                     GetType(Control).GetMethod(Handler, Members).Invoke(Target, New Object() {Drag})
+                 Next
+                 Return Nothing
+             End Function)
+    End Sub
+
+    ''' <summary>
     ''' Calls a method of a window or module on the UI thread (for what a user does with the mouse
     ''' or keyboard that no single control click stands for); returns at once.
     ''' </summary>
@@ -214,13 +230,14 @@ Public NotInheritable Class ClientDriver
 
     Private Shared Function Resolve(Target As Object, MemberPath As String) As Object
         For Each Name As String In MemberPath.Split(New Char() {"."c}, StringSplitOptions.RemoveEmptyEntries)
-            Dim Index As Integer = -1
+            ' "Items(2)" takes an item by its index, "Items(notes)" by its key.
+            Dim Key As String = Nothing, Index As Integer
             If Name.EndsWith(")") Then
-                Index = Integer.Parse(Name.Substring(Name.IndexOf("("c) + 1).TrimEnd(")"c))
+                Key = Name.Substring(Name.IndexOf("("c) + 1).TrimEnd(")"c)
                 Name = Name.Substring(0, Name.IndexOf("("c))
             End If
             Target = GetMember(Target, Name)
-            If Index >= 0 Then Target = Target(Index)
+            If Key IsNot Nothing Then Target = If(Integer.TryParse(Key, Index), Target(Index), Target(Key))
         Next
         Return Target
     End Function
