@@ -64,6 +64,8 @@ Public Module Correspondents
         Client.Driver.SetValue("RegistrationForm", "FreeButton.Checked", True)
         Client.Driver.Click("RegistrationForm", "OK")
         Assert.True(Client.Driver.WaitFor("MainForm", "ToolStripLogout.Enabled", True))
+        ' Errors show in the status bar only (Settings: Use Dialog Box for Errors off).
+        Client.Driver.SetValue("My.MySettings", "Default.ShowErrorDialog", False)
         OpenWorkFolder(Client)
     End Sub
 
@@ -199,5 +201,100 @@ Public Class EncryptionTests
                 Assert.Equal("The text of " & Part, File.ReadAllText(Path.Combine(DataFolder(Users.Bob), "Decrypt", Part)))
             Next
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub AliceSignsWithAPassPhraseThatBobNeedsToVerify()
+        Dim Users = Correspondents.Make()
+        Dim Notice As String = WriteFile(Users.Alice, "notice")
+        Using Client As ClientSession = Login(Users.Alice)
+            Client.Driver.SetValue("My.MySettings", "Default.SigningPassPhrase", "open sesame")
+            Queue(Client, Notice)
+            Perform(Client, "ToolStripSign", "Signing complete.")
+        End Using
+        Dim Signed As String = Path.Combine(WorkFolder(Users.Alice), "notice.ptp")
+        Using Client As ClientSession = Login(Users.Bob)
+            Assert.Equal("(141) Pass Phrase required for signed file. Enter Pass Phrase and decrypt again.", Decrypt(Client, Signed))
+            Assert.True(CBool(Client.Driver.GetValue("MainForm", "PassPhraseBox.Visible")))
+            Client.Driver.SetValue("MainForm", "PassPhraseBox.Text", "open sesame!")
+            Assert.StartsWith("(134) Cannot Decrypt the file.", Perform(Client, "ToolStripDecrypt"))
+            Client.Driver.SetValue("MainForm", "PassPhraseBox.Text", "open sesame")
+            Perform(Client, "ToolStripDecrypt", "Decryption complete.")
+        End Using
+        Assert.Equal("The text of notice", File.ReadAllText(Path.Combine(WorkFolder(Users.Bob), "notice")))
+    End Sub
+
+    <Fact>
+    Public Sub TheMailVariantsLeaveAMailWithTheFileForAliceToAddress()
+        Dim Users = Correspondents.Make()
+        Dim Letter As String = WriteFile(Users.Alice, "letter"), Notice As String = WriteFile(Users.Alice, "notice")
+        Using Client As ClientSession = Login(Users.Alice)
+            Client.Driver.CallAndWait("MainForm", "AutoSelectContact", Bob)
+            Queue(Client, Letter)
+            Perform(Client, "ToolStripEncryptMail", "Encryption complete.")
+            Queue(Client, Notice)
+            Perform(Client, "ToolStripSignMail", "Signing complete.")
+        End Using
+        ' Bob's contact has no address yet: each mail waits in the pickup folder as a draft.
+        Dim Mails() As String = Directory.GetFiles(Path.Combine(DataFolder(Users.Alice), "Mail"), "*.eml").Select(Function(Mail) File.ReadAllText(Mail)).ToArray
+        Assert.Equal(2, Mails.Length)
+        Assert.All(Mails, Sub(Mail) Assert.Contains("X-Unsent: 1", Mail))
+        Dim Attachments = Mails.SelectMany(Function(Mail) Text.RegularExpressions.Regex.Matches(Mail, "filename=""?([^""\r\n;]+)""?\r\n(?:\S.*\r\n)*\r\n([A-Za-z0-9+/=\r\n]+)").Cast(Of Text.RegularExpressions.Match)) _
+                                   .ToDictionary(Function(Found) Found.Groups(1).Value, Function(Found) Convert.FromBase64String(Found.Groups(2).Value))
+        Assert.Equal({"letter.ptp", "notice.ptp"}, Attachments.Keys.OrderBy(Function(Name) Name))
+        Using Client As ClientSession = Login(Users.Bob)
+            For Each Attachment In Attachments
+                File.WriteAllBytes(Path.Combine(Users.Bob, Attachment.Key), Attachment.Value)
+                Assert.Equal("Decryption complete.", Decrypt(Client, Path.Combine(Users.Bob, Attachment.Key)))
+            Next
+        End Using
+        Assert.Equal("The text of letter", File.ReadAllText(Path.Combine(WorkFolder(Users.Bob), "letter")))
+        Assert.Equal("The text of notice", File.ReadAllText(Path.Combine(WorkFolder(Users.Bob), "notice")))
+    End Sub
+
+    <Fact>
+    Public Sub AFileForAnotherUserOrPastItsExpiryIsNotDecrypted()
+        Dim Users = Correspondents.Make()
+        Dim Own As String = WriteFile(Users.Alice, "own"), Dated As String = WriteFile(Users.Alice, "dated")
+        Using Client As ClientSession = Login(Users.Alice)
+            Client.Driver.CallAndWait("MainForm", "AutoSelectContact", Alice)
+            Queue(Client, Own)
+            Perform(Client, "ToolStripEncrypt", "Encryption complete.")
+            ' A file that expires after EncryptionExpirationDays, here a day ago.
+            Client.Driver.SetValue("My.MySettings", "Default.EncryptionExpirationDays", -1)
+            Client.Driver.CallAndWait("MainForm", "AutoSelectContact", Bob)
+            Queue(Client, Dated)
+            Perform(Client, "ToolStripEncrypt", "Encryption complete.")
+        End Using
+        Using Client As ClientSession = Login(Users.Bob)
+            Assert.StartsWith("(134) Cannot Decrypt the file. The file was not encrypted with your correct public key", Decrypt(Client, Path.Combine(WorkFolder(Users.Alice), "own.ptp")))
+            Client.Driver.Click("MainForm", "ToolStripClearProcessing")
+            Assert.Equal("(153) Encrypted file has expired and can no longer be decrypted.", Decrypt(Client, Path.Combine(WorkFolder(Users.Alice), "dated.ptp")))
+        End Using
+        Assert.Empty(Directory.GetFiles(WorkFolder(Users.Bob)))
+    End Sub
+
+    <Fact>
+    Public Sub BobOpensAContainerAndDecryptsOneOfItsFiles()
+        Dim Users = Correspondents.Make()
+        Dim Parts() As String = {WriteFile(Users.Alice, "part1"), WriteFile(Users.Alice, "part2")}
+        Using Client As ClientSession = Login(Users.Alice)
+            Client.Driver.CallAndWait("MainForm", "AutoSelectContact", Bob)
+            Queue(Client, Parts)
+            Perform(Client, "ToolStripEncrypt", "Encryption complete.")
+        End Using
+        Using Client As ClientSession = Login(Users.Bob)
+            Dim Driver = Client.Driver
+            Queue(Client, Path.Combine(WorkFolder(Users.Alice), "part1.ptpz"))
+            Driver.SetValue("MainForm", "ProcessingListBox.Items(0).Selected", True)
+            Driver.CallAndWait("MainForm", "ProcessingListContextMenu_Opening", Nothing, Nothing)
+            Driver.Click("MainForm", "ProcessingListContextOpenContainer")
+            Assert.True(Driver.WaitFor("MainForm", "ProcessingLabel.Text", "part1.ptpz Contents"))
+            Assert.Equal({"part1", "part2"}, {0, 1}.Select(Function(Index) Driver.GetValue("MainForm", "ProcessingListBox.Items(" & Index & ").Text")))
+            Driver.SetValue("MainForm", "ProcessingListBox.Items(1).Selected", True)
+            Driver.CallAndWait("MainForm", "ProcessingListContextMenu_Opening", Nothing, Nothing)
+            Perform(Client, "ProcessingListContextDecrypt", "Done.")
+        End Using
+        Assert.Equal({"part2"}, Directory.GetFiles(WorkFolder(Users.Bob)).Select(Function(Name) Path.GetFileName(Name)))
     End Sub
 End Class

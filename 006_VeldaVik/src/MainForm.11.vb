@@ -263,10 +263,10 @@ Partial Public Class MainForm
         If FileName Is Nothing OrElse FileName.Length = 0 Then Return False
         If BasePath Is Nothing Then BasePath = ""
         If BasePath.EndsWith("\") Then BasePath = BasePath.TrimEnd("\")
-        ' The trailing backslash makes the prefix test match whole folder names, so "C:\Out" does
+        ' The trailing separator makes the prefix test match whole folder names, so "C:\Out" does
         ' not accept "C:\Outside\x".
         Dim baseFull As String = IO.Path.GetFullPath(BasePath & "\")
-        If Not baseFull.EndsWith("\") Then baseFull &= "\"
+        If Not baseFull.EndsWith(IO.Path.DirectorySeparatorChar) Then baseFull &= IO.Path.DirectorySeparatorChar
         Dim fileFull As String = IO.Path.GetFullPath(BasePath & "\" & FileName)
         ' Requiring a longer path rejects names such as "." that resolve to the base folder
         ' itself.
