@@ -117,6 +117,13 @@ Public Module Correspondents
         Return Status
     End Function
 
+    ''' <summary>Selects a contact, puts files on the processing list and clicks Encrypt or Sign (or one of their mail variants).</summary>
+    Public Sub ProcessFor(Client As ClientSession, Contact As String, Button As String, ParamArray FileNames() As String)
+        Client.Driver.CallAndWait("MainForm", "AutoSelectContact", Contact)
+        Queue(Client, FileNames)
+        Perform(Client, Button, If(Button.Contains("Sign"), "Signing complete.", "Encryption complete."))
+    End Sub
+
     ''' <summary>Puts a file on the processing list and clicks Decrypt; returns the status shown.</summary>
     Public Function Decrypt(Client As ClientSession, FileName As String) As String
         Queue(Client, FileName)
@@ -174,15 +181,12 @@ Public Class EncryptionTests
         Dim Letter As String = WriteFile(Users.Alice, "letter")
         Dim Parts() As String = {WriteFile(Users.Alice, "part1"), WriteFile(Users.Alice, "part2")}
         Using Client As ClientSession = Login(Users.Alice)
-            Client.Driver.CallAndWait("MainForm", "AutoSelectContact", Bob)
             ' One file: <name>.ptp, here as text (EncryptAscii).
             Client.Driver.SetValue("My.MySettings", "Default.EncryptAscii", True)
-            Queue(Client, Letter)
-            Perform(Client, "ToolStripEncrypt", "Encryption complete.")
+            ProcessFor(Client, Bob, "ToolStripEncrypt", Letter)
             ' Several: one .ptpz container named after the first.
             Client.Driver.SetValue("My.MySettings", "Default.EncryptAscii", False)
-            Queue(Client, Parts)
-            Perform(Client, "ToolStripEncrypt", "Encryption complete.")
+            ProcessFor(Client, Bob, "ToolStripEncrypt", Parts)
         End Using
         Dim Sealed As String = Path.Combine(WorkFolder(Users.Alice), "letter.ptp")
         Assert.True(File.ReadAllBytes(Sealed).All(Function(Character) Character < 128))
@@ -209,8 +213,7 @@ Public Class EncryptionTests
         Dim Notice As String = WriteFile(Users.Alice, "notice")
         Using Client As ClientSession = Login(Users.Alice)
             Client.Driver.SetValue("My.MySettings", "Default.SigningPassPhrase", "open sesame")
-            Queue(Client, Notice)
-            Perform(Client, "ToolStripSign", "Signing complete.")
+            ProcessFor(Client, Alice, "ToolStripSign", Notice)
         End Using
         Dim Signed As String = Path.Combine(WorkFolder(Users.Alice), "notice.ptp")
         Using Client As ClientSession = Login(Users.Bob)
@@ -229,11 +232,8 @@ Public Class EncryptionTests
         Dim Users = Correspondents.Make()
         Dim Letter As String = WriteFile(Users.Alice, "letter"), Notice As String = WriteFile(Users.Alice, "notice")
         Using Client As ClientSession = Login(Users.Alice)
-            Client.Driver.CallAndWait("MainForm", "AutoSelectContact", Bob)
-            Queue(Client, Letter)
-            Perform(Client, "ToolStripEncryptMail", "Encryption complete.")
-            Queue(Client, Notice)
-            Perform(Client, "ToolStripSignMail", "Signing complete.")
+            ProcessFor(Client, Bob, "ToolStripEncryptMail", Letter)
+            ProcessFor(Client, Bob, "ToolStripSignMail", Notice)
         End Using
         ' Bob's contact has no address yet: each mail waits in the pickup folder as a draft.
         Dim Mails() As String = Directory.GetFiles(Path.Combine(DataFolder(Users.Alice), "Mail"), "*.eml").Select(Function(Mail) File.ReadAllText(Mail)).ToArray
@@ -257,14 +257,10 @@ Public Class EncryptionTests
         Dim Users = Correspondents.Make()
         Dim Own As String = WriteFile(Users.Alice, "own"), Dated As String = WriteFile(Users.Alice, "dated")
         Using Client As ClientSession = Login(Users.Alice)
-            Client.Driver.CallAndWait("MainForm", "AutoSelectContact", Alice)
-            Queue(Client, Own)
-            Perform(Client, "ToolStripEncrypt", "Encryption complete.")
+            ProcessFor(Client, Alice, "ToolStripEncrypt", Own)
             ' A file that expires after EncryptionExpirationDays, here a day ago.
             Client.Driver.SetValue("My.MySettings", "Default.EncryptionExpirationDays", -1)
-            Client.Driver.CallAndWait("MainForm", "AutoSelectContact", Bob)
-            Queue(Client, Dated)
-            Perform(Client, "ToolStripEncrypt", "Encryption complete.")
+            ProcessFor(Client, Bob, "ToolStripEncrypt", Dated)
         End Using
         Using Client As ClientSession = Login(Users.Bob)
             Assert.StartsWith("(134) Cannot Decrypt the file. The file was not encrypted with your correct public key", Decrypt(Client, Path.Combine(WorkFolder(Users.Alice), "own.ptp")))
@@ -279,9 +275,7 @@ Public Class EncryptionTests
         Dim Users = Correspondents.Make()
         Dim Parts() As String = {WriteFile(Users.Alice, "part1"), WriteFile(Users.Alice, "part2")}
         Using Client As ClientSession = Login(Users.Alice)
-            Client.Driver.CallAndWait("MainForm", "AutoSelectContact", Bob)
-            Queue(Client, Parts)
-            Perform(Client, "ToolStripEncrypt", "Encryption complete.")
+            ProcessFor(Client, Bob, "ToolStripEncrypt", Parts)
         End Using
         Using Client As ClientSession = Login(Users.Bob)
             Dim Driver = Client.Driver
