@@ -77,6 +77,10 @@ Public NotInheritable Class ClientDriver
     Private Const Members As BindingFlags = BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.IgnoreCase
 
     Public Sub Start(Arguments() As String)
+        ' The client publishes RemoteAccess on the channel of the config beside its executable
+        ' (Application.ExecutablePath), which here is the test host's: the client's own config
+        ' stands in for it, as the exe's would.
+        Runtime.Remoting.RemotingConfiguration.Configure(AppDomain.CurrentDomain.SetupInformation.ConfigurationFile, False)
         UIThread = New Thread(Sub()
                                   Try
                                       Client.GetType("VeldaVik.Main").GetMethod("Main").Invoke(Nothing, New Object() {Arguments})
@@ -245,7 +249,13 @@ Public NotInheritable Class ClientDriver
     Private Shared Function GetMember(Target As Object, Name As String) As Object
         Dim TargetType As Type = If(TypeOf Target Is Type, CType(Target, Type), Target.GetType)
         Dim Instance As Object = If(TypeOf Target Is Type, Nothing, Target)
-        Dim [Property] As PropertyInfo = TargetType.GetProperty(Name, Members)
+        ' A property that a class hides with its own (TableLayoutPanel.Controls) is taken from that class.
+        Dim [Property] As PropertyInfo = Nothing
+        Dim Declaring As Type = TargetType
+        Do Until [Property] IsNot Nothing OrElse Declaring Is Nothing
+            [Property] = Declaring.GetProperty(Name, Members Or BindingFlags.DeclaredOnly)
+            Declaring = Declaring.BaseType
+        Loop
         If [Property] IsNot Nothing AndAlso [Property].GetIndexParameters.Length = 0 Then Return [Property].GetValue(Instance)
         Dim Field As FieldInfo = TargetType.GetField(Name, Members)
         If Field IsNot Nothing Then Return Field.GetValue(Instance)

@@ -4,16 +4,18 @@ Namespace CSharpUtility
 
     ''' <summary>
     ''' Text kept with a file under a stream name (the source path of a file unzipped from a
-    ''' container). The file systems here have no alternate data streams, so each stream is a hidden
-    ''' side file beside the file: ".&lt;file name&gt;.&lt;stream name&gt;".
+    ''' container). The file systems here have no alternate data streams, so each stream is a file
+    ''' of a hidden folder beside the file, named after the stream: ".&lt;stream name&gt;/&lt;file name&gt;";
+    ''' listing the folder's files shows only the files themselves, as with streams.
     ''' </summary>
     Public Class ADSFile
 
         Private Shared Function StreamFile(ByVal FilePath As String, ByVal StreamName As String) As String
-            Return IO.Path.GetDirectoryName(FilePath) & "\." & IO.Path.GetFileName(FilePath) & "." & StreamName
+            Return IO.Path.GetDirectoryName(FilePath) & "\." & StreamName & "\" & IO.Path.GetFileName(FilePath)
         End Function
 
         Public Shared Sub Write(ByVal Text As String, ByVal FilePath As String, ByVal StreamName As String)
+            IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(StreamFile(FilePath, StreamName)))
             IO.File.WriteAllText(StreamFile(FilePath, StreamName), Text)
         End Sub
 

@@ -394,7 +394,8 @@ Partial Module PTPFunctions
             ' The first matching Case wins. "/s" is taken by the silent case above, so only
             ' "/sign" and "/sm" reach the signing case. Option Compare Text already makes these
             ' comparisons case-insensitive.
-            Select Case ParsedArgument(0).ToLower
+            ' The Explorer extension marks a verb with the keys held: "/encrypt+shift=...".
+            Select Case ParsedArgument(0).ToLower.Replace("+control", "").Replace("+shift", "")
                 Case "/trace", "/t"
                     'already processed, just eat it here
                 Case "/silent", "/s"
@@ -502,7 +503,7 @@ Partial Module PTPFunctions
             ' Trim removes "/" from both ends, for example "/decrypt" becomes "decrypt".
             ' ParsedCommand(0) always exists after Split, so the error message below can name the
             ' command.
-            AutoAction = ParsedCommand(0).Trim(Chr(47))         'trim beginning "/"
+            AutoAction = ParsedCommand(0).Trim(Chr(47)).Replace("+control", "").Replace("+shift", "")         'trim beginning "/"
             If HasParameter Then
                 ' Only a trailing "/" is trimmed: a leading one starts an absolute path here.
                 AutoActionTargetList = ParsedCommand(1).TrimEnd(Chr(47))
@@ -514,7 +515,7 @@ Partial Module PTPFunctions
         ' required there. Only the part before the first "|" is used to derive the directory.
         If Not Main.CLIMode Then
             'if in CLI mode, handling will be picked up from RecieveFile command
-            Main.RemoteAccessObject.SetContextMenuOperation(AutoAction, _
+            Main.RemoteAccessObject.SetContextMenuOperation(ParsedCommand(0).Trim(Chr(47)), _
                                                             ParsedCommand(1).Trim(Chr(34)), _
                                                             IO.Path.GetDirectoryName(ParsedCommand(1).Trim(Chr(34)).Split(Chr(124))(0)), _
                                                             False)

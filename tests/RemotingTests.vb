@@ -1,0 +1,65 @@
+Imports System.IO
+Imports Xunit
+
+''' <summary>
+''' Operations that the other parts hand to the running client over remoting (RemoteAccess.rem, at
+''' the address PTPContextMenuExtension.dll.config names), and a second start with /ss that hands
+''' its request on the same way.
+''' </summary>
+Public Class RemotingTests
+    ''' <summary>The running client's RemoteAccess, as the Explorer extension reaches it.</summary>
+    Private Shared Function RunningClient() As RemotingProxy.RemoteAccess
+        Dim Config = XDocument.Load(Path.Combine(Programs.BinPath, "PTPContextMenuExtension.dll.config"))
+        Return CType(Activator.GetObject(GetType(RemotingProxy.RemoteAccess), Config.Descendants("wellknown").First.@url), RemotingProxy.RemoteAccess)
+    End Function
+
+    ''' <summary>Sends an operation to the running client; answers its consent prompt (and picks the contact for an encryption).</summary>
+    Private Shared Function Send(Client As ClientSession, Operation As String, FileName As String, Optional Answer As Integer = 0, Optional Contact As String = Nothing) As String
+        Client.Driver.SetValue("MainForm", "StatusArea.Text", "")
+        RunningClient().SetContextMenuOperation(Operation, FileName, Path.GetDirectoryName(FileName), True)
+        Assert.True(Client.Driver.WaitForForm("MessageForm"))
+        Dim Prompt = Client.Driver.GetValue("MessageForm", "MessageBox.Text")
+        Client.Driver.Click("MessageForm", "ButtonLayoutPanel.Controls(" & Answer & ")")
+        If Contact IsNot Nothing Then
+            Assert.True(Client.Driver.WaitForForm("ContactSelectForm"))
+            Client.Driver.SetValue("ContactSelectForm", "ContactBox.SelectedItem", Contact)
+            Client.Driver.Click("ContactSelectForm", "ButtonLayoutPanel.Controls(0)")
+        End If
+        Return Prompt
+    End Function
+
+    <Fact>
+    Public Sub AliceSendsHerFilesFromTheExplorerAndConsentsToEachOperation()
+        Dim Users = Correspondents.Make()
+        Dim Letter As String = WriteFile(Users.Alice, "letter"), Notice As String = WriteFile(Users.Alice, "notice")
+        Using Client As ClientSession = Login(Users.Alice)
+            ' Added to the processing list without a prompt.
+            RunningClient().SetContextMenuOperation("addpl", Letter & "|" & Notice, WorkFolder(Users.Alice), True)
+            Assert.True(Client.Driver.WaitFor("MainForm", "ProcessingListBox.Items.Count", 2))
+            ' Declined: nothing is done and the list is cleared.
+            Assert.Equal("Proceed with SIGN operation?", Send(Client, "sign", Notice, 1))
+            Assert.True(Client.Driver.WaitFor("MainForm", "ProcessingListBox.Items.Count", 0))
+            Assert.Equal("Proceed with SIGN operation?", Send(Client, "sign", Notice))
+            Assert.True(Client.Driver.WaitFor("MainForm", "StatusArea.Text", "Signing complete."))
+            Assert.Equal("Proceed with ENCRYPT operation?", Send(Client, "encrypt", Letter, 0, Bob))
+            Assert.True(Client.Driver.WaitFor("MainForm", "StatusArea.Text", "Encryption complete."))
+            Assert.Equal("Proceed with SIGN & MAIL operation?", Send(Client, "sign-mail", Notice))
+            Assert.True(Client.Driver.WaitFor("MainForm", "StatusArea.Text", "Signing complete."))
+            Assert.Equal("Proceed with ENCRYPT & MAIL operation?", Send(Client, "encrypt-mail", Letter, 0, Bob))
+            Assert.True(Client.Driver.WaitFor("MainForm", "StatusArea.Text", "Encryption complete."))
+        End Using
+        Assert.True(File.Exists(Path.Combine(WorkFolder(Users.Alice), "notice.ptp")))
+        Assert.True(File.Exists(Path.Combine(WorkFolder(Users.Alice), "letter.ptp")))
+        Assert.Equal(2, Directory.GetFiles(Path.Combine(DataFolder(Users.Alice), "Mail"), "*.eml").Length)
+
+        ' Bob decrypts what he received where it lies.
+        Using Client As ClientSession = Login(Users.Bob)
+            For Each Name As String In {"letter", "notice"}
+                File.Copy(Path.Combine(WorkFolder(Users.Alice), Name & ".ptp"), Path.Combine(WorkFolder(Users.Bob), Name & ".ptp"))
+                Assert.Equal("Proceed with DECRYPT operation?", Send(Client, "decrypt", Path.Combine(WorkFolder(Users.Bob), Name & ".ptp")))
+                Assert.True(Client.Driver.WaitFor("MainForm", "StatusArea.Text", "Decryption complete."))
+                Assert.Equal("The text of " & Name, File.ReadAllText(Path.Combine(WorkFolder(Users.Bob), Name)))
+            Next
+        End Using
+    End Sub
+End Class
