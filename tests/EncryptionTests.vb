@@ -184,8 +184,9 @@ Public Class EncryptionTests
             ' One file: <name>.ptp, here as text (EncryptAscii).
             Client.Driver.SetValue("My.MySettings", "Default.EncryptAscii", True)
             ProcessFor(Client, Bob, "ToolStripEncrypt", Letter)
-            ' Several: one .ptpz container named after the first.
+            ' Several: one .ptpz container named after the first, here of files that expire in a month.
             Client.Driver.SetValue("My.MySettings", "Default.EncryptAscii", False)
+            Client.Driver.SetValue("My.MySettings", "Default.EncryptionExpirationDays", 30)
             ProcessFor(Client, Bob, "ToolStripEncrypt", Parts)
         End Using
         Dim Sealed As String = Path.Combine(WorkFolder(Users.Alice), "letter.ptp")

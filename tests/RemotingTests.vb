@@ -62,4 +62,51 @@ Public Class RemotingTests
             Next
         End Using
     End Sub
+
+    <Fact>
+    Public Sub ASecondStartWithSsHandsItsRequestToTheRunningClient()
+        Dim Users = Correspondents.Make()
+        Dim Sealed As String = WriteFile(Users.Bob, "letter.ptp")
+        Dim Started As Date = Now
+        Using First As Process = Start(Users.Bob, "/pw=" & Password)
+            Try
+                Assert.True(WaitForTrace(Started, "MainForm.DisplayStatus: Ready!"))
+                ' The second start finds the first by its name, hands the request over remoting and ends.
+                Using Again As Process = Start(Users.Bob, "/ss", "/decrypt=" & Sealed)
+                    Assert.True(Again.WaitForExit(60000))
+                End Using
+                Assert.True(WaitForTrace(Started, "OnContextMenuOperation: decrypt=" & Sealed, "AutoAction queued", "MainForm.CheckAutoAction: decrypt", "Proceed with \b DECRYPT\b0  operation?"))
+            Finally
+                First.Kill()
+            End Try
+        End Using
+    End Sub
+
+    ''' <summary>Starts the client as its README does (bin/VeldaVik, the runtime named after the product) for a user.</summary>
+    Private Shared Function Start(UserFolder As String, ParamArray Arguments() As String) As Process
+        Dim StartInfo As New ProcessStartInfo(Path.Combine(Programs.BinPath, "VeldaVik"), String.Join(" ", {Path.Combine(Programs.BinPath, "VeldaVik.exe")}.Concat(Arguments).Select(Function(Argument) """" & Argument & """")))
+        StartInfo.UseShellExecute = False
+        For Each Variable In {("MONO_IOMAP", "all"), ("XDG_DATA_HOME", Path.Combine(UserFolder, ".local", "share")), ("XDG_CONFIG_HOME", Path.Combine(UserFolder, ".config")), ("MONO_REGISTRY_PATH", Path.Combine(UserFolder, "registry"))}
+            StartInfo.EnvironmentVariables(Variable.Item1) = Variable.Item2
+        Next
+        Return Process.Start(StartInfo)
+    End Function
+
+    ''' <summary>Waits until one of the client's trace files written since Started holds the lines, in this order.</summary>
+    Private Shared Function WaitForTrace(Started As Date, ParamArray Lines() As String) As Boolean
+        Dim Until As Date = Now.AddSeconds(60)
+        Do
+            For Each TraceFile As String In Directory.GetFiles(Programs.BinPath, "VeldaVik.exe.tra*").Where(Function(Name) File.GetLastWriteTime(Name) >= Started)
+                Using Reader As New StreamReader(New FileStream(TraceFile, FileMode.Open, FileAccess.Read, FileShare.ReadWrite))
+                    Dim Trace As String = Reader.ReadToEnd, At As Integer = 0
+                    If Lines.All(Function(Line)
+                                     At = Trace.IndexOf(Line, At, StringComparison.Ordinal)
+                                     Return At >= 0
+                                 End Function) Then Return True
+                End Using
+            Next
+            Threading.Thread.Sleep(500)
+        Loop Until Now > Until
+        Return False
+    End Function
 End Class
