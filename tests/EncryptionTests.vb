@@ -40,11 +40,11 @@ Public Module Correspondents
         Dim AliceFolder As String = Programs.NewFolder(), BobFolder As String = Programs.NewFolder()
         Using Client As New ClientSession(AliceFolder)
             Register(Client, Alice)
-            Perform(Client, "ToolStripKeyFile", "Done.")
+            Assert.Equal("Done.", Perform(Client, "ToolStripKeyFile", "Done."))
         End Using
         Using Client As New ClientSession(BobFolder)
             Register(Client, Bob)
-            Perform(Client, "ToolStripKeyFile", "Done.")
+            Assert.Equal("Done.", Perform(Client, "ToolStripKeyFile", "Done."))
             Assert.Equal("Decryption complete.", Decrypt(Client, Path.Combine(WorkFolder(AliceFolder), "MyPublicKey.ptp")))
         End Using
         Using Client As ClientSession = Login(AliceFolder)
@@ -103,8 +103,8 @@ Public Module Correspondents
         Client.Driver.CallAndWait("MainForm", "ManageProcessingListButtons", False)
     End Sub
 
-    ''' <summary>Clicks a button of the main window and waits for the status that ends its run; returns it.</summary>
-    Public Function Perform(Client As ClientSession, Button As String, Optional Done As String = Nothing) As String
+    ''' <summary>Clicks a button of the main window and waits until the status shows Done or an error ("(n) ..."); returns the status.</summary>
+    Public Function Perform(Client As ClientSession, Button As String, Done As String) As String
         Client.Driver.SetValue("MainForm", "StatusArea.Text", "")
         Client.Driver.Click("MainForm", Button)
         Dim Until As Date = Now.AddSeconds(30)
@@ -112,8 +112,7 @@ Public Module Correspondents
         Do
             Threading.Thread.Sleep(200)
             Status = CStr(Client.Driver.GetValue("MainForm", "StatusArea.Text"))
-        Loop Until If(Done IsNot Nothing, Status = Done, Status.Length > 0 AndAlso Not Status.EndsWith("...") AndAlso Not Status.StartsWith("Zipping") AndAlso Not Status.StartsWith("Encrypting") AndAlso Not Status.StartsWith("Decrypting")) OrElse Now > Until
-        If Done IsNot Nothing Then Assert.Equal(Done, Status)
+        Loop Until Status = Done OrElse Status.StartsWith("(") OrElse Now > Until
         Return Status
     End Function
 
@@ -121,13 +120,14 @@ Public Module Correspondents
     Public Sub ProcessFor(Client As ClientSession, Contact As String, Button As String, ParamArray FileNames() As String)
         Client.Driver.CallAndWait("MainForm", "AutoSelectContact", Contact)
         Queue(Client, FileNames)
-        Perform(Client, Button, If(Button.Contains("Sign"), "Signing complete.", "Encryption complete."))
+        Dim Done As String = If(Button.Contains("Sign"), "Signing complete.", "Encryption complete.")
+        Assert.Equal(Done, Perform(Client, Button, Done))
     End Sub
 
     ''' <summary>Puts a file on the processing list and clicks Decrypt; returns the status shown.</summary>
     Public Function Decrypt(Client As ClientSession, FileName As String) As String
         Queue(Client, FileName)
-        Return Perform(Client, "ToolStripDecrypt")
+        Return Perform(Client, "ToolStripDecrypt", "Decryption complete.")
     End Function
 End Module
 
@@ -221,9 +221,9 @@ Public Class EncryptionTests
             Assert.Equal("(141) Pass Phrase required for signed file. Enter Pass Phrase and decrypt again.", Decrypt(Client, Signed))
             Assert.True(CBool(Client.Driver.GetValue("MainForm", "PassPhraseBox.Visible")))
             Client.Driver.SetValue("MainForm", "PassPhraseBox.Text", "open sesame!")
-            Assert.StartsWith("(134) Cannot Decrypt the file.", Perform(Client, "ToolStripDecrypt"))
+            Assert.StartsWith("(134) Cannot Decrypt the file.", Perform(Client, "ToolStripDecrypt", "Decryption complete."))
             Client.Driver.SetValue("MainForm", "PassPhraseBox.Text", "open sesame")
-            Perform(Client, "ToolStripDecrypt", "Decryption complete.")
+            Assert.Equal("Decryption complete.", Perform(Client, "ToolStripDecrypt", "Decryption complete."))
         End Using
         Assert.Equal("The text of notice", File.ReadAllText(Path.Combine(WorkFolder(Users.Bob), "notice")))
     End Sub
@@ -288,7 +288,7 @@ Public Class EncryptionTests
             Assert.Equal({"part1", "part2"}, {0, 1}.Select(Function(Index) Driver.GetValue("MainForm", "ProcessingListBox.Items(" & Index & ").Text")))
             Driver.SetValue("MainForm", "ProcessingListBox.Items(1).Selected", True)
             Driver.CallAndWait("MainForm", "ProcessingListContextMenu_Opening", Nothing, Nothing)
-            Perform(Client, "ProcessingListContextDecrypt", "Done.")
+            Assert.Equal("Done.", Perform(Client, "ProcessingListContextDecrypt", "Done."))
         End Using
         Assert.Equal({"part2"}, Directory.GetFiles(WorkFolder(Users.Bob)).Select(Function(Name) Path.GetFileName(Name)))
     End Sub
