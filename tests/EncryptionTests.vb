@@ -2,17 +2,22 @@ Imports System.IO
 Imports Xunit
 
 ''' <summary>
-''' Two users of the client, each with a database of their own, who have exchanged their key files
-''' (each made one with Create Public Key File and decrypted the other's): each is the other's
-''' contact. They are made once through the client's windows; each test starts from a copy.
+''' Two users of the client, Alice and Bob, who exchanged their key files (Users.ExchangeKeyFiles):
+''' made once, each test starts from a copy of their folders.
 ''' </summary>
 Public Module Correspondents
     Public Const Alice As String = "alice@example.org", Bob As String = "bob@example.org", Password As String = "secret-one"
     Private Prepared As String()
 
-    ''' <summary>Copies of Alice's and Bob's user folders, with an empty working folder in each.</summary>
+    ''' <summary>Copies of Alice's and Bob's user folders, with an empty work folder in each.</summary>
     Public Function Make() As (Alice As String, Bob As String)
-        If Prepared Is Nothing Then Prepared = Prepare()
+        If Prepared Is Nothing Then
+            Prepared = ExchangeKeyFiles(Alice, Bob, Password)
+            For Each UserFolder As String In Prepared
+                Directory.Delete(WorkFolder(UserFolder), True)
+                Directory.Delete(Path.Combine(UserFolder, "inbox"), True)
+            Next
+        End If
         Dim Copies = Prepared.Select(Function(Original)
                                          Dim Copy As String = Programs.NewFolder()
                                          Process.Start("cp", "-a """ & Original & "/."" """ & Copy & """").WaitForExit()
@@ -26,9 +31,9 @@ Public Module Correspondents
         Return (Copies(0), Copies(1))
     End Function
 
-    ''' <summary>The folder a user's tests work in.</summary>
+    ''' <summary>The folder a user works in (the working directory).</summary>
     Public Function WorkFolder(UserFolder As String) As String
-        Return Path.Combine(UserFolder, "Work")
+        Return Path.Combine(UserFolder, "work")
     End Function
 
     ''' <summary>The client's data folder (DataPath) of a user.</summary>
@@ -36,56 +41,16 @@ Public Module Correspondents
         Return Path.Combine(UserFolder, ".local", "share", "BRIROTEC Security", "VeldaVik")
     End Function
 
-    Private Function Prepare() As String()
-        Dim AliceFolder As String = Programs.NewFolder(), BobFolder As String = Programs.NewFolder()
-        Using Client As New ClientSession(AliceFolder)
-            Register(Client, Alice)
-            Assert.Equal("Done.", Perform(Client, "ToolStripKeyFile", "Done."))
-        End Using
-        Using Client As New ClientSession(BobFolder)
-            Register(Client, Bob)
-            Assert.Equal("Done.", Perform(Client, "ToolStripKeyFile", "Done."))
-            Assert.Equal("Decryption complete.", Decrypt(Client, Path.Combine(WorkFolder(AliceFolder), "MyPublicKey.ptp")))
-        End Using
-        Using Client As ClientSession = Login(AliceFolder)
-            Assert.Equal("Decryption complete.", Decrypt(Client, Path.Combine(WorkFolder(BobFolder), "MyPublicKey.ptp")))
-        End Using
-        For Each UserFolder As String In {AliceFolder, BobFolder}
-            Directory.Delete(WorkFolder(UserFolder), True)
-        Next
-        Return {AliceFolder, BobFolder}
-    End Function
-
-    Private Sub Register(Client As ClientSession, UserId As String)
-        Assert.True(Client.Driver.WaitForForm("RegistrationForm"))
-        Client.Driver.SetValue("RegistrationForm", "UserIdentityBox.Text", UserId)
-        Client.Driver.SetValue("RegistrationForm", "PasswordBox.Text", Password)
-        Client.Driver.SetValue("RegistrationForm", "VerifyPasswordBox.Text", Password)
-        Client.Driver.SetValue("RegistrationForm", "FreeButton.Checked", True)
-        Client.Driver.Click("RegistrationForm", "OK")
-        Assert.True(Client.Driver.WaitFor("MainForm", "ToolStripLogout.Enabled", True))
-        ' Errors show in the status bar only (Settings: Use Dialog Box for Errors off).
+    ''' <summary>
+    ''' Starts the client again for a user, in the work folder and with an action if given, and logs
+    ''' in; errors then show in the status bar only (Settings: Use Dialog Box for Errors off).
+    ''' </summary>
+    Public Function StartLoggedIn(UserFolder As String, Optional Action As String = Nothing, Optional OwnProcess As Boolean = False) As ClientSession
+        Dim Client As New ClientSession(UserFolder, OwnProcess, {"/wd=" & WorkFolder(UserFolder), Action}.Where(Function(Argument) Argument IsNot Nothing).ToArray)
+        Users.LogIn(Client, Password)
         Client.Driver.SetValue("My.MySettings", "Default.ShowErrorDialog", False)
-        OpenWorkFolder(Client)
-    End Sub
-
-    ''' <summary>Starts the client again for a user and logs in; the working directory is the user's work folder.</summary>
-    Public Function Login(UserFolder As String, ParamArray Arguments() As String) As ClientSession
-        Dim Client As New ClientSession(UserFolder, Arguments)
-        Assert.True(Client.Driver.WaitForForm("LoginForm"))
-        Client.Driver.SetValue("LoginForm", "PasswordBox.Text", Password)
-        Client.Driver.Click("LoginForm", "OK")
-        Assert.True(Client.Driver.WaitFor("MainForm", "ToolStripLogout.Enabled", True))
-        OpenWorkFolder(Client)
         Return Client
     End Function
-
-    ''' <summary>Opens the user's work folder as the working directory (as Change Working Directory does).</summary>
-    Private Sub OpenWorkFolder(Client As ClientSession)
-        Directory.CreateDirectory(WorkFolder(Client.UserFolder))
-        Client.Driver.SetValue("PTPFunctions", "WorkingPath", WorkFolder(Client.UserFolder))
-        Client.Driver.CallAndWait("MainForm", "DisplayWorkingDirectory", WorkFolder(Client.UserFolder), False)
-    End Sub
 
     ''' <summary>Writes a file into the user's work folder; returns its path.</summary>
     Public Function WriteFile(UserFolder As String, Name As String, Optional Text As String = Nothing) As String
@@ -138,17 +103,16 @@ End Module
 Public Class EncryptionTests
     <Fact>
     Public Sub TheProcessingListTakesFilesFromTheFileListAndOffersWhatSuitsThem()
-        Dim Users = Correspondents.Make()
-        WriteFile(Users.Alice, "alpha")
-        WriteFile(Users.Alice, "beta")
-        WriteFile(Users.Alice, Path.Combine("sub", "gamma"))
-        Dim Sealed As String = WriteFile(Users.Alice, Path.Combine("in", "sealed.ptp"))
-        Using Client As ClientSession = Login(Users.Alice)
+        Dim Folders = Correspondents.Make()
+        WriteFile(Folders.Alice, "alpha")
+        WriteFile(Folders.Alice, "beta")
+        WriteFile(Folders.Alice, Path.Combine("sub", "gamma"))
+        Dim Sealed As String = WriteFile(Folders.Alice, Path.Combine("in", "sealed.ptp"))
+        Using Client As ClientSession = StartLoggedIn(Folders.Alice)
             Dim Driver = Client.Driver
             ' The file list's menu adds the selected files and the files in the selected folders.
             Driver.SetValue("MainForm", "FileListBox.Items(alpha).Selected", True)
             Driver.SetValue("MainForm", "FileListBox.Items(sub).Selected", True)
-            Driver.CallAndWait("MainForm", "FileListContextMenu_Opening", Nothing, Nothing)
             Driver.Click("MainForm", "FileListContextAdd")
             Assert.True(Driver.WaitFor("MainForm", "ProcessingListBox.Items.Count", 2))
             ' A drag from the file list adds as well; with Ctrl held the file is to be moved (deleted once
@@ -177,10 +141,10 @@ Public Class EncryptionTests
 
     <Fact>
     Public Sub AliceEncryptsForBobWhoDecryptsInTheWorkingOrTheDecryptFolder()
-        Dim Users = Correspondents.Make()
-        Dim Letter As String = WriteFile(Users.Alice, "letter")
-        Dim Parts() As String = {WriteFile(Users.Alice, "part1"), WriteFile(Users.Alice, "part2")}
-        Using Client As ClientSession = Login(Users.Alice)
+        Dim Folders = Correspondents.Make()
+        Dim Letter As String = WriteFile(Folders.Alice, "letter")
+        Dim Parts() As String = {WriteFile(Folders.Alice, "part1"), WriteFile(Folders.Alice, "part2")}
+        Using Client As ClientSession = StartLoggedIn(Folders.Alice)
             ' One file: <name>.ptp, here as text (EncryptAscii).
             Client.Driver.SetValue("My.MySettings", "Default.EncryptAscii", True)
             ProcessFor(Client, Bob, "ToolStripEncrypt", Letter)
@@ -189,35 +153,35 @@ Public Class EncryptionTests
             Client.Driver.SetValue("My.MySettings", "Default.EncryptionExpirationDays", 30)
             ProcessFor(Client, Bob, "ToolStripEncrypt", Parts)
         End Using
-        Dim Sealed As String = Path.Combine(WorkFolder(Users.Alice), "letter.ptp")
+        Dim Sealed As String = Path.Combine(WorkFolder(Folders.Alice), "letter.ptp")
         Assert.True(File.ReadAllBytes(Sealed).All(Function(Character) Character < 128))
         Assert.DoesNotContain("The text of letter", File.ReadAllText(Sealed))
-        Using Zip = Compression.ZipFile.OpenRead(Path.Combine(WorkFolder(Users.Alice), "part1.ptpz"))
+        Using Zip = Compression.ZipFile.OpenRead(Path.Combine(WorkFolder(Folders.Alice), "part1.ptpz"))
             Assert.Equal(2, Zip.Entries.Count)
         End Using
 
-        Using Client As ClientSession = Login(Users.Bob)
+        Using Client As ClientSession = StartLoggedIn(Folders.Bob)
             Assert.Equal("Decryption complete.", Decrypt(Client, Sealed))
-            Assert.Equal("The text of letter", File.ReadAllText(Path.Combine(WorkFolder(Users.Bob), "letter")))
+            Assert.Equal("The text of letter", File.ReadAllText(Path.Combine(WorkFolder(Folders.Bob), "letter")))
             ' Without "Decrypt to Working Directory" the files go to the Decrypt folder.
             Client.Driver.SetValue("Main", "DecryptToWD", False)
-            Assert.Equal("Decryption complete.", Decrypt(Client, Path.Combine(WorkFolder(Users.Alice), "part1.ptpz")))
+            Assert.Equal("Decryption complete.", Decrypt(Client, Path.Combine(WorkFolder(Folders.Alice), "part1.ptpz")))
             For Each Part As String In {"part1", "part2"}
-                Assert.Equal("The text of " & Part, File.ReadAllText(Path.Combine(DataFolder(Users.Bob), "Decrypt", Part)))
+                Assert.Equal("The text of " & Part, File.ReadAllText(Path.Combine(DataFolder(Folders.Bob), "Decrypt", Part)))
             Next
         End Using
     End Sub
 
     <Fact>
     Public Sub AliceSignsWithAPassPhraseThatBobNeedsToVerify()
-        Dim Users = Correspondents.Make()
-        Dim Notice As String = WriteFile(Users.Alice, "notice")
-        Using Client As ClientSession = Login(Users.Alice)
+        Dim Folders = Correspondents.Make()
+        Dim Notice As String = WriteFile(Folders.Alice, "notice")
+        Using Client As ClientSession = StartLoggedIn(Folders.Alice)
             Client.Driver.SetValue("My.MySettings", "Default.SigningPassPhrase", "open sesame")
             ProcessFor(Client, Alice, "ToolStripSign", Notice)
         End Using
-        Dim Signed As String = Path.Combine(WorkFolder(Users.Alice), "notice.ptp")
-        Using Client As ClientSession = Login(Users.Bob)
+        Dim Signed As String = Path.Combine(WorkFolder(Folders.Alice), "notice.ptp")
+        Using Client As ClientSession = StartLoggedIn(Folders.Bob)
             Assert.Equal("(141) Pass Phrase required for signed file. Enter Pass Phrase and decrypt again.", Decrypt(Client, Signed))
             Assert.True(CBool(Client.Driver.GetValue("MainForm", "PassPhraseBox.Visible")))
             Client.Driver.SetValue("MainForm", "PassPhraseBox.Text", "open sesame!")
@@ -225,71 +189,69 @@ Public Class EncryptionTests
             Client.Driver.SetValue("MainForm", "PassPhraseBox.Text", "open sesame")
             Assert.Equal("Decryption complete.", Perform(Client, "ToolStripDecrypt", "Decryption complete."))
         End Using
-        Assert.Equal("The text of notice", File.ReadAllText(Path.Combine(WorkFolder(Users.Bob), "notice")))
+        Assert.Equal("The text of notice", File.ReadAllText(Path.Combine(WorkFolder(Folders.Bob), "notice")))
     End Sub
 
     <Fact>
     Public Sub TheMailVariantsLeaveAMailWithTheFileForAliceToAddress()
-        Dim Users = Correspondents.Make()
-        Dim Letter As String = WriteFile(Users.Alice, "letter"), Notice As String = WriteFile(Users.Alice, "notice")
-        Using Client As ClientSession = Login(Users.Alice)
+        Dim Folders = Correspondents.Make()
+        Dim Letter As String = WriteFile(Folders.Alice, "letter"), Notice As String = WriteFile(Folders.Alice, "notice")
+        Using Client As ClientSession = StartLoggedIn(Folders.Alice)
             ProcessFor(Client, Bob, "ToolStripEncryptMail", Letter)
             ProcessFor(Client, Bob, "ToolStripSignMail", Notice)
         End Using
         ' Bob's contact has no address yet: each mail waits in the pickup folder as a draft.
-        Dim Mails() As String = Directory.GetFiles(Path.Combine(DataFolder(Users.Alice), "Mail"), "*.eml").Select(Function(Mail) File.ReadAllText(Mail)).ToArray
+        Dim Mails() As String = Directory.GetFiles(Path.Combine(DataFolder(Folders.Alice), "Mail"), "*.eml").Select(Function(Mail) File.ReadAllText(Mail)).ToArray
         Assert.Equal(2, Mails.Length)
         Assert.All(Mails, Sub(Mail) Assert.Contains("X-Unsent: 1", Mail))
         Dim Attachments = Mails.SelectMany(Function(Mail) Text.RegularExpressions.Regex.Matches(Mail, "filename=""?([^""\r\n;]+)""?\r\n(?:\S.*\r\n)*\r\n([A-Za-z0-9+/=\r\n]+)").Cast(Of Text.RegularExpressions.Match)) _
                                    .ToDictionary(Function(Found) Found.Groups(1).Value, Function(Found) Convert.FromBase64String(Found.Groups(2).Value))
         Assert.Equal({"letter.ptp", "notice.ptp"}, Attachments.Keys.OrderBy(Function(Name) Name))
-        Using Client As ClientSession = Login(Users.Bob)
+        Using Client As ClientSession = StartLoggedIn(Folders.Bob)
             For Each Attachment In Attachments
-                File.WriteAllBytes(Path.Combine(Users.Bob, Attachment.Key), Attachment.Value)
-                Assert.Equal("Decryption complete.", Decrypt(Client, Path.Combine(Users.Bob, Attachment.Key)))
+                File.WriteAllBytes(Path.Combine(Folders.Bob, Attachment.Key), Attachment.Value)
+                Assert.Equal("Decryption complete.", Decrypt(Client, Path.Combine(Folders.Bob, Attachment.Key)))
             Next
         End Using
-        Assert.Equal("The text of letter", File.ReadAllText(Path.Combine(WorkFolder(Users.Bob), "letter")))
-        Assert.Equal("The text of notice", File.ReadAllText(Path.Combine(WorkFolder(Users.Bob), "notice")))
+        Assert.Equal("The text of letter", File.ReadAllText(Path.Combine(WorkFolder(Folders.Bob), "letter")))
+        Assert.Equal("The text of notice", File.ReadAllText(Path.Combine(WorkFolder(Folders.Bob), "notice")))
     End Sub
 
     <Fact>
     Public Sub AFileForAnotherUserOrPastItsExpiryIsNotDecrypted()
-        Dim Users = Correspondents.Make()
-        Dim Own As String = WriteFile(Users.Alice, "own"), Dated As String = WriteFile(Users.Alice, "dated")
-        Using Client As ClientSession = Login(Users.Alice)
+        Dim Folders = Correspondents.Make()
+        Dim Own As String = WriteFile(Folders.Alice, "own"), Dated As String = WriteFile(Folders.Alice, "dated")
+        Using Client As ClientSession = StartLoggedIn(Folders.Alice)
             ProcessFor(Client, Alice, "ToolStripEncrypt", Own)
             ' A file that expires after EncryptionExpirationDays, here a day ago.
             Client.Driver.SetValue("My.MySettings", "Default.EncryptionExpirationDays", -1)
             ProcessFor(Client, Bob, "ToolStripEncrypt", Dated)
         End Using
-        Using Client As ClientSession = Login(Users.Bob)
-            Assert.StartsWith("(134) Cannot Decrypt the file. The file was not encrypted with your correct public key", Decrypt(Client, Path.Combine(WorkFolder(Users.Alice), "own.ptp")))
+        Using Client As ClientSession = StartLoggedIn(Folders.Bob)
+            Assert.StartsWith("(134) Cannot Decrypt the file. The file was not encrypted with your correct public key", Decrypt(Client, Path.Combine(WorkFolder(Folders.Alice), "own.ptp")))
             Client.Driver.Click("MainForm", "ToolStripClearProcessing")
-            Assert.Equal("(153) Encrypted file has expired and can no longer be decrypted.", Decrypt(Client, Path.Combine(WorkFolder(Users.Alice), "dated.ptp")))
+            Assert.Equal("(153) Encrypted file has expired and can no longer be decrypted.", Decrypt(Client, Path.Combine(WorkFolder(Folders.Alice), "dated.ptp")))
         End Using
-        Assert.Empty(Directory.GetFiles(WorkFolder(Users.Bob)))
+        Assert.Empty(Directory.GetFiles(WorkFolder(Folders.Bob)))
     End Sub
 
     <Fact>
     Public Sub BobOpensAContainerAndDecryptsOneOfItsFiles()
-        Dim Users = Correspondents.Make()
-        Dim Parts() As String = {WriteFile(Users.Alice, "part1"), WriteFile(Users.Alice, "part2")}
-        Using Client As ClientSession = Login(Users.Alice)
+        Dim Folders = Correspondents.Make()
+        Dim Parts() As String = {WriteFile(Folders.Alice, "part1"), WriteFile(Folders.Alice, "part2")}
+        Using Client As ClientSession = StartLoggedIn(Folders.Alice)
             ProcessFor(Client, Bob, "ToolStripEncrypt", Parts)
         End Using
-        Using Client As ClientSession = Login(Users.Bob)
+        Using Client As ClientSession = StartLoggedIn(Folders.Bob)
             Dim Driver = Client.Driver
-            Queue(Client, Path.Combine(WorkFolder(Users.Alice), "part1.ptpz"))
+            Queue(Client, Path.Combine(WorkFolder(Folders.Alice), "part1.ptpz"))
             Driver.SetValue("MainForm", "ProcessingListBox.Items(0).Selected", True)
-            Driver.CallAndWait("MainForm", "ProcessingListContextMenu_Opening", Nothing, Nothing)
             Driver.Click("MainForm", "ProcessingListContextOpenContainer")
             Assert.True(Driver.WaitFor("MainForm", "ProcessingLabel.Text", "part1.ptpz Contents"))
             Assert.Equal({"part1", "part2"}, {0, 1}.Select(Function(Index) Driver.GetValue("MainForm", "ProcessingListBox.Items(" & Index & ").Text")))
             Driver.SetValue("MainForm", "ProcessingListBox.Items(1).Selected", True)
-            Driver.CallAndWait("MainForm", "ProcessingListContextMenu_Opening", Nothing, Nothing)
             Assert.Equal("Done.", Perform(Client, "ProcessingListContextDecrypt", "Done."))
         End Using
-        Assert.Equal({"part2"}, Directory.GetFiles(WorkFolder(Users.Bob)).Select(Function(Name) Path.GetFileName(Name)))
+        Assert.Equal({"part2"}, Directory.GetFiles(WorkFolder(Folders.Bob)).Select(Function(Name) Path.GetFileName(Name)))
     End Sub
 End Class
