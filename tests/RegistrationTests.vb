@@ -101,11 +101,12 @@ Public Class RegistrationTests
             Assert.Equal(0, Client.Driver.GetValue("PTPFunctions", "PTPHandle"))
             Client.Driver.Click("MainForm", "FileMenuLogin")
             LogIn(Client, "secret-one")
-            ' Thirty minutes (the default) without a key or a click; the window's activation after
-            ' the login dialog, which starts the count anew, may come late.
+            ' Thirty minutes (the default) without a key or a click, then the status timer's tick; an
+            ' activation of the window in between (which starts the count anew) is waited out.
             Dim Until As Date = Now.AddSeconds(20)
             Do
                 Client.Driver.SetValue("Main", "InactivityCounter", 30 * 60)
+                Client.Driver.CallAndWait("MainForm", "StatusTimer_Tick", Nothing, EventArgs.Empty)
             Loop Until Client.Driver.WaitFor("MainForm", "StatusArea.Text", "Logged out due to Inactivity.", 2) OrElse Now > Until
             Assert.True(Client.Driver.WaitFor("MainForm", "StatusArea.Text", "Logged out due to Inactivity.", 10), CStr(Client.Driver.GetValue("MainForm", "StatusArea.Text")))
             Assert.Equal(0, Client.Driver.GetValue("PTPFunctions", "PTPHandle"))
