@@ -56,7 +56,7 @@ Public Class AutoCryptTests
         Assert.Contains("Wrong password", Refused.Output)
         Assert.Empty(Directory.GetFileSystemEntries(Path.Combine(Temp, "VeldaVik")))
         Dim Opened = Programs.Run("ptxLauncher.exe", """" & Ptx & """", Input:=Password & vbLf, Environment:=New Dictionary(Of String, String) From {{"TMPDIR", Temp}})
-        SelfDecryptingFileTests.AssertSameFiles(Source, Path.Combine(Temp, "VeldaVik"))
+        AssertSameFiles(Source, Path.Combine(Temp, "VeldaVik"))
         Assert.Contains("explorer.exe /e," & Temp & "\VeldaVik", Opened.Output)
     End Sub
 
@@ -87,7 +87,7 @@ Public Class AutoCryptTests
             Client.Input.Flush()
             Client.Driver.SetValue("MessageForm", "DialogResult", DialogResult.OK)
             Assert.True(Client.Driver.WaitFor("MainForm", "StatusArea.Text", "Done."))
-            SelfDecryptingFileTests.AssertSameFiles(Source, Hidden)
+            AssertSameFiles(Source, Hidden)
             ' The window shows the folder and works in it.
             Assert.Equal(Hidden, CStr(Client.Driver.GetValue("PTPFunctions", "WorkingPath")).Replace("\", "/"))
             Assert.Equal(3, Client.Driver.GetValue("MainForm", "FileListBox.Items.Count"))
@@ -153,7 +153,14 @@ Public Class AutoCryptTests
         Dim Target As String = Programs.NewFolder()
         Dim Opened = Programs.Run(Program, "-password """ & Password & """", WorkingDirectory:=Target)
         Assert.True(Opened.ExitCode = 0, Opened.Output)
-        SelfDecryptingFileTests.AssertSameFiles(Source, Target)
+        AssertSameFiles(Source, Target)
+    End Sub
+
+    Private Shared Sub AssertSameFiles(Source As String, Folder As String)
+        Assert.Equal({"letter.txt", "photo.jpg"}, Directory.GetFileSystemEntries(Folder).Select(Function(Entry) Path.GetFileName(Entry)).OrderBy(Function(Name) Name))
+        For Each Name As String In {"letter.txt", "photo.jpg"}
+            Assert.Equal(File.ReadAllBytes(Path.Combine(Source, Name)), File.ReadAllBytes(Path.Combine(Folder, Name)))
+        Next
     End Sub
 End Class
 
