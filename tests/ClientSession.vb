@@ -159,7 +159,7 @@ Public NotInheritable Class ClientDriver
     End Sub
 
     ''' <summary>
-    ''' Calls a method of a window or module on the UI thread (for what a user does with the mouse
+    ''' Calls a method of a window or module, or of one of its members ("FileListBox.Focus"), on the UI thread (for what a user does with the mouse
     ''' or keyboard that no single control click stands for); returns at once.
     ''' </summary>
     Public Sub Invoke(FormName As String, MethodName As String, ParamArray Arguments() As Object)
@@ -251,6 +251,10 @@ Public NotInheritable Class ClientDriver
     End Sub
 
     Private Shared Function CallMember(Target As Object, Name As String, Arguments() As Object) As Object
+        If Name.Contains(".") Then
+            Target = Resolve(Target, Name.Substring(0, Name.LastIndexOf("."c)))
+            Name = Name.Substring(Name.LastIndexOf("."c) + 1)
+        End If
         Dim TargetType As Type = If(TypeOf Target Is Type, CType(Target, Type), Target.GetType)
         Dim Method As MethodInfo = TargetType.GetMethods(Members).First(Function(Candidate) String.Equals(Candidate.Name, Name, StringComparison.OrdinalIgnoreCase) AndAlso
                                                                           Candidate.GetParameters.Length >= Arguments.Length AndAlso

@@ -161,8 +161,7 @@ Partial Public Class MainForm
             ' dropped only after its copy is in place. If either step throws, CommitUpdate is
             ' skipped and the Catch reports the error.
             VaultFile.BeginUpdate()
-            AddFileToVault(NewFileName, PTPFunctions.TempPath, Path, False, False)
-            RemoveFileFromVault(FileName, Path)
+            If AddFileToVault(NewFileName, PTPFunctions.TempPath, Path, False, False) Then RemoveFileFromVault(FileName, Path)
             VaultFile.CommitUpdate()
             DisplayStatus("Done.", "")
         Catch ex As Exception

@@ -335,7 +335,7 @@ Partial Module PTPFunctions
         DeleteFilesInDirectory(DataPath() & "\Data.ptp", True)
         ' The trailing backslash keeps a sibling folder such as "Data.ptpOld" from passing the
         ' StartsWith test below. For example, "...\Data.ptp" becomes "...\Data.ptp\".
-        DataFolder = System.IO.Path.GetFullPath(DataPath() & "\Data.ptp").TrimEnd("\"c) & "\"
+        DataFolder = System.IO.Path.GetFullPath(DataPath() & "\Data.ptp\")
         ThisUnzipFile = New ICSharpCode.SharpZipLib.Zip.ZipInputStream(System.IO.File.OpenRead(FileName))
         ZipEntry = ThisUnzipFile.GetNextEntry
         Do While Not ZipEntry Is Nothing

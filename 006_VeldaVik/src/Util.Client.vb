@@ -365,6 +365,7 @@ Partial Module Util
         For Each FileName As String In Directory.GetFiles(DirectoryPath, "*", If(Recurse, SearchOption.AllDirectories, SearchOption.TopDirectoryOnly))
             Try
                 WipeFile(New FileInfo(FileName))
+                File.Delete(FileName)
             Catch ex As Exception
                 MyTrace(2, ex.Message)
             End Try
@@ -409,7 +410,7 @@ Partial Module Util
     End Function
 
     ''' <summary>
-    ''' Overwrites a file with zeros before deleting it.
+    ''' Overwrites a file with zeros; the caller deletes it.
     ''' </summary>
     Public Sub WipeFile(ByVal Target As FileInfo)
         MyTrace(4, Target.FullName)
@@ -425,7 +426,6 @@ Partial Module Util
             Loop
             Stream.Flush()
         End Using
-        Target.Delete()
     End Sub
 
     Public Function IsFileInUse(ByVal FileName As String) As Boolean
