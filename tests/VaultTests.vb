@@ -1,178 +1,236 @@
 Imports System.IO
 Imports System.IO.Compression
+Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' The data vault (J20-J22): opened and locked from the tool strip, files added from the file list
-''' and by Explorer, extracted, renamed, removed and made from the New menu in the processing list.
+''' The data vault (J20-J22), the backup, export and import of the database and vault, and the
+''' password change, each run from the main window's menus and buttons.
 ''' </summary>
 Public Class VaultTests
+    Private Const UserId As String = "alice@example.org"
+    Private Const Password As String = "secret-one"
+
     <Fact>
-    Public Sub TheVaultOpensWithItsReadMeAndKeepsAddedFilesEncryptedWhenLocked()
-        Dim Work As String = Programs.NewFolder()
-        File.WriteAllText(Path.Combine(Work, "letter.txt"), "Dear Bob")
-        Using Client As ClientSession = Registered.Start(Work)
+    Public Sub TheVaultOpensAndKeepsFilesAddedWithCtrlEncryptedWhenLockedButNotWhileItsFileIsInUse()
+        Using Client As ClientSession = VaultSteps.Start(UserId, Password, "letter.txt")
             Dim D As ClientDriver = Client.Driver
-            Assert.Equal({"Data Vault ReadMe.txt"}, Registered.ToggleVault(D))
-            ' Add to Vault with Ctrl held as the menu opens: the source is wiped and deleted.
-            Registered.SelectItem(D, "FileListBox", "letter.txt")
-            D.SetValue("MainForm", "FileListContextMenuControl", True)
-            Registered.ContextMenu(D, "FileListContextMenu", "FileListContextVaultAdd")
+            Dim VaultFile As String = Path.Combine(Client.DataHome, "BRIROTEC Security", "VeldaVik", "Vault.ptpv")
+            Assert.Equal({"Data Vault ReadMe.txt"}, VaultSteps.ToggleVault(D))
+            ' Add to Vault with Ctrl held in the menu: the source is wiped and deleted.
+            VaultSteps.SelectItem(D, "FileListBox", "letter.txt")
+            D.Raise("MainForm", "FileListContextMenu", "KeyDown", Keys.Control Or Keys.ControlKey)
+            D.Click("MainForm", "FileListContextVaultAdd")
             Assert.True(D.WaitFor("MainForm", "StatusArea.Text", "2 file(s) in Vault."))
-            Assert.False(File.Exists(Path.Combine(Work, "letter.txt")))
+            Assert.False(File.Exists(Path.Combine(Client.UserFolder, "work", "letter.txt")))
             Assert.Contains("(9 Encryptions remain in Demonstration)", CStr(D.GetValue("MainForm", "Text")))
             ' Locked: the vault file holds the letter encrypted.
-            Assert.Empty(Registered.ToggleVault(D))
-            Using Vault As ZipArchive = ZipFile.OpenRead(Path.Combine(Client.DataHome, "BRIROTEC Security", "VeldaVik", "Vault.ptpv"))
+            Assert.Empty(VaultSteps.ToggleVault(D))
+            Using Vault As ZipArchive = ZipFile.OpenRead(VaultFile)
                 Assert.Equal({"Data Vault ReadMe.txt", "letter.txt"}, Vault.Entries.Select(Function(Entry) Entry.FullName).ToArray)
                 Using Reader As New StreamReader(Vault.GetEntry("letter.txt").Open())
                     Assert.DoesNotContain("Dear Bob", Reader.ReadToEnd())
                 End Using
             End Using
-            Assert.Equal({"Data Vault ReadMe.txt", "letter.txt"}, Registered.ToggleVault(D))
+            ' A vault file another program holds stays locked.
+            Using Busy As New FileStream(VaultFile, FileMode.Open, FileAccess.ReadWrite, FileShare.None)
+                D.Click("MainForm", "ToolStripVault")
+                Assert.True(D.WaitFor("MainForm", "StatusArea.Text", "Vault file open failed"))
+                Assert.False(CBool(D.GetValue("Main", "VaultMode")))
+            End Using
         End Using
     End Sub
 
     <Fact>
     Public Sub VaultFilesAreExtractedRenamedRemovedAndMadeNewButNotUnderAnUnsupportedName()
-        Dim Work As String = Programs.NewFolder()
-        File.WriteAllText(Path.Combine(Work, "letter.txt"), "Dear Bob")
-        File.WriteAllText(Path.Combine(Work, "naïve.txt"), "")
-        Using Client As ClientSession = Registered.Start(Work)
+        Using Client As ClientSession = VaultSteps.Start(UserId, Password, "letter.txt", "naïve.txt")
             Dim D As ClientDriver = Client.Driver
-            Registered.ToggleVault(D)
-            Registered.SelectItem(D, "FileListBox", "letter.txt")
-            Registered.ContextMenu(D, "FileListContextMenu", "FileListContextVaultAdd")
+            Dim Letter As String = Path.Combine(Client.UserFolder, "work", "letter.txt")
+            VaultSteps.ToggleVault(D)
+            VaultSteps.SelectItem(D, "FileListBox", "letter.txt")
+            D.Click("MainForm", "FileListContextVaultAdd")
             Assert.True(D.WaitFor("MainForm", "StatusArea.Text", "2 file(s) in Vault."))
+            VaultSteps.Idle(D)
             ' A name the engine cannot take is refused.
-            Registered.SelectItem(D, "FileListBox", "naïve.txt")
-            Registered.ContextMenu(D, "FileListContextMenu", "FileListContextVaultAdd")
-            Assert.Equal("File name contains unsupported characters, cannot process.", Registered.Answer(D))
+            VaultSteps.SelectItem(D, "FileListBox", "naïve.txt")
+            D.Click("MainForm", "FileListContextVaultAdd")
+            Assert.Equal("File name contains unsupported characters, cannot process.", VaultSteps.Answer(D))
+            VaultSteps.Idle(D)
             ' Extracted into the working directory.
-            File.Delete(Path.Combine(Work, "letter.txt"))
-            Registered.SelectItem(D, "ProcessingListBox", "letter.txt")
-            Registered.ContextMenu(D, "ProcessingListContextMenu", "ProcessingListContextDecrypt")
+            File.Delete(Letter)
+            VaultSteps.SelectItem(D, "ProcessingListBox", "letter.txt")
+            D.Click("MainForm", "ProcessingListContextDecrypt")
             Assert.True(D.WaitFor("MainForm", "StatusArea.Text", "Done."))
-            Assert.Equal("Dear Bob", File.ReadAllText(Path.Combine(Work, "letter.txt")))
+            VaultSteps.Idle(D)
+            Assert.Equal("Dear Bob", File.ReadAllText(Letter))
             ' Renamed; a refused new name leaves the file as it was.
-            Registered.SelectItem(D, "ProcessingListBox", "letter.txt")
-            Registered.ContextMenu(D, "ProcessingListContextMenu", "ProcessingListContextRename")
-            Registered.EditLabel(D, "note.txt")
-            Assert.True(D.WaitFor("MainForm", "ProcessingListBox.LabelEdit", False))
-            Registered.SelectItem(D, "ProcessingListBox", "note.txt")
-            Registered.ContextMenu(D, "ProcessingListContextMenu", "ProcessingListContextRename")
-            Registered.EditLabel(D, "nöte.txt")
-            Assert.Equal("File name contains unsupported characters, cannot process.", Registered.Answer(D))
-            Assert.True(D.WaitFor("MainForm", "ProcessingListBox.LabelEdit", False))
-            Registered.ToggleVault(D)
-            Assert.Equal({"Data Vault ReadMe.txt", "note.txt"}, Registered.ToggleVault(D))
+            VaultSteps.SelectItem(D, "ProcessingListBox", "letter.txt")
+            D.Click("MainForm", "ProcessingListContextRename")
+            VaultSteps.EditLabel(D, "note.txt")
+            VaultSteps.Idle(D)
+            VaultSteps.SelectItem(D, "ProcessingListBox", "note.txt")
+            D.Click("MainForm", "ProcessingListContextRename")
+            VaultSteps.EditLabel(D, "nöte.txt")
+            Assert.Equal("File name contains unsupported characters, cannot process.", VaultSteps.Answer(D))
+            VaultSteps.Idle(D)
+            VaultSteps.ToggleVault(D)
+            Assert.Equal({"Data Vault ReadMe.txt", "note.txt"}, VaultSteps.ToggleVault(D))
             ' Removed.
-            Registered.SelectItem(D, "ProcessingListBox", "note.txt")
-            Registered.ContextMenu(D, "ProcessingListContextMenu", "ProcessingListContextRemove")
+            VaultSteps.SelectItem(D, "ProcessingListBox", "note.txt")
+            D.Click("MainForm", "ProcessingListContextRemove")
             Assert.True(D.WaitFor("MainForm", "StatusArea.Text", "1 file(s) in Vault."))
-            ' New > Text Document: an empty file, named by the user.
-            Registered.ContextMenu(D, "ProcessingListContextMenu", "ProcessingListContextNew.DropDownItems(0)")
-            Registered.EditLabel(D, "todo.txt")
-            Assert.True(D.WaitFor("MainForm", "ProcessingListBox.LabelEdit", False))
-            Registered.ToggleVault(D)
-            Assert.Equal({"Data Vault ReadMe.txt", "todo.txt"}, Registered.ToggleVault(D))
+            VaultSteps.Idle(D)
+            ' New > Text Document (the menu fills its list as it opens): an empty file, named by the user.
+            D.Click("MainForm", "ProcessingListContextNew")
+            D.Click("MainForm", "ProcessingListContextNew.DropDownItems(0)")
+            VaultSteps.EditLabel(D, "todo.txt")
+            VaultSteps.Idle(D)
+            VaultSteps.ToggleVault(D)
+            Assert.Equal({"Data Vault ReadMe.txt", "todo.txt"}, VaultSteps.ToggleVault(D))
         End Using
     End Sub
 
     <Fact>
-    Public Sub ExplorerAddsToTheVaultAndTheVaultOpensOnLoginOrFromTheCommandLine()
-        Dim Work As String = Programs.NewFolder()
-        Dim Letter As String = Path.Combine(Work, "letter.txt")
-        File.WriteAllText(Letter, "Dear Bob")
+    Public Sub ExplorerAddsToTheVaultWithShiftAndTheVaultOpensOnLoginOrFromTheCommandLine()
         Dim UserFolder As String
-        Using Client As ClientSession = Registered.Start(Work)
+        Using Client As ClientSession = VaultSteps.Start(UserId, Password, "letter.txt")
             Dim D As ClientDriver = Client.Driver
+            Dim Letter As String = Path.Combine(Client.UserFolder, "work", "letter.txt")
             UserFolder = Client.UserFolder
             ' Explorer's "Add to Vault" with Shift held, as its call reaches the client's remoting object.
-            D.CallAndWait("Main", "RemoteAccessObject.SetContextMenuOperation", "addvault+shift", Letter, Work, True)
+            D.CallAndWait("Main", "RemoteAccessObject.SetContextMenuOperation", "addvault+shift", Letter, Path.GetDirectoryName(Letter), True)
             Assert.True(D.WaitForForm("MessageForm"))
             D.Click("MessageForm", "ButtonLayoutPanel.Controls(0)")
             Assert.True(D.WaitFor("MainForm", "StatusArea.Text", "2 file(s) in Vault."))
+            VaultSteps.Idle(D)
             Assert.False(File.Exists(Letter))
             ' Settings > Display Vault on Login.
             D.Click("MainForm", "ToolStripSettings")
             Assert.True(D.WaitForForm("SettingsForm"))
             D.SetValue("SettingsForm", "DisplayVaultBox.Checked", True)
-            D.Click("SettingsForm", "OK")
-            D.Click("MainForm", "ToolStripLogout")
-            Assert.True(D.WaitFor("MainForm", "StatusArea.Text", "Not logged in."))
-            D.Click("MainForm", "ToolStripLogin")
-            Registered.Login(D)
-            Assert.True(D.WaitFor("MainForm", "StatusArea.Text", "2 file(s) in Vault."))
-            Registered.Settle()
+            D.Click("SettingsForm", "ButtonOK")
+            VaultSteps.Idle(D)
+            D.Click("MainForm", "SettingsMenuSave")
+            Assert.True(D.WaitFor("MainForm", "StatusArea.Text", "Settings have been saved..."))
+        End Using
+        Using Client As ClientSession = StartClient(UserFolder)
+            LogIn(Client, Password)
+            Assert.True(Client.Driver.WaitFor("MainForm", "StatusArea.Text", "2 file(s) in Vault."))
+            VaultSteps.Idle(Client.Driver)
         End Using
         ' /vault=<file> opens that vault file after the login: a copy that holds the letter alone.
-        Dim Copy As String = Path.Combine(Work, "copy.ptpv")
+        Dim Copy As String = Path.Combine(UserFolder, "work", "copy.ptpv")
         File.Copy(Path.Combine(UserFolder, ".local", "share", "BRIROTEC Security", "VeldaVik", "Vault.ptpv"), Copy)
         Using Vault As ZipArchive = ZipFile.Open(Copy, ZipArchiveMode.Update)
             Vault.GetEntry("Data Vault ReadMe.txt").Delete()
         End Using
         Using Client As New ClientSession(UserFolder, "/vault=" & Copy)
-            Registered.Login(Client.Driver)
+            LogIn(Client, Password)
             Assert.True(Client.Driver.WaitFor("MainForm", "StatusArea.Text", "1 file(s) in Vault."))
-            Assert.Equal({"letter.txt"}, Registered.Items(Client.Driver, "ProcessingListBox"))
-            Registered.Settle()
+            Assert.Equal({"letter.txt"}, VaultSteps.Items(Client.Driver, "ProcessingListBox"))
+            VaultSteps.Idle(Client.Driver)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TheBackupAndTheExportBringBackContactsAndVaultAfterTheImport()
+        Using Client As ClientSession = VaultSteps.Start(UserId, Password, "letter.txt")
+            Dim D As ClientDriver = Client.Driver
+            Dim DataFolder As String = Path.Combine(Client.DataHome, "BRIROTEC Security", "VeldaVik")
+            Dim Exported As String = Path.Combine(Client.UserFolder, "work", "alice.ptpdb")
+            VaultSteps.SelectItem(D, "FileListBox", "letter.txt")
+            D.Click("MainForm", "FileListContextVaultAdd")
+            Assert.True(D.WaitFor("MainForm", "StatusArea.Text", "2 file(s) in Vault."))
+            VaultSteps.Idle(D)
+            ' File > Backup, then File > Export: each closes the database and asks for the login again.
+            D.Click("MainForm", "FileMenuBackup")
+            LogIn(Client, Password)
+            Assert.True(File.Exists(Path.Combine(DataFolder, "Backup", "Backup.ptpdb")))
+            VaultSteps.Idle(D)
+            D.Click("MainForm", "FileMenuExportDatabase")
+            VaultSteps.AnswerFileDialog(D, "SaveFileDialog", Exported)
+            LogIn(Client, Password)
+            VaultSteps.Idle(D)
+            File.Delete(Path.Combine(DataFolder, "Vault.ptpv"))
+            ' File > Import, confirmed: the vault and the contacts are back after the login.
+            D.Click("MainForm", "FileMenuImportDatabase")
+            VaultSteps.AnswerFileDialog(D, "OpenFileDialog", Exported)
+            Assert.StartsWith("Importing a Database will OVERWRITE", VaultSteps.Answer(D))
+            LogIn(Client, Password)
+            VaultSteps.Idle(D)
+            Assert.Equal({UserId}, VaultSteps.Items(D, "ContactListBox"))
+            Assert.Equal({"Data Vault ReadMe.txt", "letter.txt"}, VaultSteps.ToggleVault(D))
+            VaultSteps.ToggleVault(D)
+            ' Backup on exit, set in the settings.
+            File.Delete(Path.Combine(DataFolder, "Backup", "Backup.ptpdb"))
+            D.Click("MainForm", "ToolStripSettings")
+            Assert.True(D.WaitForForm("SettingsForm"))
+            D.SetValue("SettingsForm", "AutoBackupBox.Checked", True)
+            D.Click("SettingsForm", "ButtonOK")
+            VaultSteps.Idle(D)
+            D.Click("MainForm", "SettingsMenuSave")
+            Assert.True(D.WaitFor("MainForm", "StatusArea.Text", "Settings have been saved..."))
+            D.Exit()
+            Assert.True(File.Exists(Path.Combine(DataFolder, "Backup", "Backup.ptpdb")))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AChangedPasswordOpensTheSameContactsAndTheOldOneNoLonger()
+        Dim UserFolder As String
+        Using Client As ClientSession = VaultSteps.Start(UserId, Password)
+            Dim D As ClientDriver = Client.Driver
+            UserFolder = Client.UserFolder
+            D.Click("MainForm", "SettingsMenuChangePassword")
+            Assert.True(D.WaitForForm("ChangePasswordForm"))
+            D.SetValue("ChangePasswordForm", "PasswordBox.Text", "short")
+            D.Click("ChangePasswordForm", "OK")
+            Assert.True(D.WaitFor("ChangePasswordForm", "StatusArea.Text", "Password must be 6 to 32 characters long."))
+            D.SetValue("ChangePasswordForm", "PasswordBox.Text", "secret-two")
+            D.Click("ChangePasswordForm", "OK")
+            Assert.True(D.WaitFor("MainForm", "StatusArea.Text", "Done!"))
+            VaultSteps.Idle(D)
+        End Using
+        Using Client As ClientSession = StartClient(UserFolder)
+            Assert.True(Client.Driver.WaitForForm("LoginForm"))
+            Client.Driver.SetValue("LoginForm", "PasswordBox.Text", Password)
+            Client.Driver.Click("LoginForm", "OK")
+            Assert.True(Client.Driver.WaitFor("LoginForm", "StatusArea.Text", "(15) Unrecognized Password, please try again."))
+            LogIn(Client, "secret-two")
+            Assert.Equal({UserId}, VaultSteps.Items(Client.Driver, "ContactListBox"))
         End Using
     End Sub
 End Class
 
 ''' <summary>
-''' A registered user's run of the client, and the gestures the vault, backup and password tests
-''' repeat: selecting list items, opening context menus, answering message boxes, editing labels.
-''' Each gesture waits for the status its handler ends with, as a user does before the next click.
+''' A registered user's run with files in the working folder, and the steps the vault tests repeat.
+''' Each step waits until the handler it started has returned (GlobalLock is free again).
 ''' </summary>
-Friend Module Registered
-    Friend Const Password As String = "secret-one"
-
-    ''' <summary>Starts a new user's client on Work, registers them (Free) and waits for the main window.</summary>
-    Friend Function Start(Work As String, Optional UserId As String = "alice@example.org") As ClientSession
-        Dim Client As New ClientSession(Programs.NewFolder(), "/wd=" & Work)
-        Dim D As ClientDriver = Client.Driver
-        Assert.True(D.WaitForForm("RegistrationForm"))
-        D.SetValue("RegistrationForm", "UserIdentityBox.Text", UserId)
-        D.SetValue("RegistrationForm", "PasswordBox.Text", Password)
-        D.SetValue("RegistrationForm", "VerifyPasswordBox.Text", Password)
-        D.SetValue("RegistrationForm", "FreeButton.Checked", True)
-        D.Click("RegistrationForm", "OK")
-        Assert.True(D.WaitFor("MainForm", "AutoActionTimer.Enabled", True))
+Friend Module VaultSteps
+    ''' <summary>Starts a new user's client with text files in the working folder and registers the user.</summary>
+    Friend Function Start(UserId As String, Password As String, ParamArray TextFiles() As String) As ClientSession
+        Dim UserFolder As String = Programs.NewFolder()
+        Directory.CreateDirectory(Path.Combine(UserFolder, "work"))
+        For Each Name As String In TextFiles
+            File.WriteAllText(Path.Combine(UserFolder, "work", Name), "Dear Bob")
+        Next
+        Dim Client As ClientSession = StartClient(UserFolder)
+        RegisterUser(Client, UserId, Password)
+        Idle(Client.Driver)
         Return Client
     End Function
-
-    Friend Sub Login(D As ClientDriver, Optional Secret As String = Password)
-        Assert.True(D.WaitForForm("LoginForm"))
-        D.SetValue("LoginForm", "PasswordBox.Text", Secret)
-        D.Click("LoginForm", "OK")
-    End Sub
 
     Friend Function Items(D As ClientDriver, List As String) As String()
         Return Enumerable.Range(0, CInt(D.GetValue("MainForm", List & ".Items.Count"))).Select(Function(Index) CStr(D.GetValue("MainForm", List & ".Items(" & Index & ").Text"))).ToArray
     End Function
 
+    ''' <summary>Selects the one item of a list that shows Text.</summary>
     Friend Sub SelectItem(D As ClientDriver, List As String, Text As String)
         Dim Names() As String = Items(D, List)
         Assert.Contains(Text, Names)
         For Index As Integer = 0 To Names.Length - 1
             D.SetValue("MainForm", List & ".Items(" & Index & ").Selected", Names(Index) = Text)
         Next
-    End Sub
-
-    ''' <summary>Opens a context menu (its Opening handler enables the items) and clicks an item.</summary>
-    Friend Sub ContextMenu(D As ClientDriver, Menu As String, Item As String)
-        D.CallAndWait("MainForm", Menu & "_Opening", Nothing, Nothing)
-        D.Click("MainForm", Item)
-    End Sub
-
-    ''' <summary>Types a name into the processing list's label editor and clicks elsewhere (the edit ends once LabelEdit is off).</summary>
-    Friend Sub EditLabel(D As ClientDriver, Text As String)
-        Assert.True(D.WaitFor("MainForm", "ProcessingListBox.LabelEdit", True))
-        D.SetValue("MainForm", "ProcessingListBox.item_control.edit_text_box.Text", Text)
-        D.CallAndWait("MainForm", "ProcessingListBox.item_control.edit_text_box.Focus")
-        D.Invoke("MainForm", "FileListBox.Focus")
     End Sub
 
     ''' <summary>Answers the message box that is open with its default button and returns its text.</summary>
@@ -183,24 +241,37 @@ Friend Module Registered
         Return Text
     End Function
 
-    ''' <summary>Clicks the Vault button and waits for the status the switch ends with: the files listed.</summary>
+    ''' <summary>Types a name into the processing list's label editor and leaves it.</summary>
+    Friend Sub EditLabel(D As ClientDriver, Text As String)
+        Assert.True(D.WaitFor("MainForm", "ProcessingListBox.LabelEdit", True))
+        D.SetValue("MainForm", "ProcessingListBox.item_control.edit_text_box.Text", Text)
+        D.CallAndWait("MainForm", "ProcessingListBox.item_control.edit_text_box.Focus")
+        D.Invoke("MainForm", "FileListBox.Focus")
+    End Sub
+
+    ''' <summary>Types a full file name into the open file dialog and clicks its Open or Save button.</summary>
+    Friend Sub AnswerFileDialog(D As ClientDriver, DialogName As String, FileName As String)
+        Assert.True(D.WaitFor("MainForm", DialogName & ".fileNameComboBox.Visible", True))
+        D.SetValue("MainForm", DialogName & ".fileNameComboBox.Text", FileName)
+        D.Click("MainForm", DialogName & ".openSaveButton")
+    End Sub
+
+    ''' <summary>Clicks the Vault button, waits until the switch is done and returns the files listed.</summary>
     Friend Function ToggleVault(D As ClientDriver) As String()
         Dim Opening As Boolean = Not CBool(D.GetValue("Main", "VaultMode"))
         D.Click("MainForm", "ToolStripVault")
-        Dim Until As Date = Now.AddSeconds(60)
-        Do Until CStr(D.GetValue("MainForm", "StatusArea.Text")).EndsWith(If(Opening, " file(s) in Vault.", " file(s) to be processed."))
-            Assert.True(Now < Until, "the vault did not switch")
-            Threading.Thread.Sleep(200)
-        Loop
-        Settle()
+        Assert.True(D.WaitFor("MainForm", "ToolStripVault.Checked", Opening))
+        Idle(D)
         Return Items(D, "ProcessingListBox")
     End Function
 
     ''' <summary>
-    ''' Lets the handler that showed the awaited status return: it shows it through
-    ''' Application.DoEvents, which would run the next click (or the exit) inside the handler.
+    ''' Waits until no handler holds the client's GlobalLock: a handler shows its last status through
+    ''' Application.DoEvents, which would run the next click inside it.
     ''' </summary>
-    Friend Sub Settle()
-        Threading.Thread.Sleep(500)
+    Friend Sub Idle(D As ClientDriver)
+        Dim Lock As Threading.Mutex = CType(D.GetValue("Main", "GlobalLock"), Threading.Mutex)
+        Assert.True(Lock.WaitOne(30000))
+        Lock.ReleaseMutex()
     End Sub
 End Module

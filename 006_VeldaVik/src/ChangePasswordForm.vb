@@ -135,7 +135,7 @@ Public Class ChangePasswordForm
             If TypeOf c Is TextBox Then
                 c.CausesValidation = True
                 c.Focus()
-                If Not Validate() Then
+                If Not ValidateChildren() Then
                     c.CausesValidation = False
                     Return False
                 End If
