@@ -134,8 +134,15 @@ Public Class VaultTests
 
     <Fact>
     Public Sub TheBackupAndTheExportBringBackContactsAndVaultAfterTheImport()
+        Dim BobsKeyFile As String
+        Using Bob As ClientSession = StartClient()
+            RegisterUser(Bob, "bob@example.org", Password)
+            BobsKeyFile = MakeKeyFile(Bob)
+        End Using
         Using Client As ClientSession = VaultSteps.Start(UserId, Password, "letter.txt")
             Dim D As ClientDriver = Client.Driver
+            DecryptReceived(Client, BobsKeyFile)
+            VaultSteps.Idle(D)
             Dim DataFolder As String = Path.Combine(Client.DataHome, "BRIROTEC Security", "VeldaVik")
             Dim Exported As String = Path.Combine(Client.UserFolder, "work", "alice.ptpdb")
             VaultSteps.SelectItem(D, "FileListBox", "letter.txt")
@@ -158,7 +165,8 @@ Public Class VaultTests
             Assert.StartsWith("Importing a Database will OVERWRITE", VaultSteps.Answer(D))
             LogIn(Client, Password)
             VaultSteps.Idle(D)
-            Assert.Equal({UserId}, VaultSteps.Items(D, "ContactListBox"))
+            Assert.Equal("Ready!", D.GetValue("MainForm", "StatusArea.Text"))
+            Assert.Equal({UserId, "bob@example.org"}, VaultSteps.Items(D, "ContactListBox"))
             Assert.Equal({"Data Vault ReadMe.txt", "letter.txt"}, VaultSteps.ToggleVault(D))
             VaultSteps.ToggleVault(D)
             ' Backup on exit, set in the settings.

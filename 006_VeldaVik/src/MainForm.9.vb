@@ -367,7 +367,7 @@ Partial Public Class MainForm
 	End Sub
 
 	''' <summary>
-	''' Each UserID in the file is stored encrypted. Every contact must already exist; for an
+	''' Each UserID is read as ExportContacts writes it (Contact.ToXml, plain). Every contact must already exist; for an
 	''' unknown ID, GetContact returns Nothing and FromXml throws. Unlike the contact import, the
 	''' file's owner is not checked.
 	''' </summary>
@@ -385,7 +385,7 @@ Partial Public Class MainForm
 		For Each ContactElement In ContactsDocElement.ChildNodes
 			Dim UserIDElement As XmlElement = ContactElement("UserID")
 			MyTrace(4, "updating: " & UserIDElement.InnerText)
-			Dim Contact As Contact = GetContact(DecryptString(UserIDElement.InnerText))
+			Dim Contact As Contact = GetContact(UserIDElement.InnerText)
 			Contact.FromXml(ContactElement)
 		Next
 		' Saved once, after all contacts are updated.
