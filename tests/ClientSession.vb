@@ -140,22 +140,86 @@ Public NotInheritable Class ClientDriver
     End Sub
 
     ''' <summary>
-    ''' Clicks a button, check box, menu or tool-strip item of a window, as a user does; returns at
-    ''' once, since the click may open a modal window.
+    ''' Clicks a button, check box, menu or tool-strip item, or a list's selected item, of a window,
+    ''' as a user does; returns at once, since the click may open a modal window.
     ''' </summary>
     Public Sub Click(FormName As String, ControlName As String)
         Dim Target As Object = OnUI(Function() Resolve(Owner(FormName), ControlName))
-        Dim Form As Form = FindForm(FormName)
-        Form.BeginInvoke(New MethodInvoker(Sub()
+        AsUser(FindForm(FormName), Sub()
                                                If TypeOf Target Is ToolStripItem Then
                                                    CType(Target, ToolStripItem).PerformClick()
                                                ElseIf TypeOf Target Is ButtonBase AndAlso Not TypeOf Target Is Button Then
                                                    CType(Target, ButtonBase).Focus()
                                                    Target.Checked = Not Target.Checked
-                                               Else
+                                               ElseIf TypeOf Target Is Button Then
                                                    CType(Target, Button).PerformClick()
+                                               Else
+                                                   ' A list: the click lands on its selected item.
+                                                   Raise(Target, "OnMouseClick", New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
                                                End If
+                                           End Sub)
+    End Sub
+
+    ''' <summary>Right-clicks a control: opens its context menu, whose items Click then chooses.</summary>
+    Public Sub ShowContextMenu(FormName As String, ControlName As String)
+        Dim Target As Control = CType(OnUI(Function() Resolve(Owner(FormName), ControlName)), Control)
+        AsUser(FindForm(FormName), Sub() Target.ContextMenuStrip.Show(Target, New Point(Target.Width \ 2, Target.Height \ 2)))
+    End Sub
+
+    ''' <summary>
+    ''' Presses a key (KeyData, with its modifiers) in a window or one of its controls ("" for the
+    ''' window itself); with Release False the key stays held.
+    ''' </summary>
+    Public Sub Key(FormName As String, ControlName As String, KeyData As Keys, Optional Release As Boolean = True)
+        Dim Target As Object = OnUI(Function() Resolve(Owner(FormName), ControlName))
+        AsUser(FindForm(FormName), Sub()
+                                       Raise(Target, "OnKeyDown", New KeyEventArgs(KeyData))
+                                       If Release Then Raise(Target, "OnKeyUp", New KeyEventArgs(KeyData))
+                                   End Sub)
+    End Sub
+
+    ''' <summary>Drags files from outside (a file manager) onto a control and drops them there; KeyState 8 holds Ctrl.</summary>
+    Public Sub Drop(FormName As String, ControlName As String, Files() As String, Optional KeyState As Integer = 0)
+        Dim Target As Object = OnUI(Function() Resolve(Owner(FormName), ControlName))
+        AsUser(FindForm(FormName), Sub()
+                                       Dim Dragged As New DragEventArgs(New DataObject(DataFormats.FileDrop, Files), KeyState, 0, 0, DragDropEffects.Copy Or DragDropEffects.Move, DragDropEffects.None)
+                                       Raise(Target, "OnDragEnter", Dragged)
+                                       If Dragged.Effect <> DragDropEffects.None Then Raise(Target, "OnDragDrop", Dragged)
+                                   End Sub)
+    End Sub
+
+    ''' <summary>
+    ''' Answers the folder or file dialog that the client opens as a user does: chooses Value in it
+    ''' (Choice: the dialog's property, SelectedPath or FileName) and presses OK.
+    ''' </summary>
+    Public Sub AnswerDialog(Choice As String, Value As Object, Optional TimeoutSeconds As Integer = 60)
+        Dim Until As Date = Now.AddSeconds(TimeoutSeconds)
+        Do Until OnUI(Function()
+                          ' Mono's common dialogs show a form that keeps its dialog in "owner".
+                          Dim Dialog As Form = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(Open) Open.Modal AndAlso Open.GetType.GetField("owner", Members) IsNot Nothing)
+                          If Dialog Is Nothing Then Return False
+                          SetMember(Dialog.GetType.GetField("owner", Members).GetValue(Dialog), Choice, Value)
+                          Dialog.DialogResult = DialogResult.OK
+                          Return True
+                      End Function)
+            If Now > Until Then Throw New TimeoutException("No dialog opened.")
+            Thread.Sleep(200)
+        Loop
+    End Sub
+
+    ''' <summary>Does Work on the UI thread as the user's gesture; what it throws goes where a real gesture's goes.</summary>
+    Private Shared Sub AsUser(Form As Form, Work As MethodInvoker)
+        Form.BeginInvoke(New MethodInvoker(Sub()
+                                               Try
+                                                   Work()
+                                               Catch ex As Exception
+                                                   Application.OnThreadException(If(TypeOf ex Is TargetInvocationException, ex.InnerException, ex))
+                                               End Try
                                            End Sub))
+    End Sub
+
+    Private Shared Sub Raise(Target As Object, EventMethod As String, Arguments As EventArgs)
+        Target.GetType.GetMethod(EventMethod, Members).Invoke(Target, New Object() {Arguments})
     End Sub
 
     ''' <summary>
@@ -185,7 +249,10 @@ Public NotInheritable Class ClientDriver
                          If Open IsNot Nothing Then
                              Open.DialogResult = DialogResult.Cancel
                          Else
-                             Application.OpenForms.Cast(Of Form).Last.Close()
+                             ' Closing may ask something first (a message box): that is answered
+                             ' in the next step, so the close isn't waited for here.
+                             Dim Last As Form = Application.OpenForms.Cast(Of Form).Last
+                             Last.BeginInvoke(New MethodInvoker(AddressOf Last.Close))
                          End If
                          Return Nothing
                      End Function)
@@ -203,11 +270,11 @@ Public NotInheritable Class ClientDriver
         End Try
     End Function
 
-    ''' <summary>A window by its name, or else a module of the client by its name.</summary>
+    ''' <summary>A window by its name, or else a module of the client, or a type of Windows Forms (System.Windows.Forms.Clipboard), by its name.</summary>
     Private Function Owner(Name As String) As Object
         Dim Form As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(Open) Open.Name = Name)
         If Form IsNot Nothing Then Return Form
-        Dim [Module] As Type = Client.GetType("VeldaVik." & Name, False, True)
+        Dim [Module] As Type = If(Client.GetType("VeldaVik." & Name, False, True), GetType(Form).Assembly.GetType(Name, False, True))
         If [Module] Is Nothing Then Throw New InvalidOperationException(Name & " is neither an open window nor a module; open: " & String.Join(", ", OpenForms))
         Return [Module]
     End Function

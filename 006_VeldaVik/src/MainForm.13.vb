@@ -65,6 +65,7 @@ Partial Public Class MainForm
                         Threading.Thread.Sleep(50)
                     Loop
                     WipeFile(New FileInfo(SfxFile))
+                    File.Delete(SfxFile)
                     If Sfx.ExitCode <> 0 OrElse Not Directory.Exists(UnzipDir) Then
                         Throw New ProgramException(Path.GetFileName(PtxFile) & " was not decrypted (" & Sfx.ExitCode.ToString & ").", 1)
                     End If

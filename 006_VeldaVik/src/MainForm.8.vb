@@ -60,7 +60,8 @@ Partial Public Class MainForm
                             fi = My.Computer.FileSystem.GetFileInfo(WorkingPath & "\" & Item.Text)
                             WipeFile(fi)
                         End If
-                        My.Computer.FileSystem.DeleteFile(WorkingPath & "\" & Item.Text, FileIO.UIOption.OnlyErrorDialogs, recyclestatus)
+                        ' Mono's My.Computer.FileSystem.DeleteFile with these options deletes a folder.
+                        FileIO.FileSystem.DeleteFile(WorkingPath & "\" & Item.Text, FileIO.UIOption.OnlyErrorDialogs, recyclestatus)
                         ' An item leaves the list only after its delete succeeds, so failed items
                         ' stay visible.
                         Item.Remove()

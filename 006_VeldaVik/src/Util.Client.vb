@@ -341,8 +341,12 @@ Partial Module Util
     ''' Puts files on the clipboard as a file drop with its "Preferred DropEffect" (copy or cut).
     ''' </summary>
     Public Sub PutFilesOnClipboard(ByVal Files() As String, ByVal Effect As DragDropEffects)
-        Dim Data As New DataObject(DataFormats.FileDrop, Files)
+        Dim Data As New DataObject
+        Dim FileList As New Specialized.StringCollection
 
+        ' Set as a list, the form in which Clipboard.GetFileDropList reads it back.
+        FileList.AddRange(Files)
+        Data.SetFileDropList(FileList)
         Data.SetData("Preferred DropEffect", New MemoryStream(BitConverter.GetBytes(CInt(Effect))))
         Clipboard.SetDataObject(Data, True)
     End Sub
@@ -365,6 +369,7 @@ Partial Module Util
         For Each FileName As String In Directory.GetFiles(DirectoryPath, "*", If(Recurse, SearchOption.AllDirectories, SearchOption.TopDirectoryOnly))
             Try
                 WipeFile(New FileInfo(FileName))
+                File.Delete(FileName)
             Catch ex As Exception
                 MyTrace(2, ex.Message)
             End Try
@@ -409,7 +414,7 @@ Partial Module Util
     End Function
 
     ''' <summary>
-    ''' Overwrites a file with zeros before deleting it.
+    ''' Overwrites a file with zeros; the caller then deletes it.
     ''' </summary>
     Public Sub WipeFile(ByVal Target As FileInfo)
         MyTrace(4, Target.FullName)
@@ -425,7 +430,6 @@ Partial Module Util
             Loop
             Stream.Flush()
         End Using
-        Target.Delete()
     End Sub
 
     Public Function IsFileInUse(ByVal FileName As String) As Boolean

@@ -1,0 +1,134 @@
+Imports System.IO
+Imports Microsoft.Win32
+Imports Xunit
+
+''' <summary>
+''' A user's first start: the setup, then a Free/Demo registration in the registration dialog,
+''' up to the main window with the user's own contact (the demonstration, behind its licence
+''' check); and the login of a later start or after a logout.
+''' </summary>
+Friend Module Registered
+    Public Const UserID As String = "alice@example.org"
+    Public Const Password As String = "secret-one"
+
+    ''' <summary>
+    ''' The download page that the version check after each login reads (Main.DownloadUrl): by
+    ''' default a port of this machine where nothing answers, instead of the distributor's site.
+    ''' </summary>
+    Public Function NoDownloadPage() As String
+        Dim Probe As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        Probe.Start()
+        Dim Port As Integer = CType(Probe.LocalEndpoint, Net.IPEndPoint).Port
+        Probe.Stop()
+        Return "http://127.0.0.1:" & Port & "/"
+    End Function
+
+    Public Function NewUser(Optional DownloadUrl As String = Nothing) As ClientSession
+        Dim Client As New ClientSession()
+        Assert.True(Client.Driver.WaitForForm("RegistrationForm"))
+        Client.Driver.SetValue("Main", "DownloadUrl", If(DownloadUrl, NoDownloadPage()))
+        Client.Driver.SetValue("RegistrationForm", "UserIdentityBox.Text", UserID)
+        Client.Driver.SetValue("RegistrationForm", "PasswordBox.Text", Password)
+        Client.Driver.SetValue("RegistrationForm", "VerifyPasswordBox.Text", Password)
+        Client.Driver.SetValue("RegistrationForm", "FreeButton.Checked", True)
+        Client.Driver.Click("RegistrationForm", "OK")
+        Assert.True(Client.Driver.WaitFor("MainForm", "ContactListBox.Items.Count", 1))
+        Assert.True(Client.Driver.WaitFor("MainForm", "StatusArea.Text", "Ready!"))
+        Return Client
+    End Function
+
+    ''' <summary>Waits until Condition holds: what the client does after a window closes, in files or elsewhere.</summary>
+    Public Function Eventually(Condition As Func(Of Boolean), Optional TimeoutSeconds As Integer = 30) As Boolean
+        Dim Until As Date = Now.AddSeconds(TimeoutSeconds)
+        Do Until Condition()
+            If Now > Until Then Return False
+            Threading.Thread.Sleep(200)
+        Loop
+        Return True
+    End Function
+
+    ''' <summary>Answers the login dialog (at start, or File, Login) with the user's password.</summary>
+    Public Sub LogIn(Driver As ClientDriver, Optional DownloadUrl As String = Nothing)
+        Assert.True(Driver.WaitForForm("LoginForm"))
+        Driver.SetValue("Main", "DownloadUrl", If(DownloadUrl, NoDownloadPage()))
+        Driver.SetValue("LoginForm", "PasswordBox.Text", Password)
+        Driver.Click("LoginForm", "OK")
+        Assert.True(Driver.WaitFor("MainForm", "StatusArea.Text", "Ready!"))
+    End Sub
+End Module
+
+''' <summary>One registered user's client for the tests of a class.</summary>
+Public NotInheritable Class RegisteredClient
+    Implements IDisposable
+
+    Public ReadOnly Client As ClientSession = Registered.NewUser()
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Client.Dispose()
+    End Sub
+End Class
+
+''' <summary>
+''' Settings (Settings, Settings and Save Settings): kept in the user's settings, the values the
+''' Outlook add-in reads written to HKCU\SOFTWARE\BRIROTEC Security\VeldaVik, and the start with
+''' the desktop session as an autostart entry.
+''' </summary>
+Public Class SettingsTests
+    <Fact>
+    Public Sub SettingsAreKeptForTheNextStartAndSavedWhereTheAddinReadsThem()
+        Dim UserFolder As String
+        Dim StartLink As String
+        Using Client = Registered.NewUser()
+            UserFolder = Client.UserFolder
+            StartLink = Path.Combine(UserFolder, ".config", "autostart", "VeldaVik.desktop")
+            Dim UserKey = CType(Client.Driver.GetValue("Main", "UserRegistryKey"), RegistryKey)
+            Assert.Equal("HKEY_CURRENT_USER\SOFTWARE\BRIROTEC Security\VeldaVik", UserKey.Name, ignoreCase:=True)
+
+            Client.Driver.Click("MainForm", "ToolStripSettings")
+            Assert.True(Client.Driver.WaitForForm("SettingsForm"))
+            ' The e-mail start timeout must be greater than the login timeout: nothing is taken.
+            Client.Driver.SetValue("SettingsForm", "LoginTimeoutBox.Value", 45D)
+            Client.Driver.SetValue("SettingsForm", "StartTimeoutBox.Value", 30D)
+            Client.Driver.Click("SettingsForm", "ButtonOK")
+            Assert.True(Client.Driver.WaitFor("SettingsForm", "StatusArea.Text", "Email Start Timeout must be greater than Login Timeout."))
+            Client.Driver.SetValue("SettingsForm", "StartTimeoutBox.Value", 90D)
+            ' A demonstration user is offered the Outlook integration.
+            Assert.True(CBool(Client.Driver.GetValue("SettingsForm", "EmailEnabledBox.Enabled")))
+            For Each Box In {"EmailEnabledBox", "StartWithWindowsBox"}
+                Client.Driver.Click("SettingsForm", Box)
+                Assert.True(Client.Driver.WaitFor("SettingsForm", Box & ".Checked", True))
+            Next
+            Client.Driver.Click("SettingsForm", "ButtonOK")
+            Assert.True(Registered.Eventually(Function() File.Exists(StartLink)))
+            Assert.Contains("VeldaVik.exe""", File.ReadAllText(StartLink))
+            ' Accepted, not saved: the add-in still reads the value written at start.
+            Assert.Equal("False", CStr(UserKey.GetValue("EmailEnabled")))
+
+            Client.Driver.Click("MainForm", "SettingsMenuSave")
+            Assert.True(Client.Driver.WaitFor("MainForm", "StatusArea.Text", "Settings have been saved..."))
+            Assert.Equal("True", CStr(UserKey.GetValue("EmailEnabled")))
+            Assert.Equal("90", CStr(UserKey.GetValue("ClientStartTimeout")))
+
+            ' An accepted change left unsaved: at exit the user is asked, and No drops it.
+            Client.Driver.Click("MainForm", "ToolStripSettings")
+            Assert.True(Client.Driver.WaitForForm("SettingsForm"))
+            Client.Driver.Click("SettingsForm", "StartWithWindowsBox")
+            Assert.True(Client.Driver.WaitFor("SettingsForm", "StartWithWindowsBox.Checked", False))
+            Client.Driver.Click("SettingsForm", "ButtonOK")
+            Assert.True(Registered.Eventually(Function() Not File.Exists(StartLink)))
+            Client.Driver.Click("MainForm", "FileMenuExit")
+            Assert.True(Client.Driver.WaitForForm(""))
+            Client.Driver.SetValue("", "DialogResult", DialogResult.No)
+            Assert.True(Client.Driver.WaitForEnd())
+        End Using
+
+        Using Client As New ClientSession(UserFolder)
+            Registered.LogIn(Client.Driver)
+            Client.Driver.Click("MainForm", "ToolStripSettings")
+            Assert.True(Client.Driver.WaitForForm("SettingsForm"))
+            Assert.True(CBool(Client.Driver.GetValue("SettingsForm", "EmailEnabledBox.Checked")))
+            Assert.True(CBool(Client.Driver.GetValue("SettingsForm", "StartWithWindowsBox.Checked")))
+            Assert.Equal(45D, Client.Driver.GetValue("SettingsForm", "LoginTimeoutBox.Value"))
+        End Using
+    End Sub
+End Class
