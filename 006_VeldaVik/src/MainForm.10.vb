@@ -405,7 +405,8 @@ Partial Public Class MainForm
                         My.Computer.FileSystem.MoveFile(ThisItem, WorkingPath & "\" & Path.GetFileName(ThisItem), Microsoft.VisualBasic.FileIO.UIOption.AllDialogs)
                     Else
                         Util.MyTrace(4, "Copy " & ThisItem & " to " & WorkingPath & "\" & Path.GetFileName(ThisItem))
-                        My.Computer.FileSystem.CopyFile(ThisItem, WorkingPath & "\" & Path.GetFileName(ThisItem), Microsoft.VisualBasic.FileIO.UIOption.AllDialogs)
+                        ' Mono's My.Computer.FileSystem.CopyFile with a UIOption copies a folder.
+                        FileIO.FileSystem.CopyFile(ThisItem, WorkingPath & "\" & Path.GetFileName(ThisItem), Microsoft.VisualBasic.FileIO.UIOption.AllDialogs)
                     End If
                 Next
 

@@ -262,7 +262,8 @@ Partial Public Class MainForm
                         My.Computer.FileSystem.MoveFile(FormatStr, WorkingPath & "\" & IO.Path.GetFileName(FormatStr), FileIO.UIOption.AllDialogs)
                     Else
                         Util.MyTrace(4, ("Copy " & FormatStr & " to " & WorkingPath & "\" & IO.Path.GetFileName(FormatStr)))
-                        My.Computer.FileSystem.CopyFile(FormatStr, WorkingPath & "\" & IO.Path.GetFileName(FormatStr), FileIO.UIOption.AllDialogs)
+                        ' Mono's My.Computer.FileSystem.CopyFile with a UIOption copies a folder.
+                        FileIO.FileSystem.CopyFile(FormatStr, WorkingPath & "\" & IO.Path.GetFileName(FormatStr), FileIO.UIOption.AllDialogs)
                     End If
                 Next
                 If e.Effect = DragDropEffects.Move Then Clipboard.Clear()

@@ -514,8 +514,8 @@ Partial Public Class MainForm
                     WorkingPath = FS.Name
                     ' Drive roots and folders get a trailing backslash. Example: Tag "C:\Data"
                     ' with Text "Reports" gives "C:\Data\Reports", while a root Tag "C:\" is not
-                    ' doubled.
-                    If Not WorkingPath.EndsWith("\") Then WorkingPath &= "\"
+                    ' doubled (nor the root "/" of a Unix file system).
+                    If Not WorkingPath.EndsWith(IO.Path.DirectorySeparatorChar) Then WorkingPath &= "\"
 
                     DisplayWorkingDirectory(WorkingPath)
 
@@ -577,7 +577,7 @@ Partial Public Class MainForm
                 Else
 
                     WorkingPath = FS.Name
-                    If Not WorkingPath.EndsWith("\") Then WorkingPath &= "\"
+                    If Not WorkingPath.EndsWith(IO.Path.DirectorySeparatorChar) Then WorkingPath &= "\"
 
                     DisplayWorkingDirectory(WorkingPath)
 

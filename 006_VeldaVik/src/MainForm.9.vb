@@ -37,6 +37,9 @@ Partial Public Class MainForm
                 FileListItem.SubItems.Add(FileInfo.LastWriteTime)
                 FileListItem.Tag = FileInfo.DirectoryName
             Catch
+                ' The row is added before the size is read, which fails for a file already gone.
+                If FileListItem IsNot Nothing Then FileListItem.Remove()
+                FileListItem = Nothing
             End Try
         End If
         If FileListItem IsNot Nothing Then FileListItem.EnsureVisible()
