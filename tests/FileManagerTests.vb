@@ -16,25 +16,11 @@ Public Class FileManagerTests
         Driver = Client.Driver
     End Sub
 
-    ''' <summary>A new folder with Files (name, text), shown as the working directory (File, Change Working Directory).</summary>
-    Private Function WorkIn(Name As String, ParamArray Files() As String) As String
-        Dim Folder As String = Path.Combine(Client.UserFolder, Name)
-        Directory.CreateDirectory(Path.Combine(Folder, "sub"))
-        For Each FileName As String In Files
-            File.WriteAllText(Path.Combine(Folder, FileName), FileName)
-        Next
-        Driver.Click("MainForm", "FileMenuChangeWorkingDirectory")
-        Driver.AnswerDialog("SelectedPath", Folder)
-        Shows(Folder)
-        Return Folder
+    ''' <summary>The file that copy or cut put on the clipboard.</summary>
+    Private Function OnClipboard() As String
+        Dim Files = CType(Driver.CallAndWait("System.Windows.Forms.Clipboard", "GetFileDropList"), Specialized.StringCollection)
+        Return If(Files Is Nothing OrElse Files.Count = 0, "", Files(0))
     End Function
-
-    ''' <summary>Waits until the list shows Folder (its caption, and the count that ends the listing).</summary>
-    Private Sub Shows(Folder As String)
-        Assert.True(Registered.Eventually(Function() CStr(Driver.GetValue("MainForm", "FilesCaptionBox.Text")) = Folder AndAlso
-                                                     CStr(Driver.GetValue("MainForm", "StatusArea.Text")).EndsWith(" file(s).")),
-                    Folder & " <> " & CStr(Driver.GetValue("MainForm", "FilesCaptionBox.Text")) & ": " & CStr(Driver.GetValue("MainForm", "StatusArea.Text")))
-    End Sub
 
     Private Function IconBytes(Owner As String, MemberPath As String) As Byte()
         Using Bytes As New MemoryStream
@@ -43,47 +29,22 @@ Public Class FileManagerTests
         End Using
     End Function
 
-    Private Function Listed() As String()
-        Return Enumerable.Range(0, CInt(Driver.GetValue("MainForm", "FileListBox.Items.Count"))).
-            Select(Function(Index) CStr(Driver.GetValue("MainForm", "FileListBox.Items(" & Index & ").Text"))).ToArray
-    End Function
-
-    Private Sub SelectOnly(Name As String)
-        Dim Names() As String = Listed()
-        For Index As Integer = 0 To Names.Length - 1
-            Driver.SetValue("MainForm", "FileListBox.Items(" & Index & ").Selected", Names(Index) = Name)
-        Next
-    End Sub
-
-    ''' <summary>The file that copy or cut put on the clipboard.</summary>
-    Private Function OnClipboard() As String
-        Dim Files = CType(Driver.CallAndWait("System.Windows.Forms.Clipboard", "GetFileDropList"), Specialized.StringCollection)
-        Return If(Files Is Nothing OrElse Files.Count = 0, "", Files(0))
-    End Function
-
-    ''' <summary>Right-clicks the list and chooses Item of its menu, holding Shift when asked.</summary>
-    Private Sub Choose(Item As String, Optional Shift As Boolean = False)
-        Driver.ShowContextMenu("MainForm", "FileListBox")
-        If Shift Then Driver.Key("MainForm", "FileListContextMenu", Keys.ShiftKey Or Keys.Shift, Release:=False)
-        Driver.Click("MainForm", Item)
-    End Sub
-
     Private Sub Navigate(Button As String, Folder As String)
         Driver.Click("MainForm", Button)
-        Assert.True(Registered.Eventually(Function() CStr(Driver.GetValue("PTPFunctions", "WorkingPath")) = Folder))
-        Shows(Folder)
+        Assert.True(UserSteps.Eventually(Function() CStr(Driver.GetValue("PTPFunctions", "WorkingPath")) = Folder))
+        UserSteps.Shows(Driver, Folder)
     End Sub
 
     <Fact>
     Public Sub NavigationGoesThroughFoldersTheirHistoryAndTheDrives()
-        Dim Work As String = WorkIn("navigate", "x.txt")
+        Dim Work As String = UserSteps.WorkIn(Client, "navigate", "x.txt")
         Dim SubFolder As String = Work & "\sub"
-        Assert.Equal({"..", "sub", "x.txt"}, Listed())
+        Assert.Equal({"..", "sub", "x.txt"}, UserSteps.Listed(Driver))
 
         ' A folder opens with a click; back, next, up and home follow.
-        SelectOnly("sub")
+        UserSteps.SelectOnly(Driver, "sub")
         Navigate("FileListBox", SubFolder)
-        Assert.Equal({".."}, Listed())
+        Assert.Equal({".."}, UserSteps.Listed(Driver))
         Navigate("ToolStripWorkingDirPrev", Work)
         Navigate("ToolStripWorkingDirNext", SubFolder)
         Navigate("ToolStripUpDirectory", Work)
@@ -96,39 +57,39 @@ Public Class FileManagerTests
         ' A file made outside shows after a refresh.
         File.WriteAllText(Path.Combine(Work, "y.txt"), "")
         Driver.Click("MainForm", "ToolStripRefresh")
-        Assert.True(Registered.Eventually(Function() Listed().Contains("y.txt")))
+        Assert.True(UserSteps.Eventually(Function() UserSteps.Listed(Driver).Contains("y.txt")))
 
         ' Up from the root of the file system lists the drives; a drive opens with a click.
         Driver.Click("MainForm", "FileMenuChangeWorkingDirectory")
         Driver.AnswerDialog("SelectedPath", "/")
-        Shows("/")
+        UserSteps.Shows(Driver, "/")
         Driver.Click("MainForm", "ToolStripUpDirectory")
         Assert.True(Driver.WaitFor("MainForm", "DriveListDisplayed", True))
         Assert.Equal(Environment.MachineName, Driver.GetValue("MainForm", "FilesCaptionBox.Text"))
-        Assert.Contains(" / (/)", Listed())
-        SelectOnly(" / (/)")
+        Assert.Contains(" / (/)", UserSteps.Listed(Driver))
+        UserSteps.SelectOnly(Driver, " / (/)")
         Navigate("FileListBox", "/")
-        Assert.Contains("tmp", Listed())
+        Assert.Contains("tmp", UserSteps.Listed(Driver))
     End Sub
 
     <Fact>
     Public Sub FilesAreCopiedCutPastedAndDeletedOrWiped()
-        Dim Work As String = WorkIn("actions", "copied.txt", "cut.txt", "deleted.txt", "wiped.txt")
+        Dim Work As String = UserSteps.WorkIn(Client, "actions", "copied.txt", "cut.txt", "deleted.txt", "wiped.txt")
 
-        SelectOnly("copied.txt")
-        Choose("FileListContextCopyPath")
+        UserSteps.SelectOnly(Driver, "copied.txt")
+        UserSteps.Choose(Driver, "FileListContextCopyPath")
         Assert.True(Driver.WaitFor("MainForm", "StatusArea.Text", "Done."))
         Assert.Equal(Work & "\copied.txt", Driver.CallAndWait("System.Windows.Forms.Clipboard", "GetText"))
 
         For Each Action In {("copied.txt", "FileListContextCopy"), ("cut.txt", "FileListContextCut")}
-            SelectOnly(Action.Item1)
-            Choose(Action.Item2)
-            Assert.True(Registered.Eventually(Function() OnClipboard() = Work & "\" & Action.Item1))
-            SelectOnly("sub")
+            UserSteps.SelectOnly(Driver, Action.Item1)
+            UserSteps.Choose(Driver, Action.Item2)
+            Assert.True(UserSteps.Eventually(Function() OnClipboard() = Work & "\" & Action.Item1))
+            UserSteps.SelectOnly(Driver, "sub")
             Navigate("FileListBox", Work & "\sub")
             ' With nothing selected, Paste is the menu's only item.
-            Choose("FileListContextPaste")
-            Assert.True(Registered.Eventually(Function() File.Exists(Path.Combine(Work, "sub", Action.Item1))))
+            UserSteps.Choose(Driver, "FileListContextPaste")
+            Assert.True(UserSteps.Eventually(Function() File.Exists(Path.Combine(Work, "sub", Action.Item1))))
             Navigate("ToolStripUpDirectory", Work)
         Next
         Assert.True(File.Exists(Path.Combine(Work, "copied.txt")))
@@ -139,53 +100,53 @@ Public Class FileManagerTests
         For Each Name As String In {"deleted.txt", "wiped.txt"}
             Process.Start("ln", """" & Path.Combine(Work, Name) & """ """ & Path.Combine(Client.UserFolder, Name) & """").WaitForExit()
         Next
-        SelectOnly("deleted.txt")
-        Choose("FileListContextDelete")
+        UserSteps.SelectOnly(Driver, "deleted.txt")
+        UserSteps.Choose(Driver, "FileListContextDelete")
         Assert.True(Driver.WaitFor("MainForm", "StatusArea.Text", "Done."))
-        SelectOnly("wiped.txt")
-        Choose("FileListContextDelete", Shift:=True)
-        Assert.True(Registered.Eventually(Function() Not File.Exists(Path.Combine(Work, "wiped.txt"))))
+        UserSteps.SelectOnly(Driver, "wiped.txt")
+        UserSteps.Choose(Driver, "FileListContextDelete", Shift:=True)
+        Assert.True(UserSteps.Eventually(Function() Not File.Exists(Path.Combine(Work, "wiped.txt"))))
         Assert.False(File.Exists(Path.Combine(Work, "deleted.txt")))
         Assert.Equal("deleted.txt", File.ReadAllText(Path.Combine(Client.UserFolder, "deleted.txt")))
         Assert.Equal(New String(Chr(0), "wiped.txt".Length), File.ReadAllText(Path.Combine(Client.UserFolder, "wiped.txt")))
-        Assert.Equal({"..", "sub", "copied.txt"}, Listed())
+        Assert.Equal({"..", "sub", "copied.txt"}, UserSteps.Listed(Driver))
     End Sub
 
     <Fact>
     Public Sub OpenStartsOnlyApprovedFilesAndNotepadOpensAFile()
-        WorkIn("open", "notes.txt", "report.doc", "setup.sh")
+        UserSteps.WorkIn(Client, "open", "notes.txt", "report.doc", "setup.sh")
 
         ' A script is not opened: the menu item does nothing.
-        SelectOnly("setup.sh")
-        Choose("FileListContextOpen")
+        UserSteps.SelectOnly(Driver, "setup.sh")
+        UserSteps.Choose(Driver, "FileListContextOpen")
         Assert.True(Driver.WaitFor("MainForm", "StatusArea.Text", "Done."))
         ' A document goes to the desktop's program for it; Mono hands a document to none (it
         ' doesn't run xdg-open), so the code's own error path shows the refusal.
-        SelectOnly("report.doc")
-        Choose("FileListContextOpen")
+        UserSteps.SelectOnly(Driver, "report.doc")
+        UserSteps.Choose(Driver, "FileListContextOpen")
         Assert.True(Driver.WaitFor("MainForm", "StatusArea.Text", "Access denied"))
         ' Notepad (the stand-in Notepad.exe, found in the current folder, bin/) opens a file.
-        SelectOnly("notes.txt")
-        Choose("FileListContextNotepad")
+        UserSteps.SelectOnly(Driver, "notes.txt")
+        UserSteps.Choose(Driver, "FileListContextNotepad")
         Assert.True(Driver.WaitFor("MainForm", "StatusArea.Text", "Done."))
         Assert.DoesNotContain("ExceptionForm", Driver.OpenForms())
     End Sub
 
     <Fact>
     Public Sub FilesDraggedInAreMovedOrWithCtrlCopied()
-        Dim Work As String = WorkIn("dropped")
+        Dim Work As String = UserSteps.WorkIn(Client, "dropped")
         Dim Outside As String = Path.Combine(Client.UserFolder, "outside")
         Directory.CreateDirectory(Outside)
         File.WriteAllText(Path.Combine(Outside, "moved.txt"), "")
         File.WriteAllText(Path.Combine(Outside, "copied.txt"), "")
 
         Driver.Drop("MainForm", "FileListBox", {Path.Combine(Outside, "moved.txt")})
-        Assert.True(Registered.Eventually(Function() File.Exists(Path.Combine(Work, "moved.txt"))))
+        Assert.True(UserSteps.Eventually(Function() File.Exists(Path.Combine(Work, "moved.txt"))))
         Assert.False(File.Exists(Path.Combine(Outside, "moved.txt")))
         Driver.Drop("MainForm", "FileListBox", {Path.Combine(Outside, "copied.txt")}, KeyState:=8)
-        Assert.True(Registered.Eventually(Function() File.Exists(Path.Combine(Work, "copied.txt"))))
+        Assert.True(UserSteps.Eventually(Function() File.Exists(Path.Combine(Work, "copied.txt"))))
         Assert.True(File.Exists(Path.Combine(Outside, "copied.txt")))
-        Assert.True(Registered.Eventually(Function() Listed().Contains("moved.txt") AndAlso Listed().Contains("copied.txt")))
+        Assert.True(UserSteps.Eventually(Function() UserSteps.Listed(Driver).Contains("moved.txt") AndAlso UserSteps.Listed(Driver).Contains("copied.txt")))
     End Sub
 
     <Fact>
@@ -196,7 +157,7 @@ Public Class FileManagerTests
         Driver.Click("SettingsForm", "MinimizeToBarBox")
         Assert.True(Driver.WaitFor("SettingsForm", "MinimizeToBarBox.Checked", True))
         Driver.Click("SettingsForm", "ButtonOK")
-        Assert.True(Registered.Eventually(Function() CBool(Driver.GetValue("MainForm", "NotifyIcon.Visible"))))
+        Assert.True(UserSteps.Eventually(Function() CBool(Driver.GetValue("MainForm", "NotifyIcon.Visible"))))
         Driver.Click("MainForm", "SettingsMenuSave")
 
         ' The icon shows whether the user is logged in.
@@ -204,7 +165,7 @@ Public Class FileManagerTests
         Assert.True(Driver.WaitFor("MainForm", "StatusArea.Text", "Not logged in."))
         Dim LoggedOutIcon() As Byte = IconBytes("MainForm", "NotifyIcon.Icon")
         Driver.Click("MainForm", "FileMenuLogin")
-        Registered.LogIn(Driver)
+        UserSteps.LogIn(Driver)
         Assert.Equal(IconBytes("Main", "XIcon"), LoggedOutIcon)
         Assert.Equal(IconBytes("Main", "ProductIcon"), IconBytes("MainForm", "NotifyIcon.Icon"))
 

@@ -3,11 +3,12 @@ Imports Microsoft.Win32
 Imports Xunit
 
 ''' <summary>
-''' A user's first start: the setup, then a Free/Demo registration in the registration dialog,
-''' up to the main window with the user's own contact (the demonstration, behind its licence
-''' check); and the login of a later start or after a logout.
+''' Steps of a user that several tests take: the first start (the setup, then a Free/Demo
+''' registration in the registration dialog, up to the main window with the user's own contact:
+''' the demonstration, behind its licence check), the login of a later start or after a logout,
+''' and the file list's working directory, selection and context menu.
 ''' </summary>
-Friend Module Registered
+Friend Module UserSteps
     Public Const UserID As String = "alice@example.org"
     Public Const Password As String = "secret-one"
 
@@ -23,10 +24,10 @@ Friend Module Registered
         Return "http://127.0.0.1:" & Port & "/"
     End Function
 
-    Public Function NewUser(Optional DownloadUrl As String = Nothing) As ClientSession
+    Public Function NewUser() As ClientSession
         Dim Client As New ClientSession()
         Assert.True(Client.Driver.WaitForForm("RegistrationForm"))
-        Client.Driver.SetValue("Main", "DownloadUrl", If(DownloadUrl, NoDownloadPage()))
+        Client.Driver.SetValue("Main", "DownloadUrl", NoDownloadPage())
         Client.Driver.SetValue("RegistrationForm", "UserIdentityBox.Text", UserID)
         Client.Driver.SetValue("RegistrationForm", "PasswordBox.Text", Password)
         Client.Driver.SetValue("RegistrationForm", "VerifyPasswordBox.Text", Password)
@@ -36,6 +37,15 @@ Friend Module Registered
         Assert.True(Client.Driver.WaitFor("MainForm", "StatusArea.Text", "Ready!"))
         Return Client
     End Function
+
+    ''' <summary>Answers the login dialog (at start, or File, Login) with the user's password.</summary>
+    Public Sub LogIn(Driver As ClientDriver, Optional DownloadUrl As String = Nothing)
+        Assert.True(Driver.WaitForForm("LoginForm"))
+        Driver.SetValue("Main", "DownloadUrl", If(DownloadUrl, NoDownloadPage()))
+        Driver.SetValue("LoginForm", "PasswordBox.Text", Password)
+        Driver.Click("LoginForm", "OK")
+        Assert.True(Driver.WaitFor("MainForm", "StatusArea.Text", "Ready!"))
+    End Sub
 
     ''' <summary>Waits until Condition holds: what the client does after a window closes, in files or elsewhere.</summary>
     Public Function Eventually(Condition As Func(Of Boolean), Optional TimeoutSeconds As Integer = 30) As Boolean
@@ -47,13 +57,43 @@ Friend Module Registered
         Return True
     End Function
 
-    ''' <summary>Answers the login dialog (at start, or File, Login) with the user's password.</summary>
-    Public Sub LogIn(Driver As ClientDriver, Optional DownloadUrl As String = Nothing)
-        Assert.True(Driver.WaitForForm("LoginForm"))
-        Driver.SetValue("Main", "DownloadUrl", If(DownloadUrl, NoDownloadPage()))
-        Driver.SetValue("LoginForm", "PasswordBox.Text", Password)
-        Driver.Click("LoginForm", "OK")
-        Assert.True(Driver.WaitFor("MainForm", "StatusArea.Text", "Ready!"))
+    ''' <summary>A new folder (with a subfolder "sub") holding Files, their names as their text, shown as the working directory (File, Change Working Directory).</summary>
+    Public Function WorkIn(Client As ClientSession, Name As String, ParamArray Files() As String) As String
+        Dim Folder As String = Path.Combine(Client.UserFolder, Name)
+        Directory.CreateDirectory(Path.Combine(Folder, "sub"))
+        For Each FileName As String In Files
+            File.WriteAllText(Path.Combine(Folder, FileName), FileName)
+        Next
+        Client.Driver.Click("MainForm", "FileMenuChangeWorkingDirectory")
+        Client.Driver.AnswerDialog("SelectedPath", Folder)
+        Shows(Client.Driver, Folder)
+        Return Folder
+    End Function
+
+    ''' <summary>Waits until the list shows Folder (its caption, and the count that ends the listing).</summary>
+    Public Sub Shows(Driver As ClientDriver, Folder As String)
+        Assert.True(Eventually(Function() CStr(Driver.GetValue("MainForm", "FilesCaptionBox.Text")) = Folder AndAlso
+                                          CStr(Driver.GetValue("MainForm", "StatusArea.Text")).EndsWith(" file(s).")),
+                    Folder & " <> " & CStr(Driver.GetValue("MainForm", "FilesCaptionBox.Text")) & ": " & CStr(Driver.GetValue("MainForm", "StatusArea.Text")))
+    End Sub
+
+    Public Function Listed(Driver As ClientDriver) As String()
+        Return Enumerable.Range(0, CInt(Driver.GetValue("MainForm", "FileListBox.Items.Count"))).
+            Select(Function(Index) CStr(Driver.GetValue("MainForm", "FileListBox.Items(" & Index & ").Text"))).ToArray
+    End Function
+
+    Public Sub SelectOnly(Driver As ClientDriver, Name As String)
+        Dim Names() As String = Listed(Driver)
+        For Index As Integer = 0 To Names.Length - 1
+            Driver.SetValue("MainForm", "FileListBox.Items(" & Index & ").Selected", Names(Index) = Name)
+        Next
+    End Sub
+
+    ''' <summary>Right-clicks the list and chooses Item of its menu, holding Shift when asked.</summary>
+    Public Sub Choose(Driver As ClientDriver, Item As String, Optional Shift As Boolean = False)
+        Driver.ShowContextMenu("MainForm", "FileListBox")
+        If Shift Then Driver.Key("MainForm", "FileListContextMenu", Keys.ShiftKey Or Keys.Shift, Release:=False)
+        Driver.Click("MainForm", Item)
     End Sub
 End Module
 
@@ -61,7 +101,7 @@ End Module
 Public NotInheritable Class RegisteredClient
     Implements IDisposable
 
-    Public ReadOnly Client As ClientSession = Registered.NewUser()
+    Public ReadOnly Client As ClientSession = UserSteps.NewUser()
 
     Public Sub Dispose() Implements IDisposable.Dispose
         Client.Dispose()
@@ -78,7 +118,7 @@ Public Class SettingsTests
     Public Sub SettingsAreKeptForTheNextStartAndSavedWhereTheAddinReadsThem()
         Dim UserFolder As String
         Dim StartLink As String
-        Using Client = Registered.NewUser()
+        Using Client = UserSteps.NewUser()
             UserFolder = Client.UserFolder
             StartLink = Path.Combine(UserFolder, ".config", "autostart", "VeldaVik.desktop")
             Dim UserKey = CType(Client.Driver.GetValue("Main", "UserRegistryKey"), RegistryKey)
@@ -99,7 +139,7 @@ Public Class SettingsTests
                 Assert.True(Client.Driver.WaitFor("SettingsForm", Box & ".Checked", True))
             Next
             Client.Driver.Click("SettingsForm", "ButtonOK")
-            Assert.True(Registered.Eventually(Function() File.Exists(StartLink)))
+            Assert.True(UserSteps.Eventually(Function() File.Exists(StartLink)))
             Assert.Contains("VeldaVik.exe""", File.ReadAllText(StartLink))
             ' Accepted, not saved: the add-in still reads the value written at start.
             Assert.Equal("False", CStr(UserKey.GetValue("EmailEnabled")))
@@ -115,7 +155,7 @@ Public Class SettingsTests
             Client.Driver.Click("SettingsForm", "StartWithWindowsBox")
             Assert.True(Client.Driver.WaitFor("SettingsForm", "StartWithWindowsBox.Checked", False))
             Client.Driver.Click("SettingsForm", "ButtonOK")
-            Assert.True(Registered.Eventually(Function() Not File.Exists(StartLink)))
+            Assert.True(UserSteps.Eventually(Function() Not File.Exists(StartLink)))
             Client.Driver.Click("MainForm", "FileMenuExit")
             Assert.True(Client.Driver.WaitForForm(""))
             Client.Driver.SetValue("", "DialogResult", DialogResult.No)
@@ -123,7 +163,7 @@ Public Class SettingsTests
         End Using
 
         Using Client As New ClientSession(UserFolder)
-            Registered.LogIn(Client.Driver)
+            UserSteps.LogIn(Client.Driver)
             Client.Driver.Click("MainForm", "ToolStripSettings")
             Assert.True(Client.Driver.WaitForForm("SettingsForm"))
             Assert.True(CBool(Client.Driver.GetValue("SettingsForm", "EmailEnabledBox.Checked")))
