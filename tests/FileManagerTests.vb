@@ -6,14 +6,10 @@ Imports Xunit
 ''' menu, files dragged in, and the tray icon. Each test works in a folder of its own.
 ''' </summary>
 Public Class FileManagerTests
-    Implements IClassFixture(Of RegisteredClient)
-
-    Private ReadOnly Client As ClientSession
-    Private ReadOnly Driver As ClientDriver
+    Inherits WithRegisteredClient
 
     Public Sub New(Fixture As RegisteredClient)
-        Client = Fixture.Client
-        Driver = Client.Driver
+        MyBase.New(Fixture)
     End Sub
 
     ''' <summary>The file that copy or cut put on the clipboard.</summary>

@@ -8,14 +8,10 @@ Imports Xunit
 ''' e-mailed (to the mail pickup folder); the purchase page when the demonstration is used up.
 ''' </summary>
 Public Class HelpAndVersionTests
-    Implements IClassFixture(Of RegisteredClient)
-
-    Private ReadOnly Client As ClientSession
-    Private ReadOnly Driver As ClientDriver
+    Inherits WithRegisteredClient
 
     Public Sub New(Fixture As RegisteredClient)
-        Client = Fixture.Client
-        Driver = Client.Driver
+        MyBase.New(Fixture)
     End Sub
 
     ''' <summary>Waits for the code's own error window (ExceptionForm), returns its message and chooses Continue.</summary>

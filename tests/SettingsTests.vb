@@ -108,6 +108,19 @@ Public NotInheritable Class RegisteredClient
     End Sub
 End Class
 
+''' <summary>Tests that share one registered user's client within their class.</summary>
+Public MustInherit Class WithRegisteredClient
+    Implements IClassFixture(Of RegisteredClient)
+
+    Protected ReadOnly Client As ClientSession
+    Protected ReadOnly Driver As ClientDriver
+
+    Protected Sub New(Fixture As RegisteredClient)
+        Client = Fixture.Client
+        Driver = Client.Driver
+    End Sub
+End Class
+
 ''' <summary>
 ''' Settings (Settings, Settings and Save Settings): kept in the user's settings, the values the
 ''' Outlook add-in reads written to HKCU\SOFTWARE\BRIROTEC Security\VeldaVik, and the start with
