@@ -208,7 +208,8 @@ Public NotInheritable Class ClientDriver
     ''' </summary>
     Public Sub Click(FormName As String, ControlName As String)
         Dim Target As Object = OnUI(Function() Resolve(Owner(FormName), ControlName))
-        AsUser(FindForm(FormName), Sub()
+        Dim Form As Form = FindForm(FormName)
+        AsUser(Form, Sub()
                                                If TypeOf Target Is ToolStripItem Then
                                                    ' An item of a context menu is reached by opening the menu on its control first.
                                                    Dim Menu = TryCast(CType(Target, ToolStripItem).Owner, ContextMenuStrip)

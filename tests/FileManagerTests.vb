@@ -158,10 +158,10 @@ Public Class FileManagerTests
 
         ' The icon shows whether the user is logged in.
         Driver.Click("MainForm", "ToolStripLogout")
-        Assert.True(Driver.WaitFor("MainForm", "StatusArea.Text", "Not logged in."))
+        Assert.True(Driver.WaitFor("MainForm", "ToolStripLogout.Enabled", False))
         Dim LoggedOutIcon() As Byte = IconBytes("MainForm", "NotifyIcon.Icon")
         Driver.Click("MainForm", "FileMenuLogin")
-        UserSteps.LogIn(Driver)
+        Users.LogIn(Client, Correspondents.Password)
         Assert.Equal(IconBytes("Main", "XIcon"), LoggedOutIcon)
         Assert.Equal(IconBytes("Main", "ProductIcon"), IconBytes("MainForm", "NotifyIcon.Icon"))
 

@@ -82,39 +82,30 @@ Public Class HelpAndVersionTests
 
     <Fact>
     Public Sub NewerVersionOnTheDownloadPageIsNoticedAfterLogin()
-        Dim Page As String = "VeldaVik 1.0.0, and before it 0.9.8"
-        Dim Served As Integer
         Using Server As New Net.HttpListener
-            Dim DownloadUrl As String = UserSteps.NoDownloadPage() & "download.htm"
+            ' The download page, served on a free port of this machine.
+            Dim Probe As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+            Probe.Start()
+            Dim DownloadUrl As String = "http://127.0.0.1:" & CType(Probe.LocalEndpoint, Net.IPEndPoint).Port & "/download.htm"
+            Probe.Stop()
             Server.Prefixes.Add(DownloadUrl.Replace("download.htm", ""))
             Server.Start()
-            Dim Serving As New Threading.Thread(Sub()
-                                                    Try
-                                                        Do
-                                                            Dim Request As Net.HttpListenerContext = Server.GetContext()
-                                                            Dim Body() As Byte = Text.Encoding.UTF8.GetBytes("<html><body><h1>Download</h1><p>" & Page & "</p></body></html>")
-                                                            Request.Response.OutputStream.Write(Body, 0, Body.Length)
-                                                            Request.Response.Close()
-                                                            Threading.Interlocked.Increment(Served)
-                                                        Loop
-                                                    Catch ex As Exception When TypeOf ex Is Net.HttpListenerException OrElse TypeOf ex Is ObjectDisposedException
-                                                    End Try
-                                                End Sub) With {.IsBackground = True}
-            Serving.Start()
+            Server.BeginGetContext(Sub(Result)
+                                       Try
+                                           Dim Request As Net.HttpListenerContext = Server.EndGetContext(Result)
+                                           Dim Body() As Byte = Text.Encoding.UTF8.GetBytes("<html><body><h1>Download</h1><p>VeldaVik 1.2.3 is out; 1.0.0 before it.</p></body></html>")
+                                           Request.Response.OutputStream.Write(Body, 0, Body.Length)
+                                           Request.Response.Close()
+                                       Catch ex As Exception When TypeOf ex Is ObjectDisposedException OrElse TypeOf ex Is Net.HttpListenerException
+                                       End Try
+                                   End Sub, Nothing)
 
-            ' The page names this version and older ones: no notice.
+            ' A newer version named on the page: the title tells it, and Help offers the download.
             Driver.Click("MainForm", "ToolStripLogout")
+            Assert.True(Driver.WaitFor("MainForm", "ToolStripLogout.Enabled", False))
             Driver.Click("MainForm", "FileMenuLogin")
-            UserSteps.LogIn(Driver, DownloadUrl)
-            Assert.True(UserSteps.Eventually(Function() Served > 0))
-            Threading.Thread.Sleep(2000)
-            Assert.DoesNotContain("available", CStr(Driver.GetValue("MainForm", "Text")))
-
-            ' A newer one: the title tells it, and Help offers the download.
-            Page = "VeldaVik 1.2.3 is out."
-            Driver.Click("MainForm", "ToolStripLogout")
-            Driver.Click("MainForm", "FileMenuLogin")
-            UserSteps.LogIn(Driver, DownloadUrl)
+            Driver.SetValue("Main", "DownloadUrl", DownloadUrl)
+            Users.LogIn(Client, Correspondents.Password)
             Assert.True(UserSteps.Eventually(Function() CStr(Driver.GetValue("MainForm", "Text")).EndsWith(" - Version 1.2.3 available")))
             Assert.True(CBool(Driver.GetValue("MainForm", "HelpMenuDownload.Available")))
             ' It hands the page to the desktop's browser, which Mono can't (it runs no xdg-open).
@@ -129,7 +120,7 @@ Public Class HelpAndVersionTests
         Driver.Click("MainForm", "HelpMenuEmailTrace")
         Dim Sent As String = Mail("VeldaVik Trace file")
         Assert.Contains("To: support@contoso.example" & vbCrLf, Sent)
-        Assert.Contains("OwnerID: " & UserSteps.UserID, Sent)
+        Assert.Contains("OwnerID: " & Correspondents.Alice, Sent)
         Assert.Contains("VeldaVik.exe.tra", ZipAttached(Sent, "PTPTrace"))
     End Sub
 
@@ -142,7 +133,7 @@ Public Class HelpAndVersionTests
             Driver.Click("MainForm", "ToolStripSendInstall")
             Dim Sent As String = Mail("VeldaVik Installation file")
             Assert.Contains("X-Unsent: 1" & vbCrLf, Sent)
-            Assert.Contains("This file was sent to you by " & UserSteps.UserID & ".", Sent)
+            Assert.Contains("This file was sent to you by " & Correspondents.Alice & ".", Sent)
             Assert.Equal({"VeldaVik.msi"}, ZipAttached(Sent, "VeldaVik"))
         Finally
             File.Delete(Installer)

@@ -3,49 +3,17 @@ Imports Microsoft.Win32
 Imports Xunit
 
 ''' <summary>
-''' Steps of a user that several tests take: the first start (the setup, then a Free/Demo
-''' registration in the registration dialog, up to the main window with the user's own contact:
-''' the demonstration, behind its licence check), the login of a later start or after a logout,
-''' and the file list's working directory, selection and context menu.
+''' Steps of the tests of the settings, the file list and the Help menu, beside Users': a user
+''' registered (Correspondents.Alice) up to the main window's "Ready!", and the file list's
+''' working directory, selection and context menu.
 ''' </summary>
 Friend Module UserSteps
-    Public Const UserID As String = "alice@example.org"
-    Public Const Password As String = "secret-one"
-
-    ''' <summary>
-    ''' The download page that the version check after each login reads (Main.DownloadUrl): by
-    ''' default a port of this machine where nothing answers, instead of the distributor's site.
-    ''' </summary>
-    Public Function NoDownloadPage() As String
-        Dim Probe As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
-        Probe.Start()
-        Dim Port As Integer = CType(Probe.LocalEndpoint, Net.IPEndPoint).Port
-        Probe.Stop()
-        Return "http://127.0.0.1:" & Port & "/"
-    End Function
-
     Public Function NewUser() As ClientSession
-        Dim Client As New ClientSession()
-        Assert.True(Client.Driver.WaitForForm("RegistrationForm"))
-        Client.Driver.SetValue("Main", "DownloadUrl", NoDownloadPage())
-        Client.Driver.SetValue("RegistrationForm", "UserIdentityBox.Text", UserID)
-        Client.Driver.SetValue("RegistrationForm", "PasswordBox.Text", Password)
-        Client.Driver.SetValue("RegistrationForm", "VerifyPasswordBox.Text", Password)
-        Client.Driver.SetValue("RegistrationForm", "FreeButton.Checked", True)
-        Client.Driver.Click("RegistrationForm", "OK")
-        Assert.True(Client.Driver.WaitFor("MainForm", "ContactListBox.Items.Count", 1))
+        Dim Client As ClientSession = Users.StartClient()
+        Users.RegisterUser(Client, Correspondents.Alice, Correspondents.Password)
         Assert.True(Client.Driver.WaitFor("MainForm", "StatusArea.Text", "Ready!"))
         Return Client
     End Function
-
-    ''' <summary>Answers the login dialog (at start, or File, Login) with the user's password.</summary>
-    Public Sub LogIn(Driver As ClientDriver, Optional DownloadUrl As String = Nothing)
-        Assert.True(Driver.WaitForForm("LoginForm"))
-        Driver.SetValue("Main", "DownloadUrl", If(DownloadUrl, NoDownloadPage()))
-        Driver.SetValue("LoginForm", "PasswordBox.Text", Password)
-        Driver.Click("LoginForm", "OK")
-        Assert.True(Driver.WaitFor("MainForm", "StatusArea.Text", "Ready!"))
-    End Sub
 
     ''' <summary>Waits until Condition holds: what the client does after a window closes, in files or elsewhere.</summary>
     Public Function Eventually(Condition As Func(Of Boolean), Optional TimeoutSeconds As Integer = 30) As Boolean
@@ -175,8 +143,8 @@ Public Class SettingsTests
             Assert.True(Client.Driver.WaitForEnd())
         End Using
 
-        Using Client As New ClientSession(UserFolder)
-            UserSteps.LogIn(Client.Driver)
+        Using Client As ClientSession = Users.StartClient(UserFolder)
+            Users.LogIn(Client, Correspondents.Password)
             Client.Driver.Click("MainForm", "ToolStripSettings")
             Assert.True(Client.Driver.WaitForForm("SettingsForm"))
             Assert.True(CBool(Client.Driver.GetValue("SettingsForm", "EmailEnabledBox.Checked")))
