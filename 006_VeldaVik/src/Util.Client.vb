@@ -341,8 +341,12 @@ Partial Module Util
     ''' Puts files on the clipboard as a file drop with its "Preferred DropEffect" (copy or cut).
     ''' </summary>
     Public Sub PutFilesOnClipboard(ByVal Files() As String, ByVal Effect As DragDropEffects)
-        Dim Data As New DataObject(DataFormats.FileDrop, Files)
+        Dim Data As New DataObject
+        Dim FileList As New Specialized.StringCollection
 
+        ' Set as a list, the form in which Clipboard.GetFileDropList reads it back.
+        FileList.AddRange(Files)
+        Data.SetFileDropList(FileList)
         Data.SetData("Preferred DropEffect", New MemoryStream(BitConverter.GetBytes(CInt(Effect))))
         Clipboard.SetDataObject(Data, True)
     End Sub
