@@ -56,6 +56,8 @@ Public NotInheritable Class ClientSession
             StartInfo.RedirectStandardInput = True
             StartInfo.WorkingDirectory = Programs.BinPath
             StartInfo.EnvironmentVariables("MONO_IOMAP") = "all"
+            ' The user's home, where Mono keeps the user's registry (HKEY_CURRENT_USER).
+            StartInfo.EnvironmentVariables("HOME") = UserFolder
             Host = Process.Start(StartInfo)
             If Not ChannelServices.RegisteredChannels.OfType(Of IpcClientChannel).Any Then ChannelServices.RegisterChannel(New IpcClientChannel(), False)
             Driver = CType(Activator.GetObject(GetType(ClientDriver), "ipc://" & Channel & "/ClientDriver"), ClientDriver)

@@ -68,7 +68,7 @@ Partial Public Class AddinModule
     '----- Add-In Express event handlers
     Private Sub AddinModule_AddinInitialize(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.AddinInitialize
 
-        Me.VeldaVikExePath = Path.GetDirectoryName(Util.MyAssembly.Location) + "\" + Util.AssemblyProduct + ".exe"
+        Me.VeldaVikExePath = Path.Combine(Path.GetDirectoryName(Util.MyAssembly.Location), Util.AssemblyProduct + ".exe")
         Me.DalveLixDllPath = Path.GetDirectoryName(Util.MyAssembly.Location) + "\" + "DalveLix.dll"
 
         Me.PTPTempDirectory = My.Computer.FileSystem.SpecialDirectories.Temp + "\" + Util.AssemblyProduct + "\"
