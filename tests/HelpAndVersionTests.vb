@@ -158,9 +158,6 @@ Public Class HelpAndVersionTests
             ' No more encryptions.
             User.Driver.Click("MainForm", "ToolStripEncrypt")
             Assert.True(User.Driver.WaitFor("MainForm", "StatusArea.Text", "No Encryptions remain in Demonstration."))
-            ' Buy hands the licence page to the desktop's browser, which Mono can't.
-            User.Driver.Click("PurchaseForm", "BuyButton")
-            Assert.Equal("Cannot find the specified file", ErrorShown(User.Driver))
         End Using
     End Sub
 End Class

@@ -110,8 +110,8 @@ Public Class OutlookAddinTests
         Finally
             EndProcesses(Path.Combine(Programs.BinPath, "OutlookHost.exe"))
         End Try
-        ' The client, logged in, took both calls; they end when it does.
-        Assert.Equal(2, Regex.Matches(ClientTrace(), "OnContextMenuOperation: checklicense=\n.*dir=\n.*execute=True").Count)
+        ' The client, logged in, took both calls (whose trace lines may interleave); they end when it does.
+        Assert.Equal(2, Regex.Matches(ClientTrace(), "OnContextMenuOperation: checklicense=").Count)
         For Each Output As String In Jobs.Select(Function(Job) Job.Result)
             Assert.Contains("Client did not respond.", Output)
         Next
@@ -199,6 +199,7 @@ Public NotInheritable Class OutlookUser
             Client.Driver.Click("MainForm", "ToolStripSettings")
             Assert.True(Client.Driver.WaitForForm("SettingsForm"))
             Client.Driver.Click("SettingsForm", "EmailEnabledBox")
+            Assert.True(Client.Driver.WaitFor("SettingsForm", "EmailEnabledBox.Checked", True))
             ' The shortest wait for a client that the add-in starts.
             Client.Driver.SetValue("SettingsForm", "LoginTimeoutBox.Value", 10D)
             Client.Driver.SetValue("SettingsForm", "StartTimeoutBox.Value", 10D)
@@ -208,7 +209,8 @@ Public NotInheritable Class OutlookUser
             ' Mono writes a change of the registry to its file a few seconds later.
             Dim Values As String = Path.Combine(User.Folder, ".mono", "registry", "CurrentUser", "software", "brirotec security", "veldavik", "values.xml")
             Dim Until As Date = Now.AddSeconds(30)
-            Do Until File.Exists(Values) AndAlso File.ReadAllText(Values).Contains("<value name=""EmailEnabled""" & vbLf & "type=""string"">True</value>") OrElse Now > Until
+            Do Until File.Exists(Values) AndAlso File.ReadAllText(Values).Contains("<value name=""EmailEnabled""" & vbLf & "type=""string"">True</value>")
+                Assert.True(Now < Until, "EmailEnabled is written")
                 Threading.Thread.Sleep(200)
             Loop
         End Using
