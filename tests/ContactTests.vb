@@ -110,14 +110,14 @@ Public Class ContactTests
             Dim Exported As String = Path.Combine(Folders(0), "work", "contacts.ptpc")
             LogIn(Client, "secret-one")
             Client.Driver.Click("MainForm", "FileMenuExportContacts")
-            AnswerFileDialog(Client, "SaveFileDialog", Exported)
+            AnswerFileDialog(Client.Driver, "SaveFileDialog", Exported)
             Assert.True(Client.Driver.WaitFor("MainForm", "StatusArea.Text", "Done."))
             Assert.True(File.Exists(Exported))
             Client.Driver.SetValue("MainForm", "ContactListBox.Items(1).Selected", True)
             DeleteSelected(Client)
             Assert.True(Client.Driver.WaitFor("MainForm", "ContactListBox.Items.Count", 1))
             Client.Driver.Click("MainForm", "FileMenuImportContacts")
-            AnswerFileDialog(Client, "OpenFileDialog", Exported)
+            AnswerFileDialog(Client.Driver, "OpenFileDialog", Exported)
             Assert.True(Client.Driver.WaitFor("MainForm", "StatusArea.Text", "Done. 1 Contacts updated."))
             Assert.Equal("bob@example.org", Client.Driver.GetValue("MainForm", "ContactListBox.Items(1).Text"))
             ' Another bob@example.org replaces him; the exported one is then another person (49).
@@ -127,7 +127,7 @@ Public Class ContactTests
             DecryptReceived(Client, OtherBob)
             Dim OtherCode As Object = Client.Driver.GetValue("PTPFunctions", "PTPContacts(1).IdentityCode")
             Client.Driver.Click("MainForm", "FileMenuImportContacts")
-            AnswerFileDialog(Client, "OpenFileDialog", Exported)
+            AnswerFileDialog(Client.Driver, "OpenFileDialog", Exported)
             Assert.True(Client.Driver.WaitForForm("MessageForm"))
             Assert.Contains("already exists", CStr(Client.Driver.GetValue("MessageForm", "MessageBox.Text")))
             Client.Driver.Click("MessageForm", "ButtonLayoutPanel.Controls(0)")
@@ -197,12 +197,5 @@ Public Class ContactTests
         Client.Driver.Click("MainForm", "ContactListMenuDelete")
         Assert.True(Client.Driver.WaitForForm("MessageForm"))
         Client.Driver.Click("MessageForm", "ButtonLayoutPanel.Controls(0)")
-    End Sub
-
-    ''' <summary>Types a full file name into the open file dialog and clicks its Open or Save button.</summary>
-    Private Shared Sub AnswerFileDialog(Client As ClientSession, DialogName As String, FileName As String)
-        Assert.True(Client.Driver.WaitFor("MainForm", DialogName & ".fileNameComboBox.Visible", True))
-        Client.Driver.SetValue("MainForm", DialogName & ".fileNameComboBox.Text", FileName)
-        Client.Driver.Click("MainForm", DialogName & ".openSaveButton")
     End Sub
 End Class

@@ -35,12 +35,12 @@ Public Class FileManagerTests
     Public Sub NavigationGoesThroughFoldersTheirHistoryAndTheDrives()
         Dim Work As String = UserSteps.WorkIn(Client, "navigate", "x.txt")
         Dim SubFolder As String = Work & "\sub"
-        Assert.Equal({"..", "sub", "x.txt"}, UserSteps.Listed(Driver))
+        Assert.Equal({"..", "sub", "x.txt"}, Items(Driver, "FileListBox"))
 
         ' A folder opens with a click; back, next, up and home follow.
-        UserSteps.SelectOnly(Driver, "sub")
+        SelectOnly(Driver, "FileListBox", "sub")
         Navigate("FileListBox", SubFolder)
-        Assert.Equal({".."}, UserSteps.Listed(Driver))
+        Assert.Equal({".."}, Items(Driver, "FileListBox"))
         Navigate("ToolStripWorkingDirPrev", Work)
         Navigate("ToolStripWorkingDirNext", SubFolder)
         Navigate("ToolStripUpDirectory", Work)
@@ -53,7 +53,7 @@ Public Class FileManagerTests
         ' A file made outside shows after a refresh.
         File.WriteAllText(Path.Combine(Work, "y.txt"), "")
         Driver.Click("MainForm", "ToolStripRefresh")
-        Assert.True(UserSteps.Eventually(Function() UserSteps.Listed(Driver).Contains("y.txt")))
+        Assert.True(UserSteps.Eventually(Function() Items(Driver, "FileListBox").Contains("y.txt")))
 
         ' Up from the root of the file system lists the drives; a drive opens with a click.
         Driver.Click("MainForm", "FileMenuChangeWorkingDirectory")
@@ -62,26 +62,26 @@ Public Class FileManagerTests
         Driver.Click("MainForm", "ToolStripUpDirectory")
         Assert.True(Driver.WaitFor("MainForm", "DriveListDisplayed", True))
         Assert.Equal(Environment.MachineName, Driver.GetValue("MainForm", "FilesCaptionBox.Text"))
-        Assert.Contains(" / (/)", UserSteps.Listed(Driver))
-        UserSteps.SelectOnly(Driver, " / (/)")
+        Assert.Contains(" / (/)", Items(Driver, "FileListBox"))
+        SelectOnly(Driver, "FileListBox", " / (/)")
         Navigate("FileListBox", "/")
-        Assert.Contains("tmp", UserSteps.Listed(Driver))
+        Assert.Contains("tmp", Items(Driver, "FileListBox"))
     End Sub
 
     <Fact>
     Public Sub FilesAreCopiedCutPastedAndDeletedOrWiped()
         Dim Work As String = UserSteps.WorkIn(Client, "actions", "copied.txt", "cut.txt", "deleted.txt", "wiped.txt")
 
-        UserSteps.SelectOnly(Driver, "copied.txt")
+        SelectOnly(Driver, "FileListBox", "copied.txt")
         UserSteps.Choose(Driver, "FileListContextCopyPath")
         Assert.True(Driver.WaitFor("MainForm", "StatusArea.Text", "Done."))
         Assert.Equal(Work & "\copied.txt", Driver.CallAndWait("System.Windows.Forms.Clipboard", "GetText"))
 
         For Each Action In {("copied.txt", "FileListContextCopy"), ("cut.txt", "FileListContextCut")}
-            UserSteps.SelectOnly(Driver, Action.Item1)
+            SelectOnly(Driver, "FileListBox", Action.Item1)
             UserSteps.Choose(Driver, Action.Item2)
             Assert.True(UserSteps.Eventually(Function() OnClipboard() = Work & "\" & Action.Item1))
-            UserSteps.SelectOnly(Driver, "sub")
+            SelectOnly(Driver, "FileListBox", "sub")
             Navigate("FileListBox", Work & "\sub")
             ' With nothing selected, Paste is the menu's only item.
             UserSteps.Choose(Driver, "FileListContextPaste")
@@ -96,16 +96,16 @@ Public Class FileManagerTests
         For Each Name As String In {"deleted.txt", "wiped.txt"}
             Process.Start("ln", """" & Path.Combine(Work, Name) & """ """ & Path.Combine(Client.UserFolder, Name) & """").WaitForExit()
         Next
-        UserSteps.SelectOnly(Driver, "deleted.txt")
+        SelectOnly(Driver, "FileListBox", "deleted.txt")
         UserSteps.Choose(Driver, "FileListContextDelete")
         Assert.True(Driver.WaitFor("MainForm", "StatusArea.Text", "Done."))
-        UserSteps.SelectOnly(Driver, "wiped.txt")
+        SelectOnly(Driver, "FileListBox", "wiped.txt")
         UserSteps.Choose(Driver, "FileListContextDelete", Shift:=True)
         Assert.True(UserSteps.Eventually(Function() Not File.Exists(Path.Combine(Work, "wiped.txt"))))
         Assert.False(File.Exists(Path.Combine(Work, "deleted.txt")))
         Assert.Equal("deleted.txt", File.ReadAllText(Path.Combine(Client.UserFolder, "deleted.txt")))
         Assert.Equal(New String(Chr(0), "wiped.txt".Length), File.ReadAllText(Path.Combine(Client.UserFolder, "wiped.txt")))
-        Assert.Equal({"..", "sub", "copied.txt"}, UserSteps.Listed(Driver))
+        Assert.Equal({"..", "sub", "copied.txt"}, Items(Driver, "FileListBox"))
     End Sub
 
     <Fact>
@@ -113,16 +113,16 @@ Public Class FileManagerTests
         UserSteps.WorkIn(Client, "open", "notes.txt", "report.doc", "setup.sh")
 
         ' A script is not opened: the menu item does nothing.
-        UserSteps.SelectOnly(Driver, "setup.sh")
+        SelectOnly(Driver, "FileListBox", "setup.sh")
         UserSteps.Choose(Driver, "FileListContextOpen")
         Assert.True(Driver.WaitFor("MainForm", "StatusArea.Text", "Done."))
         ' A document goes to the desktop's program for it; Mono hands a document to none (it
         ' doesn't run xdg-open), so the code's own error path shows the refusal.
-        UserSteps.SelectOnly(Driver, "report.doc")
+        SelectOnly(Driver, "FileListBox", "report.doc")
         UserSteps.Choose(Driver, "FileListContextOpen")
         Assert.True(Driver.WaitFor("MainForm", "StatusArea.Text", "Access denied"))
         ' Notepad (the stand-in Notepad.exe, found in the current folder, bin/) opens a file.
-        UserSteps.SelectOnly(Driver, "notes.txt")
+        SelectOnly(Driver, "FileListBox", "notes.txt")
         UserSteps.Choose(Driver, "FileListContextNotepad")
         Assert.True(Driver.WaitFor("MainForm", "StatusArea.Text", "Done."))
         Assert.DoesNotContain("ExceptionForm", Driver.OpenForms())
@@ -142,7 +142,7 @@ Public Class FileManagerTests
         Driver.Drop("MainForm", "FileListBox", {Path.Combine(Outside, "copied.txt")}, KeyState:=8)
         Assert.True(UserSteps.Eventually(Function() File.Exists(Path.Combine(Work, "copied.txt"))))
         Assert.True(File.Exists(Path.Combine(Outside, "copied.txt")))
-        Assert.True(UserSteps.Eventually(Function() UserSteps.Listed(Driver).Contains("moved.txt") AndAlso UserSteps.Listed(Driver).Contains("copied.txt")))
+        Assert.True(UserSteps.Eventually(Function() Items(Driver, "FileListBox").Contains("moved.txt") AndAlso Items(Driver, "FileListBox").Contains("copied.txt")))
     End Sub
 
     <Fact>

@@ -147,7 +147,7 @@ Public Class HelpAndVersionTests
             UserSteps.WorkIn(User, "purchase", Files)
             ' Each encryption uses one of the ten demonstration operations the setup recorded.
             For Index As Integer = 1 To 10
-                UserSteps.SelectOnly(User.Driver, Files(Index - 1))
+                SelectOnly(User.Driver, "FileListBox", Files(Index - 1))
                 UserSteps.Choose(User.Driver, "FileListContextAdd")
                 Assert.True(User.Driver.WaitFor("MainForm", "ProcessingListBox.Items.Count", 1))
                 User.Driver.Click("MainForm", "ToolStripEncrypt")

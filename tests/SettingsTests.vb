@@ -45,18 +45,6 @@ Friend Module UserSteps
                     Folder & " <> " & CStr(Driver.GetValue("MainForm", "FilesCaptionBox.Text")) & ": " & CStr(Driver.GetValue("MainForm", "StatusArea.Text")))
     End Sub
 
-    Public Function Listed(Driver As ClientDriver) As String()
-        Return Enumerable.Range(0, CInt(Driver.GetValue("MainForm", "FileListBox.Items.Count"))).
-            Select(Function(Index) CStr(Driver.GetValue("MainForm", "FileListBox.Items(" & Index & ").Text"))).ToArray
-    End Function
-
-    Public Sub SelectOnly(Driver As ClientDriver, Name As String)
-        Dim Names() As String = Listed(Driver)
-        For Index As Integer = 0 To Names.Length - 1
-            Driver.SetValue("MainForm", "FileListBox.Items(" & Index & ").Selected", Names(Index) = Name)
-        Next
-    End Sub
-
     ''' <summary>Right-clicks the list and chooses Item of its menu, holding Shift when asked.</summary>
     Public Sub Choose(Driver As ClientDriver, Item As String, Optional Shift As Boolean = False)
         Driver.ShowContextMenu("MainForm", "FileListBox")

@@ -24,6 +24,26 @@ Public Module Users
         Assert.True(Client.Driver.WaitFor("MainForm", "ToolStripLogout.Enabled", True))
     End Sub
 
+    ''' <summary>The texts of a list's items.</summary>
+    Public Function Items(Driver As ClientDriver, List As String) As String()
+        Return Enumerable.Range(0, CInt(Driver.GetValue("MainForm", List & ".Items.Count"))).Select(Function(Index) CStr(Driver.GetValue("MainForm", List & ".Items(" & Index & ").Text"))).ToArray
+    End Function
+
+    ''' <summary>Selects the items of a list that show Text, and no others.</summary>
+    Public Sub SelectOnly(Driver As ClientDriver, List As String, Text As String)
+        Dim Names() As String = Items(Driver, List)
+        For Index As Integer = 0 To Names.Length - 1
+            Driver.SetValue("MainForm", List & ".Items(" & Index & ").Selected", Names(Index) = Text)
+        Next
+    End Sub
+
+    ''' <summary>Types a full file name into the open file dialog and clicks its Open or Save button.</summary>
+    Public Sub AnswerFileDialog(Driver As ClientDriver, DialogName As String, FileName As String)
+        Assert.True(Driver.WaitFor("MainForm", DialogName & ".fileNameComboBox.Visible", True))
+        Driver.SetValue("MainForm", DialogName & ".fileNameComboBox.Text", FileName)
+        Driver.Click("MainForm", DialogName & ".openSaveButton")
+    End Sub
+
     ''' <summary>Logs in at a later start.</summary>
     Public Sub LogIn(Client As ClientSession, Password As String)
         Assert.True(Client.Driver.WaitForForm("LoginForm"))

@@ -127,7 +127,7 @@ Public Class VaultTests
         Using Client As New ClientSession(UserFolder, "/vault=" & Copy)
             LogIn(Client, Password)
             Assert.True(Client.Driver.WaitFor("MainForm", "StatusArea.Text", "1 file(s) in Vault."))
-            Assert.Equal({"letter.txt"}, VaultSteps.Items(Client.Driver, "ProcessingListBox"))
+            Assert.Equal({"letter.txt"}, Items(Client.Driver, "ProcessingListBox"))
             VaultSteps.Idle(Client.Driver)
         End Using
     End Sub
@@ -155,18 +155,18 @@ Public Class VaultTests
             Assert.True(File.Exists(Path.Combine(DataFolder, "Backup", "Backup.ptpdb")))
             VaultSteps.Idle(D)
             D.Click("MainForm", "FileMenuExportDatabase")
-            VaultSteps.AnswerFileDialog(D, "SaveFileDialog", Exported)
+            AnswerFileDialog(D, "SaveFileDialog", Exported)
             LogIn(Client, Password)
             VaultSteps.Idle(D)
             File.Delete(Path.Combine(DataFolder, "Vault.ptpv"))
             ' File > Import, confirmed: the vault and the contacts are back after the login.
             D.Click("MainForm", "FileMenuImportDatabase")
-            VaultSteps.AnswerFileDialog(D, "OpenFileDialog", Exported)
+            AnswerFileDialog(D, "OpenFileDialog", Exported)
             Assert.StartsWith("Importing a Database will OVERWRITE", VaultSteps.Answer(D))
             LogIn(Client, Password)
             VaultSteps.Idle(D)
             Assert.Equal("Ready!", D.GetValue("MainForm", "StatusArea.Text"))
-            Assert.Equal({UserId, "bob@example.org"}, VaultSteps.Items(D, "ContactListBox"))
+            Assert.Equal({UserId, "bob@example.org"}, Items(D, "ContactListBox"))
             Assert.Equal({"Data Vault ReadMe.txt", "letter.txt"}, VaultSteps.ToggleVault(D))
             VaultSteps.ToggleVault(D)
             ' Backup on exit, set in the settings.
@@ -205,7 +205,7 @@ Public Class VaultTests
             Client.Driver.Click("LoginForm", "OK")
             Assert.True(Client.Driver.WaitFor("LoginForm", "StatusArea.Text", "(15) Unrecognized Password, please try again."))
             LogIn(Client, "secret-two")
-            Assert.Equal({UserId}, VaultSteps.Items(Client.Driver, "ContactListBox"))
+            Assert.Equal({UserId}, Items(Client.Driver, "ContactListBox"))
         End Using
     End Sub
 End Class
@@ -228,17 +228,10 @@ Friend Module VaultSteps
         Return Client
     End Function
 
-    Friend Function Items(D As ClientDriver, List As String) As String()
-        Return Enumerable.Range(0, CInt(D.GetValue("MainForm", List & ".Items.Count"))).Select(Function(Index) CStr(D.GetValue("MainForm", List & ".Items(" & Index & ").Text"))).ToArray
-    End Function
-
     ''' <summary>Selects the one item of a list that shows Text.</summary>
     Friend Sub SelectItem(D As ClientDriver, List As String, Text As String)
-        Dim Names() As String = Items(D, List)
-        Assert.Contains(Text, Names)
-        For Index As Integer = 0 To Names.Length - 1
-            D.SetValue("MainForm", List & ".Items(" & Index & ").Selected", Names(Index) = Text)
-        Next
+        Assert.Contains(Text, Items(D, List))
+        SelectOnly(D, List, Text)
     End Sub
 
     ''' <summary>Answers the message box that is open with its default button and returns its text.</summary>
@@ -255,13 +248,6 @@ Friend Module VaultSteps
         D.SetValue("MainForm", "ProcessingListBox.item_control.edit_text_box.Text", Text)
         D.CallAndWait("MainForm", "ProcessingListBox.item_control.edit_text_box.Focus")
         D.Invoke("MainForm", "FileListBox.Focus")
-    End Sub
-
-    ''' <summary>Types a full file name into the open file dialog and clicks its Open or Save button.</summary>
-    Friend Sub AnswerFileDialog(D As ClientDriver, DialogName As String, FileName As String)
-        Assert.True(D.WaitFor("MainForm", DialogName & ".fileNameComboBox.Visible", True))
-        D.SetValue("MainForm", DialogName & ".fileNameComboBox.Text", FileName)
-        D.Click("MainForm", DialogName & ".openSaveButton")
     End Sub
 
     ''' <summary>Clicks the Vault button, waits until the switch is done and returns the files listed.</summary>
