@@ -28,6 +28,10 @@ Public Class AutoCryptTests
     Public Sub AutoCryptFromTheWindowMakesAnExeThatOpensWithItsPasswordOnly()
         Using Client As ClientSession = User.LogIn()
             EncryptFolder(Client, "ToolStripEncryptSfx")
+            ' A password shorter than 6 characters is refused, and the window stays.
+            Client.Driver.SetValue("SfxPasswordForm", "PasswordBox.Text", "abc")
+            Client.Driver.Click("SfxPasswordForm", "OK")
+            Assert.True(Client.Driver.WaitFor("SfxPasswordForm", "StatusArea.Text", "Password must be at least 6 characters long."))
             Client.Driver.SetValue("SfxPasswordForm", "PasswordBox.Text", Password)
             Client.Driver.SetValue("SfxPasswordForm", "ExeButton.Checked", True)
             Client.Driver.Click("SfxPasswordForm", "OK")
@@ -77,10 +81,11 @@ Public Class AutoCryptTests
     End Sub
 
     <Fact>
-    Public Sub DecryptPtxOpensTheFilesInAHiddenTemporaryFolderAndWipesThemAtExit()
+    Public Sub DecryptPtxOpensTheFilesInTheDecryptFolderAndWipesThemAtExit()
         Dim Ptx As String = MailedFromTheCommandLine()
-        Dim Hidden As String = Path.Combine(User.DataPath, "Temp", ".letter", "letter")
+        Dim Hidden As String = Path.Combine(User.DataPath, "Decrypt")
         Using Client As ClientSession = User.LogIn("/decryptptx=" & Ptx)
+            Dim UsersFolder As Object = Client.Driver.GetValue("PTPFunctions", "WorkingPath")
             Assert.True(Client.Driver.WaitForForm("MessageForm"))
             ' The program asks for the password, here on the standard input it shares with the client.
             Client.Input.WriteLine(Password)
@@ -88,11 +93,14 @@ Public Class AutoCryptTests
             Client.Driver.SetValue("MessageForm", "DialogResult", DialogResult.OK)
             Assert.True(Client.Driver.WaitFor("MainForm", "StatusArea.Text", "Done."))
             AssertSameFiles(Source, Hidden)
-            ' The window shows the folder and works in it.
+            ' The window shows the folder and works in it; the folder saved for the next start stays the user's.
             Assert.Equal(Hidden, CStr(Client.Driver.GetValue("PTPFunctions", "WorkingPath")).Replace("\", "/"))
-            Assert.Equal(3, Client.Driver.GetValue("MainForm", "FileListBox.Items.Count"))
+            Assert.Equal(2, Client.Driver.GetValue("MainForm", "FileListBox.Items.Count"))
+            Client.Driver.CallAndWait("Main", "SaveSettings")
+            Assert.Equal(UsersFolder, Client.Driver.GetValue("My.MySettings", "Default.WorkingDirectory"))
         End Using
         Assert.Empty(Directory.GetFiles(Path.Combine(User.DataPath, "Temp"), "*", SearchOption.AllDirectories))
+        Assert.Empty(Directory.GetFiles(Hidden))
     End Sub
 
     <Fact>
@@ -181,9 +189,7 @@ Public NotInheritable Class RegisteredUser
 
     ''' <summary>Starts the user's client in a process of its own with Arguments and logs in.</summary>
     Public Function LogIn(ParamArray Arguments() As String) As ClientSession
-        Dim Client As New ClientSession(Folder, True, Arguments)
-        Users.LogIn(Client, Password)
-        Return Client
+        Return New ClientSession(Folder, True, Arguments).Prepare(Sub(Client) Users.LogIn(Client, Password))
     End Function
 
     ''' <summary>The client's data folder (DataPath): database, Temp and Mail.</summary>

@@ -49,27 +49,11 @@ Public NotInheritable Class ClientSession
             If Installed.ExitCode <> 0 Then Throw New InvalidOperationException(Installed.Output)
         End If
         If OwnProcess Then
-            Dim Channel As String = "VeldaVik-" & Guid.NewGuid.ToString("N")
-            Dim StartInfo As New ProcessStartInfo(Path.Combine(Programs.BinPath, "VeldaVik"),
-                String.Join(" ", {"ClientHost.exe", Channel, DomainName}.Concat(Arguments).Select(Function(Argument) """" & Argument.Replace("""", "\""") & """")))
-            StartInfo.UseShellExecute = False
-            StartInfo.RedirectStandardInput = True
-            StartInfo.WorkingDirectory = Programs.BinPath
-            StartInfo.EnvironmentVariables("MONO_IOMAP") = "all"
             ' The user's home, where Mono keeps the user's registry (HKEY_CURRENT_USER).
-            StartInfo.EnvironmentVariables("HOME") = UserFolder
-            Host = Process.Start(StartInfo)
-            If Not ChannelServices.RegisteredChannels.OfType(Of IpcClientChannel).Any Then ChannelServices.RegisterChannel(New IpcClientChannel(), False)
-            Driver = CType(Activator.GetObject(GetType(ClientDriver), "ipc://" & Channel & "/ClientDriver"), ClientDriver)
-            Dim Until As Date = Now.AddSeconds(60)
-            Do
-                Try
-                    Dim Ended As Boolean = Driver.Ended
-                    Exit Do
-                Catch ex As RemotingException When Now < Until AndAlso Not Host.HasExited
-                    Thread.Sleep(200)
-                End Try
-            Loop
+            With StartHost(Path.Combine(Programs.BinPath, "VeldaVik"), DomainName, New Dictionary(Of String, String) From {{"HOME", UserFolder}}, Arguments)
+                Host = .Host
+                Driver = .Driver
+            End With
             Return
         End If
         Dim Setup As New AppDomainSetup With {.ApplicationBase = Programs.BinPath, .ApplicationName = "VeldaVik",
@@ -78,6 +62,39 @@ Public NotInheritable Class ClientSession
         Driver = CType(Domain.CreateInstanceAndUnwrap(GetType(ClientDriver).Assembly.FullName, GetType(ClientDriver).FullName), ClientDriver)
         Driver.Start(Arguments)
     End Sub
+
+    ''' <summary>
+    ''' Starts tests/ClientHost on Runtime (the product's copy of mono, or mono), with Environment
+    ''' beside this process's, where a driver runs Arguments: the client's, or another program of
+    ''' the suite and its arguments ("InstallerHost.exe", ...). Returns once the driver answers.
+    ''' </summary>
+    Public Shared Function StartHost(Runtime As String, DomainName As String, Environment As Dictionary(Of String, String), Arguments() As String) As (Host As Process, Driver As ClientDriver)
+        Dim Channel As String = "VeldaVik-" & Guid.NewGuid.ToString("N")
+        Dim StartInfo As New ProcessStartInfo(Runtime,
+            String.Join(" ", {"ClientHost.exe", Channel, DomainName}.Concat(Arguments).Select(Function(Argument) """" & Argument.Replace("""", "\""") & """")))
+        StartInfo.UseShellExecute = False
+        StartInfo.RedirectStandardInput = True
+        StartInfo.WorkingDirectory = Programs.BinPath
+        StartInfo.EnvironmentVariables("MONO_IOMAP") = "all"
+        For Each Variable In Environment
+            StartInfo.EnvironmentVariables(Variable.Key) = Variable.Value
+        Next
+        Dim Host As Process = Process.Start(StartInfo)
+        If Not ChannelServices.RegisteredChannels.OfType(Of IpcClientChannel).Any Then ChannelServices.RegisterChannel(New IpcClientChannel(), False)
+        Dim Driver = CType(Activator.GetObject(GetType(ClientDriver), "ipc://" & Channel & "/ClientDriver"), ClientDriver)
+        Dim Until As Date = Now.AddSeconds(60)
+        Do
+            Try
+                Dim Ended As Boolean = Driver.Ended
+                Return (Host, Driver)
+            Catch ex As RemotingException When Now < Until AndAlso Not Host.HasExited
+                Thread.Sleep(200)
+            Catch
+                If Not Host.HasExited Then Host.Kill()
+                Throw
+            End Try
+        Loop
+    End Function
 
     ''' <summary>Named after the user, as the client's user settings are kept under its application domain's name.</summary>
     Private ReadOnly Property DomainName As String
@@ -99,6 +116,20 @@ Public NotInheritable Class ClientSession
             Return Path.Combine(UserFolder, ".local", "share")
         End Get
     End Property
+
+    ''' <summary>
+    ''' Takes Steps (a registration, a login) on this run before a test works with it; when a step
+    ''' fails, the run is ended before the failure is handed on.
+    ''' </summary>
+    Public Function Prepare(Steps As Action(Of ClientSession)) As ClientSession
+        Try
+            Steps(Me)
+        Catch
+            Dispose()
+            Throw
+        End Try
+        Return Me
+    End Function
 
     ''' <summary>Closes the client's windows as File > Exit does and ends its run.</summary>
     Public Sub Dispose() Implements IDisposable.Dispose
@@ -127,6 +158,9 @@ Public NotInheritable Class ClientDriver
     Private ReadOnly Client As Assembly = Assembly.Load("VeldaVik")
     Private UIThread As Thread
     Private Failure As Exception
+    ''' <summary>What this run writes to its trace (the trace file beside the exe is another start's once that one has begun).</summary>
+    Private ReadOnly Traced As New StringWriter
+    Private ReadOnly TraceWriter As TextWriter = TextWriter.Synchronized(Traced)
     Private Const Members As BindingFlags = BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.IgnoreCase
 
     ''' <summary>
@@ -136,14 +170,20 @@ Public NotInheritable Class ClientDriver
     Public Shared Sub Serve(Channel As String, Arguments() As String)
         ChannelServices.RegisterChannel(New IpcServerChannel(Channel), False)
         Dim Driver As New ClientDriver
-        RemotingServices.Marshal(Driver, "ClientDriver")
+        ' Started before it is offered, so that no call finds it without its run.
         Driver.Start(Arguments)
+        RemotingServices.Marshal(Driver, "ClientDriver")
         Driver.UIThread.Join()
     End Sub
 
     Public Sub Start(Arguments() As String)
+        Trace.Listeners.Add(New TextWriterTraceListener(TraceWriter))
         UIThread = New Thread(Sub()
                                   Try
+                                      If Arguments.FirstOrDefault?.EndsWith(".exe") Then
+                                          AppDomain.CurrentDomain.ExecuteAssembly(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, Arguments(0)), Arguments.Skip(1).ToArray)
+                                          Return
+                                      End If
                                       Client.GetType("VeldaVik.Main").GetMethod("Main").Invoke(Nothing, New Object() {Arguments})
                                   Catch ex As TargetInvocationException
                                       Failure = ex.InnerException
@@ -153,6 +193,15 @@ Public NotInheritable Class ClientDriver
         UIThread.IsBackground = True
         UIThread.Start()
     End Sub
+
+    Public ReadOnly Property TraceText As String
+        Get
+            ' The synchronized writer writes under a lock on itself.
+            SyncLock TraceWriter
+                Return Traced.ToString
+            End SyncLock
+        End Get
+    End Property
 
     ''' <summary>True once the client's Sub Main has returned.</summary>
     Public ReadOnly Property Ended As Boolean
@@ -247,6 +296,20 @@ Public NotInheritable Class ClientDriver
                                        If Release Then Raise(Target, "OnKeyUp", New KeyEventArgs(KeyData))
                                    End Sub)
     End Sub
+
+    ''' <summary>
+    ''' Holds a key (Keys.ControlKey) down on the keyboard, or lets it go, as Mono's X11 keyboard
+    ''' reports it to the client (Control.ModifierKeys); Mono sends an open menu no key events.
+    ''' </summary>
+    Public Sub HoldKey(Key As Keys, Down As Boolean)
+        Dim Keyboard As Object = GetType(Form).Assembly.GetType("System.Windows.Forms.XplatUIX11").GetField("Keyboard", Members).GetValue(Nothing)
+        CType(Keyboard.GetType.GetField("key_state_table", Members).GetValue(Keyboard), Byte())(Key) = If(Down, CByte(&H80), CByte(0))
+    End Sub
+
+    ''' <summary>Makes a named event in the client's process, as a part that waits for the client's signal (the Outlook add-in) does.</summary>
+    Public Function NewEvent(Name As String) As EventWaitHandle
+        Return New EventWaitHandle(False, EventResetMode.ManualReset, Name)
+    End Function
 
     ''' <summary>Drags files from outside (a file manager) onto a control and drops them there; KeyState 8 holds Ctrl.</summary>
     Public Sub Drop(FormName As String, ControlName As String, Files() As String, Optional KeyState As Integer = 0)

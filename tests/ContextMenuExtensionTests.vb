@@ -120,11 +120,18 @@ Public Class ContextMenuExtensionTests
 
     <Fact>
     Public Sub AddToProcessingListVerbReachesTheRunningClient()
-        Using Client As ClientSession = User.LogIn()
-            Assert.Contains("executed addpl: True", Programs.Run("ExplorerHost.exe", "--verb=addpl " & String.Join(" ", Selection)).Output)
-            Assert.True(Client.Driver.WaitFor("MainForm", "ProcessingListBox.Items.Count", 2))
-            Assert.Equal(Path.GetFileName(Selection(1)), Client.Driver.GetValue("MainForm", "ProcessingListBox.Items(1).Text"))
-        End Using
+        Try
+            Using Client As ClientSession = User.LogIn()
+                Assert.Contains("executed addpl: True", Programs.Run("ExplorerHost.exe", "--verb=addpl " & String.Join(" ", Selection)).Output)
+                Assert.True(Client.Driver.WaitFor("MainForm", "ProcessingListBox.Items.Count", 2))
+                Assert.Equal(Path.GetFileName(Selection(1)), Client.Driver.GetValue("MainForm", "ProcessingListBox.Items(1).Text"))
+            End Using
+        Finally
+            ' A client that the extension started, not finding this one by its name.
+            For Each Started As Process In Process.GetProcesses().Where(Function(Candidate) CommandLine(Candidate).Contains(Selection(0)))
+                Started.Kill()
+            Next
+        End Try
     End Sub
 
     Private Shared Function CommandLine(Candidate As Process) As String

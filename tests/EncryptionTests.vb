@@ -46,10 +46,11 @@ Public Module Correspondents
     ''' in; errors then show in the status bar only (Settings: Use Dialog Box for Errors off).
     ''' </summary>
     Public Function StartLoggedIn(UserFolder As String, Optional Action As String = Nothing, Optional OwnProcess As Boolean = False) As ClientSession
-        Dim Client As New ClientSession(UserFolder, OwnProcess, {"/wd=" & WorkFolder(UserFolder), Action}.Where(Function(Argument) Argument IsNot Nothing).ToArray)
-        Users.LogIn(Client, Password)
-        Client.Driver.SetValue("My.MySettings", "Default.ShowErrorDialog", False)
-        Return Client
+        Return New ClientSession(UserFolder, OwnProcess, {"/wd=" & WorkFolder(UserFolder), Action}.Where(Function(Argument) Argument IsNot Nothing).ToArray).Prepare(
+            Sub(Client)
+                Users.LogIn(Client, Password)
+                Client.Driver.SetValue("My.MySettings", "Default.ShowErrorDialog", False)
+            End Sub)
     End Function
 
     ''' <summary>Writes a file into the user's work folder; returns its path.</summary>

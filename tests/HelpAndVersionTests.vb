@@ -135,6 +135,11 @@ Public Class HelpAndVersionTests
             Assert.Contains("X-Unsent: 1" & vbCrLf, Sent)
             Assert.Contains("This file was sent to you by " & Correspondents.Alice & ".", Sent)
             Assert.Equal({"VeldaVik.msi"}, ZipAttached(Sent, "VeldaVik"))
+            ' Again in the same session: the zip mailed first is written anew.
+            VaultSteps.Idle(Driver)
+            Driver.Click("MainForm", "ToolStripSendInstall")
+            Dim Folder As String = Path.Combine(Client.DataHome, "BRIROTEC Security", "VeldaVik", "Mail")
+            Assert.True(UserSteps.Eventually(Function() Directory.GetFiles(Folder, "*.eml").Count(Function(Eml) File.ReadAllText(Eml).Contains("Subject: VeldaVik Installation file" & vbCrLf)) = 2))
         Finally
             File.Delete(Installer)
         End Try

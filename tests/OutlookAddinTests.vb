@@ -95,6 +95,7 @@ Public Class OutlookAddinTests
     <Fact>
     Public Sub SendAndSendKeyFileAskTheRunningClientForItsLicence()
         Dim Jobs As New List(Of Task(Of String))
+        Dim Trace As String = ""
         Try
             Using Client As ClientSession = Enabled.User.LogIn()
                 ' Both wait for the client's signal "PTPOutLook", which doesn't cross processes
@@ -102,21 +103,35 @@ Public Class OutlookAddinTests
                 Jobs.Add(Task.Run(Function() Host("send", Enabled.User.Environment)))
                 Jobs.Add(Task.Run(Function() Host("keyfile", Enabled.User.Environment)))
                 Dim Until As Date = Now.AddSeconds(60)
-                Do Until Regex.Matches(ClientTrace(), "checklicense=").Count = 2 OrElse Now > Until
+                Do Until Regex.Matches(Trace, "checklicense=").Count = 2 OrElse Now > Until
                     Threading.Thread.Sleep(500)
+                    Trace = Client.Driver.TraceText
                 Loop
             End Using
             Assert.True(Task.WaitAll(Jobs.ToArray, 60000))
         Finally
+            ' With no client found by its name, the add-in starts one.
             EndProcesses(Path.Combine(Programs.BinPath, "OutlookHost.exe"))
+            EndProcesses(Path.Combine(Programs.BinPath, "VeldaVik.exe") & " /lo")
         End Try
         ' The client, logged in, took both calls (whose trace lines may interleave); they end when it does.
-        Assert.Equal(2, Regex.Matches(ClientTrace(), "OnContextMenuOperation: checklicense=").Count)
+        Assert.Equal(2, Regex.Matches(Trace, "OnContextMenuOperation: checklicense=").Count)
         For Each Output As String In Jobs.Select(Function(Job) Job.Result)
             Assert.Contains("Client did not respond.", Output)
         Next
         ' On a send, OK sends the mail as it was written.
         Assert.Contains("mail ""Figures"" in Sent Items, to Bob Example, sent: <p>Here are the figures.</p>" & vbLf & "  attachments: Report.txt", Jobs(0).Result)
+    End Sub
+
+    <Fact>
+    Public Sub TheClientSignalsTheAddinOnceItHasCheckedItsLicence()
+        Using Client As ClientSession = Enabled.User.LogIn()
+            ' The add-in's event, made where it is seen here: Mono's named events don't cross processes.
+            Dim Signal As Threading.EventWaitHandle = Client.Driver.NewEvent("PTPOutLook")
+            Dim Url As String = XDocument.Load(Path.Combine(Programs.BinPath, "DalveLix.dll.config")).Descendants("wellknown").First.@url
+            CType(Activator.GetObject(GetType(RemotingProxy.RemoteAccess), Url), RemotingProxy.RemoteAccess).SetContextMenuOperation("checklicense", "", "", True)
+            Assert.True(Signal.WaitOne(30000))
+        End Using
     End Sub
 
     <Fact>

@@ -26,10 +26,14 @@ Public Module Programs
         Using Child As Process = Process.Start(StartInfo)
             Child.StandardInput.Write(Input)
             Child.StandardInput.Close()
+            ' Read while it runs, so that a program waiting on a prompt is ended at the time limit.
             Dim ErrorText = Child.StandardError.ReadToEndAsync()
-            Dim Output As String = Child.StandardOutput.ReadToEnd()
+            Dim Output = Child.StandardOutput.ReadToEndAsync()
             If Not Child.WaitForExit(TimeoutSeconds * 1000) Then Child.Kill()
-            Return (Child.ExitCode, Output & ErrorText.Result)
+            Child.WaitForExit()
+            ' A program it started may hold its output open: that is waited for no longer.
+            If Not Task.WaitAll(New Task() {Output, ErrorText}, TimeoutSeconds * 1000) Then Return (Child.ExitCode, "(output held open by a program it started)")
+            Return (Child.ExitCode, Output.Result & ErrorText.Result)
         End Using
     End Function
 

@@ -9,10 +9,10 @@ Imports Xunit
 ''' </summary>
 Friend Module UserSteps
     Public Function NewUser() As ClientSession
-        Dim Client As ClientSession = Users.StartClient()
-        Users.RegisterUser(Client, Correspondents.Alice, Correspondents.Password)
-        Assert.True(Client.Driver.WaitFor("MainForm", "StatusArea.Text", "Ready!"))
-        Return Client
+        Return Users.StartClient().Prepare(Sub(Client)
+                                               Users.RegisterUser(Client, Correspondents.Alice, Correspondents.Password)
+                                               Assert.True(Client.Driver.WaitFor("MainForm", "StatusArea.Text", "Ready!"))
+                                           End Sub)
     End Function
 
     ''' <summary>Waits until Condition holds: what the client does after a window closes, in files or elsewhere.</summary>

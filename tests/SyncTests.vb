@@ -78,17 +78,18 @@ Public Class SyncTests
     ''' sharing on this machine, and its sync button (Pro edition) clicked.
     ''' </summary>
     Private Shared Function SyncingClient(UserId As String, SyncPassword As String) As ClientSession
-        Dim Client As New ClientSession(Programs.NewFolder(), True)
-        RegisterUser(Client, UserId, Password)
-        ' Errors show in the status bar only, not in a message box as well (Settings: Show error dialog).
-        Client.Driver.SetValue("My.MySettingsProperty", "Settings.ShowErrorDialog", False)
-        SetSharing(Client, Sub(Dialog)
-                               Dialog.SetValue("SharingForm", "SyncContactsBox.Checked", True)
-                               Dialog.SetValue("SharingForm", "SelectSyncBox.Checked", True)
-                               Dialog.SetValue("SharingForm", "SyncPasswordBox.Text", SyncPassword)
-                               Dialog.SetValue("SharingForm", "SyncSystemBox.Text", "localhost")
-                           End Sub)
-        Client.Driver.Invoke("MainForm", "ToolStripSync_Click", Nothing, EventArgs.Empty)
-        Return Client
+        Return New ClientSession(Programs.NewFolder(), True).Prepare(
+            Sub(Client)
+                RegisterUser(Client, UserId, Password)
+                ' Errors show in the status bar only, not in a message box as well (Settings: Show error dialog).
+                Client.Driver.SetValue("My.MySettingsProperty", "Settings.ShowErrorDialog", False)
+                SetSharing(Client, Sub(Dialog)
+                                       Dialog.SetValue("SharingForm", "SyncContactsBox.Checked", True)
+                                       Dialog.SetValue("SharingForm", "SelectSyncBox.Checked", True)
+                                       Dialog.SetValue("SharingForm", "SyncPasswordBox.Text", SyncPassword)
+                                       Dialog.SetValue("SharingForm", "SyncSystemBox.Text", "localhost")
+                                   End Sub)
+                Client.Driver.Invoke("MainForm", "ToolStripSync_Click", Nothing, EventArgs.Empty)
+            End Sub)
     End Function
 End Class

@@ -13,21 +13,31 @@ Public Class VaultTests
 
     <Fact>
     Public Sub TheVaultOpensAndKeepsFilesAddedWithCtrlEncryptedWhenLockedButNotWhileItsFileIsInUse()
-        Using Client As ClientSession = VaultSteps.Start(UserId, Password, "letter.txt")
+        Using Client As ClientSession = VaultSteps.Start(UserId, Password, "letter.txt", "memo.txt")
             Dim D As ClientDriver = Client.Driver
             Dim VaultFile As String = Path.Combine(Client.DataHome, "BRIROTEC Security", "VeldaVik", "Vault.ptpv")
             Assert.Equal({"Data Vault ReadMe.txt"}, VaultSteps.ToggleVault(D))
-            ' Add to Vault with Ctrl held in the menu: the source is wiped and deleted.
+            ' Add to Vault with Ctrl held (the menu gets no key events): the source is wiped and deleted.
             VaultSteps.SelectItem(D, "FileListBox", "letter.txt")
-            D.Raise("MainForm", "FileListContextMenu", "KeyDown", Keys.Control Or Keys.ControlKey)
-            D.Click("MainForm", "FileListContextVaultAdd")
-            Assert.True(D.WaitFor("MainForm", "StatusArea.Text", "2 file(s) in Vault."))
-            Assert.False(File.Exists(Path.Combine(Client.UserFolder, "work", "letter.txt")))
-            Assert.Contains("(9 Encryptions remain in Demonstration)", CStr(D.GetValue("MainForm", "Text")))
+            D.HoldKey(Keys.ControlKey, True)
+            Try
+                D.Click("MainForm", "FileListContextVaultAdd")
+                Assert.True(D.WaitFor("MainForm", "StatusArea.Text", "2 file(s) in Vault."))
+                Assert.False(File.Exists(Path.Combine(Client.UserFolder, "work", "letter.txt")))
+                ' So is a file dragged onto the vault with Ctrl held, which a drag's KeyState doesn't tell here.
+                VaultSteps.Idle(D)
+                VaultSteps.SelectItem(D, "FileListBox", "memo.txt")
+                D.DragItems("MainForm", "FileListBox", "ProcessingListBox", 0)
+                Assert.True(D.WaitFor("MainForm", "StatusArea.Text", "3 file(s) in Vault."))
+                Assert.False(File.Exists(Path.Combine(Client.UserFolder, "work", "memo.txt")))
+            Finally
+                D.HoldKey(Keys.ControlKey, False)
+            End Try
+            Assert.Contains("(8 Encryptions remain in Demonstration)", CStr(D.GetValue("MainForm", "Text")))
             ' Locked: the vault file holds the letter encrypted.
             Assert.Empty(VaultSteps.ToggleVault(D))
             Using Vault As ZipArchive = ZipFile.OpenRead(VaultFile)
-                Assert.Equal({"Data Vault ReadMe.txt", "letter.txt"}, Vault.Entries.Select(Function(Entry) Entry.FullName).ToArray)
+                Assert.Equal({"Data Vault ReadMe.txt", "letter.txt", "memo.txt"}, Vault.Entries.Select(Function(Entry) Entry.FullName).ToArray)
                 Using Reader As New StreamReader(Vault.GetEntry("letter.txt").Open())
                     Assert.DoesNotContain("Dear Bob", Reader.ReadToEnd())
                 End Using
@@ -222,10 +232,10 @@ Friend Module VaultSteps
         For Each Name As String In TextFiles
             File.WriteAllText(Path.Combine(UserFolder, "work", Name), "Dear Bob")
         Next
-        Dim Client As ClientSession = StartClient(UserFolder)
-        RegisterUser(Client, UserId, Password)
-        Idle(Client.Driver)
-        Return Client
+        Return StartClient(UserFolder).Prepare(Sub(Client)
+                                                   RegisterUser(Client, UserId, Password)
+                                                   Idle(Client.Driver)
+                                               End Sub)
     End Function
 
     ''' <summary>Selects the one item of a list that shows Text.</summary>

@@ -746,17 +746,17 @@ Imports System.Threading
     End Function
 
     ''' <summary>
-    ''' This rebuilds the first PartCount backslash-separated parts, each followed by "\". For
-    ''' example, ("C:\a\b", 2) gives "C:\a\". A PartCount larger than the number of parts throws
-    ''' IndexOutOfRangeException.
+    ''' This rebuilds the first PartCount parts separated by the system's separator, each followed
+    ''' by it. For example, ("C:\a\b", 2) gives "C:\a\", and ("/home/name/x", 2) "/home/". A
+    ''' PartCount larger than the number of parts throws IndexOutOfRangeException.
     ''' </summary>
     Public Function PathSplitter(Path As String, PartCount As Integer) As String
         Dim I As Integer
-        Dim PathParts() As String = Path.Split(Chr(92))
+        Dim PathParts() As String = Path.Split(IO.Path.DirectorySeparatorChar)
         Dim NewPath As String = ""
 
         For I = 0 To PartCount - 1
-            NewPath = NewPath & PathParts(I) & Chr(92)
+            NewPath = NewPath & PathParts(I) & IO.Path.DirectorySeparatorChar
         Next
         Return NewPath
     End Function

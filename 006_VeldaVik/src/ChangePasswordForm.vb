@@ -50,7 +50,7 @@ Public Class ChangePasswordForm
     End Sub
     Private Sub ChangePasswordForm_load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Util.MyTrace(Util.TraceSeverity.Detail, "")
-        Icon = MainForm.Icon
+        Icon = Main.MainForm.Icon
         ' VB string literals have no escapes, so the designer text holds a literal \n that becomes
         ' a real line break here.
         HeaderLabel.Text = HeaderLabel.Text.Replace("\n", vbCrLf)
@@ -90,7 +90,7 @@ Public Class ChangePasswordForm
         If ImageKey = "" Then
             StatusArea.Image = Nothing
         Else
-            StatusArea.Image = MainForm.SmallImageList.Images(ImageKey)
+            StatusArea.Image = Main.MainForm.SmallImageList.Images(ImageKey)
         End If
         ' Repaints the status line before a long call, such as the password change, holds up the
         ' form.

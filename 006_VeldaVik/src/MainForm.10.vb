@@ -677,7 +677,7 @@ Partial Public Class MainForm
 
             ' Check for the delete source files option and set flag appropriately
 
-            If FileListContextMenuShift Or FileListContextMenuControl Then DeleteSourceFiles = True
+            If FileListContextMenuShift Or FileListContextMenuControl Or (ModifierKeys And Keys.Control) = Keys.Control Then DeleteSourceFiles = True
 
             ' Process each item in the selected items list using its ImageKey
 

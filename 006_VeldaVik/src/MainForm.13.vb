@@ -39,8 +39,9 @@ Partial Public Class MainForm
 
     ''' <summary>
     ''' Opens received self-decrypting files (.ptx): each is run, as the program it is, from a
-    ''' hidden folder under TempPath and unzips there (it asks for its password); the files are then
-    ''' shown in the file list, and wiped with TempPath at logout or exit.
+    ''' hidden folder under TempPath and unzips into DecryptPath (it asks for its password), which
+    ''' the file list then shows as the decrypt operations do (the working folder saved stays the
+    ''' user's); the files are wiped with DecryptPath at logout or exit.
     ''' </summary>
     Friend Sub DecryptPTX(ByVal TargetList As String)
         MyTrace(3, TargetList)
@@ -49,7 +50,7 @@ Partial Public Class MainForm
             For Each PtxFile As String In TargetList.Split("|"c)
                 Dim Folder As New DirectoryInfo(PTPFunctions.TempPath & "\." & Path.GetFileNameWithoutExtension(PtxFile))
                 Dim SfxFile As String = Folder.FullName & "\" & Path.GetFileNameWithoutExtension(PtxFile) & ".exe"
-                Dim UnzipDir As String = Path.GetFullPath(Folder.FullName & "\" & Path.GetFileNameWithoutExtension(PtxFile))
+                Dim UnzipDir As String = DecryptPath
 
                 DisplayStatus("Decrypting " & Path.GetFileName(PtxFile) & "...", "working")
                 Folder.Create()

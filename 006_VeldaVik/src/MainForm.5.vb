@@ -107,9 +107,10 @@ Partial Public Class MainForm
         ' Only drags carrying a ListViewItem array get an effect, which is what the cast in
         ' DragDrop expects.
         If e.Data.GetDataPresent("System.Windows.Forms.ListViewItem()") Then
-            ' KeyState bit 8 is the Ctrl key, so Ctrl or a pending FileListShift asks for Move.
-            ' Move is granted only if the source allows it; otherwise Copy, otherwise nothing.
-            If ((e.KeyState And 8) = 8 Or FileListShift) _
+            ' KeyState bit 8 is the Ctrl key (Mono passes 0; its ModifierKeys tell), so Ctrl or a
+            ' pending FileListShift asks for Move. Move is granted only if the source allows it;
+            ' otherwise Copy, otherwise nothing.
+            If ((e.KeyState And 8) = 8 Or (ModifierKeys And Keys.Control) = Keys.Control Or FileListShift) _
                 And ((e.AllowedEffect And DragDropEffects.Move) = DragDropEffects.Move) Then
                 e.Effect = DragDropEffects.Move
             ElseIf (e.AllowedEffect And DragDropEffects.Copy) = DragDropEffects.Copy Then

@@ -651,7 +651,7 @@ Partial Public Class MainForm
             For Each item As ListViewItem In FileListBox.SelectedItems
                 ' Folders are skipped. One Notepad process starts for each selected file.
                 If Not item.ImageKey.StartsWith(".folder") Then
-                    Dim Notepad As New ProcessStartInfo("Notepad.exe", WorkingPath & "\" & item.Text)
+                    Dim Notepad As New ProcessStartInfo("Notepad.exe", """" & WorkingPath & "\" & item.Text & """")
                     Notepad.ErrorDialog = True
                     Notepad.UseShellExecute = False
                     MyTrace(4, Notepad.Arguments)

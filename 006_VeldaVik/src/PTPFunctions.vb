@@ -638,7 +638,8 @@ Partial Module PTPFunctions
         PTPHandle = 0
         PTPContacts.Clear()
         CurrentContact = Nothing
-        Main.MainForm.ContactListBox.Items.Clear()
+        ' OpenDatabaseAndWait runs this on a worker thread: the list is cleared on its window's thread.
+        If Main.MainForm.InvokeRequired Then Main.MainForm.Invoke(New MethodInvoker(AddressOf Main.MainForm.ContactListBox.Items.Clear)) Else Main.MainForm.ContactListBox.Items.Clear()
     End Sub
 
     Public Function AboutMessage() As String

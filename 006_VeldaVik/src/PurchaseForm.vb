@@ -13,7 +13,7 @@ Public Class PurchaseForm
 
         MyTrace(3, "")
         Me.Text = AssemblyTitle(True) & " " & Me.Text
-        Me.Icon = MainForm.Icon
+        Me.Icon = Main.MainForm.Icon
         If FreeEdition Then
             CancelButton.Text = "&Continue"
             CancelButton.Enabled = False

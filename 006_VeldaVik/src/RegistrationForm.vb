@@ -101,7 +101,7 @@ Public Class RegistrationForm
 
         MyTrace(3, "")
         Text = AssemblyTitle(True) & " " & Text
-        Icon = MainForm.Icon
+        Icon = Main.MainForm.Icon
 
         ' Set tooltips for controls
         For Each FrmControl In Controls
@@ -207,7 +207,7 @@ Public Class RegistrationForm
         If ImageKey = "" Then
             StatusArea.Image = Nothing
         Else
-            StatusArea.Image = MainForm.SmallImageList.Images(ImageKey)
+            StatusArea.Image = Main.MainForm.SmallImageList.Images(ImageKey)
         End If
 
         ' DoEvents lets the status text and icon repaint before a blocking *AndWait call starts.

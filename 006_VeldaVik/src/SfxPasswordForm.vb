@@ -112,9 +112,9 @@ Public Class SfxPasswordForm
             If TypeOf Ctrl Is TextBox Then
                 Ctrl.CausesValidation = True
                 Ctrl.Focus()
-                ' Validate() runs the Validating handler of the box just focused. On failure the
-                ' focus stays in the offending box.
-                If Not Validate() Then
+                ' ValidateChildren runs the Validating handler of the box switched on (Mono's
+                ' Validate runs none). On failure the focus stays in the offending box.
+                If Not ValidateChildren() Then
                     Ctrl.CausesValidation = False
                     Return False
                 Else

@@ -143,7 +143,7 @@ Public Class SharingForm
             If TypeOf Ctrl Is TextBox Then
                 Ctrl.CausesValidation = True
                 Ctrl.Focus()
-                If Not Me.Validate Then
+                If Not Me.ValidateChildren Then
                     Ctrl.CausesValidation = False
                     ' Turn validation off again before leaving, so the invalid box does not fire
                     ' Validating on later focus changes.

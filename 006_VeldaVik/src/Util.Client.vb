@@ -589,16 +589,28 @@ Partial Module Util
             Else
                 Message.To.Add(Recipient)
             End If
-            Client.Send(Message)
+            Try
+                Client.Send(Message)
+            Finally
+                ' Mono's Attachment keeps the file it opened open, so that it couldn't be written again.
+                For Each Attached As Net.Mail.Attachment In Message.Attachments
+                    Attached.ContentStream.Dispose()
+                Next
+            End Try
         End Using
     End Sub
 
     ''' <summary>
-    ''' Tells the Outlook add-in that its request is done.
+    ''' Tells the Outlook add-in that its request is done: it waits on "PTPOutLook" for every
+    ''' request, whether or not the operation opened the event; with no add-in waiting there is none.
     ''' </summary>
     Public Sub SignalOutlook()
         MyTrace(3, "")
-        If Main.WaitHandle IsNot Nothing Then Main.WaitHandle.Set()
+        Try
+            If Main.WaitHandle Is Nothing Then Main.WaitHandle = Threading.EventWaitHandle.OpenExisting("PTPOutLook")
+            Main.WaitHandle.Set()
+        Catch ex As Threading.WaitHandleCannotBeOpenedException
+        End Try
     End Sub
 
     ''' <summary>

@@ -1,5 +1,5 @@
 ' STAND-IN for Notepad (Notepad.exe), the host's text editor, not part of the product.
-' The client's file list opens a file in it with Process.Start("Notepad.exe", "<folder>\<file>").
+' The client's file list opens a file in it with Process.Start("Notepad.exe", """<folder>\<file>""").
 ' This console program only says which file it was asked to open and whether it is there; it
 ' shows no window.
 Module Main

@@ -3,7 +3,8 @@
 ' client's config (its remoting channel) and has the client's folder as its start-up path:
 '   VeldaVik ClientHost.exe <channel> <domain name> <client argument>...
 ' As in the test process, the client runs in an application domain of its own (so its assembly, not
-' this one, is the application it finds), where ClientDriver.Serve takes over.
+' this one, is the application it finds), where ClientDriver.Serve takes over. Started on mono with
+' another program of the suite in the client's place (InstallerHost.exe ...), it runs that one.
 Imports System.Reflection
 
 Module Main
