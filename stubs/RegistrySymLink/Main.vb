@@ -15,10 +15,16 @@ Module Main
     Private Function symlink(Target As String, LinkPath As String) As Integer
     End Function
 
+    <DllImport("libc", SetLastError:=True)>
+    Private Function unlink(Path As String) As Integer
+    End Function
+
     Function Main(Arguments() As String) As Integer
         Try
             If Arguments.Length = 2 AndAlso Arguments(0) = "-d" Then
                 If Registry.LocalMachine.OpenSubKey(Arguments(1)) Is Nothing Then Return 1
+                ' A link key goes alone: Mono's DeleteSubKeyTree would empty the key it leads to.
+                If New DirectoryInfo(KeyFolder(Arguments(1))).Attributes.HasFlag(FileAttributes.ReparsePoint) Then Return If(unlink(KeyFolder(Arguments(1))) = 0, 0, 1)
                 Registry.LocalMachine.DeleteSubKeyTree(Arguments(1))
                 Return 0
             ElseIf Arguments.Length = 3 AndAlso Arguments(0) = "-c" Then
