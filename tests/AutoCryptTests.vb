@@ -110,7 +110,9 @@ Public Class AutoCryptTests
             Dim SecondStart As New ProcessStartInfo(Path.Combine(Programs.BinPath, "VeldaVik"), """" & Path.Combine(Programs.BinPath, "VeldaVik.exe") & """ /ss ""/decryptptx=" & Ptx & """")
             SecondStart.UseShellExecute = False
             Using Second As Process = Process.Start(SecondStart)
-                Assert.True(Second.WaitForExit(60000))
+                Dim Ended As Boolean = Second.WaitForExit(60000)
+                If Not Ended Then Second.Kill()
+                Assert.True(Ended)
             End Using
             Assert.True(Client.Driver.WaitForForm("MessageForm"))
             Client.Input.WriteLine("Open sesame")
