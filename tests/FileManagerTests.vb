@@ -154,6 +154,8 @@ Public Class FileManagerTests
         Assert.True(Driver.WaitFor("SettingsForm", "MinimizeToBarBox.Checked", True))
         Driver.Click("SettingsForm", "ButtonOK")
         Assert.True(UserSteps.Eventually(Function() CBool(Driver.GetValue("MainForm", "NotifyIcon.Visible"))))
+        ' The Settings handler ends (it applies the settings once the dialog has closed) before the next click.
+        VaultSteps.Idle(Driver)
         Driver.Click("MainForm", "SettingsMenuSave")
 
         ' The icon shows whether the user is logged in.
