@@ -92,9 +92,7 @@ Public Class ContextMenuExtensionTests
                 End If
             Loop
         Finally
-            For Each Client As Process In Process.GetProcesses().Where(Function(Candidate) CommandLine(Candidate).Contains("/encrypt=" & Selection(0)))
-                Client.Kill()
-            Next
+            Programs.EndProcesses("/encrypt=" & Selection(0))
         End Try
         For Each Selected As String In Selection
             Assert.Contains("MainForm.AddFileToProcessingList: file=" & Path.GetFileName(Selected) & ";path=" & Path.GetDirectoryName(Selected), Trace)
@@ -128,19 +126,9 @@ Public Class ContextMenuExtensionTests
             End Using
         Finally
             ' A client that the extension started, not finding this one by its name.
-            For Each Started As Process In Process.GetProcesses().Where(Function(Candidate) CommandLine(Candidate).Contains(Selection(0)))
-                Started.Kill()
-            Next
+            Programs.EndProcesses(Selection(0))
         End Try
     End Sub
-
-    Private Shared Function CommandLine(Candidate As Process) As String
-        Try
-            Return File.ReadAllText("/proc/" & Candidate.Id & "/cmdline").Replace(vbNullChar, " ")
-        Catch ex As IOException
-            Return ""
-        End Try
-    End Function
 
     Private Shared Function Verbs(Menu As String) As String
         Return String.Join(" ", Regex.Matches(Menu, "\[(.*)\]|----").Cast(Of Match).Select(Function(Found) If(Found.Value = "----", "-", Found.Groups(1).Value)))

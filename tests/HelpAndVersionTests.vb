@@ -24,10 +24,15 @@ Public Class HelpAndVersionTests
 
     ''' <summary>The mail left in the pickup folder (DataPath/Mail) with Subject.</summary>
     Private Function Mail(Subject As String) As String
+        Assert.True(UserSteps.Eventually(Function() Mails(Subject).Any))
+        Return Mails(Subject).First
+    End Function
+
+    ''' <summary>The mails in the pickup folder with Subject.</summary>
+    Private Function Mails(Subject As String) As String()
         Dim Folder As String = Path.Combine(Client.DataHome, "BRIROTEC Security", "VeldaVik", "Mail")
-        Assert.True(UserSteps.Eventually(Function() Directory.Exists(Folder) AndAlso
-                                                    Directory.GetFiles(Folder, "*.eml").Any(Function(Eml) File.ReadAllText(Eml).Contains("Subject: " & Subject & vbCrLf))))
-        Return Directory.GetFiles(Folder, "*.eml").Select(AddressOf File.ReadAllText).First(Function(Text) Text.Contains("Subject: " & Subject & vbCrLf))
+        If Not Directory.Exists(Folder) Then Return {}
+        Return Directory.GetFiles(Folder, "*.eml").Select(AddressOf File.ReadAllText).Where(Function(Text) Text.Contains("Subject: " & Subject & vbCrLf)).ToArray
     End Function
 
     ''' <summary>The names in the zip file attached to Mail as Name.</summary>
@@ -138,8 +143,7 @@ Public Class HelpAndVersionTests
             ' Again in the same session: the zip mailed first is written anew.
             VaultSteps.Idle(Driver)
             Driver.Click("MainForm", "ToolStripSendInstall")
-            Dim Folder As String = Path.Combine(Client.DataHome, "BRIROTEC Security", "VeldaVik", "Mail")
-            Assert.True(UserSteps.Eventually(Function() Directory.GetFiles(Folder, "*.eml").Count(Function(Eml) File.ReadAllText(Eml).Contains("Subject: VeldaVik Installation file" & vbCrLf)) = 2))
+            Assert.True(UserSteps.Eventually(Function() Mails("VeldaVik Installation file").Length = 2))
         Finally
             File.Delete(Installer)
         End Try

@@ -177,18 +177,6 @@ Public Class OutlookAddinTests
         End Using
     End Function
 
-    ''' <summary>Ends the processes whose command line holds Part.</summary>
-    Private Shared Sub EndProcesses(Part As String)
-        For Each Candidate As Process In Process.GetProcesses()
-            Dim CommandLine As String = ""
-            Try
-                CommandLine = File.ReadAllText("/proc/" & Candidate.Id & "/cmdline").Replace(vbNullChar, " ")
-            Catch ex As IOException
-            End Try
-            If CommandLine.Contains(Part) Then Candidate.Kill()
-        Next
-    End Sub
-
     ''' <summary>
     ''' One of the add-in's controls, by its name in the designer code.
     ''' </summary>

@@ -49,6 +49,18 @@ Public Module Programs
                    " /ProductCode={5E0B3C43-6A55-4F3A-9C1D-0D4C2A7E7A11} /ProductVersion=1.0.0 /MsiLogFile=" & Path.Combine(TargetDir, "msi.log"), Environment:=Environment)
     End Function
 
+    ''' <summary>Ends the processes whose command line holds Part (programs that a test's program started).</summary>
+    Public Sub EndProcesses(Part As String)
+        For Each Candidate As Process In Process.GetProcesses()
+            Dim CommandLine As String = ""
+            Try
+                CommandLine = File.ReadAllText("/proc/" & Candidate.Id & "/cmdline").Replace(vbNullChar, " ")
+            Catch ex As IOException
+            End Try
+            If CommandLine.Contains(Part) Then Candidate.Kill()
+        Next
+    End Sub
+
     Public Function NewFolder() As String
         Dim Folder As String = Path.Combine(Path.GetTempPath(), "vvtest-" & Guid.NewGuid.ToString("N").Substring(0, 8))
         Directory.CreateDirectory(Folder)
