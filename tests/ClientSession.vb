@@ -244,6 +244,11 @@ Public NotInheritable Class ClientDriver
         Return OnUI(Function() Resolve(Owner(FormName), MemberPath))
     End Function
 
+    ''' <summary>The texts of the items of a list (a ListView) of a window.</summary>
+    Public Function ItemTexts(FormName As String, List As String) As String()
+        Return OnUI(Function() CType(Resolve(Owner(FormName), List), ListView).Items.Cast(Of ListViewItem).Select(Function(Item) Item.Text).ToArray)
+    End Function
+
     Public Sub SetValue(FormName As String, MemberPath As String, Value As Object)
         OnUI(Function()
                  Dim Parts() As String = MemberPath.Split("."c)

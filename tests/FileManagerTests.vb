@@ -69,6 +69,19 @@ Public Class FileManagerTests
     End Sub
 
     <Fact>
+    Public Sub TheListFollowsFilesMadeAndDeletedInItsFolder()
+        ' A folder opened from the list is shown as the client joins it, with a backslash.
+        Dim SubFolder As String = Path.Combine(UserSteps.WorkIn(Client, "watched"), "sub")
+        File.WriteAllText(Path.Combine(SubFolder, "deleted.txt"), "")
+        SelectOnly(Driver, "FileListBox", "sub")
+        Driver.Click("MainForm", "FileListBox")
+        Assert.True(UserSteps.Eventually(Function() Items(Driver, "FileListBox").SequenceEqual({"..", "deleted.txt"})))
+        File.WriteAllText(Path.Combine(SubFolder, "made.txt"), "")
+        File.Delete(Path.Combine(SubFolder, "deleted.txt"))
+        Assert.True(UserSteps.Eventually(Function() Items(Driver, "FileListBox").SequenceEqual({"..", "made.txt"})))
+    End Sub
+
+    <Fact>
     Public Sub FilesAreCopiedCutPastedAndDeletedOrWiped()
         Dim Work As String = UserSteps.WorkIn(Client, "actions", "copied.txt", "cut.txt", "deleted.txt", "wiped.txt")
 

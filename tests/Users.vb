@@ -24,9 +24,9 @@ Public Module Users
         Assert.True(Client.Driver.WaitFor("MainForm", "ToolStripLogout.Enabled", True))
     End Sub
 
-    ''' <summary>The texts of a list's items.</summary>
+    ''' <summary>The texts of a list's items, read at once, as the folder's watcher may change the list between two reads.</summary>
     Public Function Items(Driver As ClientDriver, List As String) As String()
-        Return Enumerable.Range(0, CInt(Driver.GetValue("MainForm", List & ".Items.Count"))).Select(Function(Index) CStr(Driver.GetValue("MainForm", List & ".Items(" & Index & ").Text"))).ToArray
+        Return Driver.ItemTexts("MainForm", List)
     End Function
 
     ''' <summary>Selects the items of a list that show Text, and no others.</summary>

@@ -198,7 +198,7 @@ Partial Public Class MainForm
 
                 ' If the listing throws before this point, the watcher keeps watching the
                 ' previously shown folder. The list may also be left partly filled.
-                WorkingDirectoryWatcher.Path = Path
+                WorkingDirectoryWatcher.Path = Path.Replace("\", IO.Path.DirectorySeparatorChar)
                 WorkingDirectoryWatcher.Filter = "*.*"
                 WorkingDirectoryWatcher.IncludeSubdirectories = False
                 WorkingDirectoryWatcher.NotifyFilter = (IO.NotifyFilters.FileName Or _
