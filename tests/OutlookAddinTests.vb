@@ -103,7 +103,7 @@ Public Class OutlookAddinTests
                 Jobs.Add(Task.Run(Function() Host("send", Enabled.User.Environment)))
                 Jobs.Add(Task.Run(Function() Host("keyfile", Enabled.User.Environment)))
                 Dim Until As Date = Now.AddSeconds(60)
-                Do Until Regex.Matches(Trace, "checklicense=").Count = 2 OrElse Now > Until
+                Do Until Regex.Matches(Trace, "checklicense=").Count >= 2 OrElse Now > Until
                     Threading.Thread.Sleep(500)
                     Trace = Client.Driver.TraceText
                 Loop
@@ -115,7 +115,8 @@ Public Class OutlookAddinTests
             EndProcesses(Path.Combine(Programs.BinPath, "VeldaVik.exe") & " /lo")
         End Try
         ' The client, logged in, took both calls (whose trace lines may interleave); they end when it does.
-        Assert.Equal(2, Regex.Matches(Trace, "OnContextMenuOperation: checklicense=").Count)
+        ' A call that comes while the other holds the client's lock fails there, and the add-in sends it again.
+        Assert.InRange(Regex.Matches(Trace, "OnContextMenuOperation: checklicense=").Count, 2, 3)
         For Each Output As String In Jobs.Select(Function(Job) Job.Result)
             Assert.Contains("Client did not respond.", Output)
         Next
