@@ -70,12 +70,13 @@ Public Class FileManagerTests
 
     <Fact>
     Public Sub TheListFollowsFilesMadeAndDeletedInItsFolder()
-        ' A folder opened from the list is shown as the client joins it, with a backslash.
-        Dim SubFolder As String = Path.Combine(UserSteps.WorkIn(Client, "watched"), "sub")
+        Dim Work As String = UserSteps.WorkIn(Client, "watched")
+        Dim SubFolder As String = Path.Combine(Work, "sub")
         File.WriteAllText(Path.Combine(SubFolder, "deleted.txt"), "")
+        ' A folder opened from the list is shown as the client joins it, with a backslash.
         SelectOnly(Driver, "FileListBox", "sub")
-        Driver.Click("MainForm", "FileListBox")
-        Assert.True(UserSteps.Eventually(Function() Items(Driver, "FileListBox").SequenceEqual({"..", "deleted.txt"})))
+        Navigate("FileListBox", Work & "\sub")
+        Assert.Equal({"..", "deleted.txt"}, Items(Driver, "FileListBox"))
         File.WriteAllText(Path.Combine(SubFolder, "made.txt"), "")
         File.Delete(Path.Combine(SubFolder, "deleted.txt"))
         Assert.True(UserSteps.Eventually(Function() Items(Driver, "FileListBox").SequenceEqual({"..", "made.txt"})))
