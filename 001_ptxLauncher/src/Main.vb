@@ -21,11 +21,12 @@ Public MyAssembly As System.Reflection.Assembly = System.Reflection.Assembly.Get
         End If
 
         'Good times.  Read our registry settings.
-        Dim ptxKey As Microsoft.Win32.RegistryKey = My.Computer.Registry.CurrentUser.OpenSubKey("SOFTWARE\" & AssemblyCompany() & "\" & AssemblyProduct(), True)
-        If Not ptxKey Is Nothing Then
-            StartExplorer = ptxKey.GetValue("OpenExplorer", True)
-            ClearTempDir = ptxKey.GetValue("ClearTempDir", False)
-        End If
+        Using ptxKey As Microsoft.Win32.RegistryKey = My.Computer.Registry.CurrentUser.OpenSubKey("SOFTWARE\" & AssemblyCompany() & "\" & AssemblyProduct(), True)
+            If Not ptxKey Is Nothing Then
+                StartExplorer = ptxKey.GetValue("OpenExplorer", True)
+                ClearTempDir = ptxKey.GetValue("ClearTempDir", False)
+            End If
+        End Using
 
         If Not My.Computer.FileSystem.DirectoryExists(PtxNewtDir) Then
             My.Computer.FileSystem.CreateDirectory(PtxNewtDir) 'Fail if we cant create our own dir.
