@@ -36,6 +36,7 @@ Imports System.Windows.Forms
         rkey = My.Computer.Registry.LocalMachine.OpenSubKey("SOFTWARE\" & AssemblyCompany() & "\" & AssemblyProduct(), False)
         If Not rkey Is Nothing Then
             TraceMsgBox = CBool(rkey.GetValue("InstallTraceMsgBox", 0))
+            rkey.Close()
         End If
 
     End Sub
@@ -108,6 +109,7 @@ Imports System.Windows.Forms
                 If OEAddin Then
                     Dim response As MsgBoxResult = MsgBox("The Outlook Express Add-in is not longer supported. This udpate will remove it. Please confirm.", MsgBoxStyle.Exclamation + MsgBoxStyle.OkCancel + MsgBoxStyle.SystemModal, AssemblyTitle(True))
                     If response = MsgBoxResult.Cancel Then
+                        rkey.Close()
                         Throw New InstallException(vbNewLine + vbNewLine + "Install cancelled by user." + vbNewLine + vbNewLine + "Uninstall will be stopped and " + AssemblyTitle(True) + " will remain installed.")
                     End If
                 End If
@@ -122,6 +124,7 @@ Imports System.Windows.Forms
                 Else
                     stateSaver.Add("InstallerMode", "update")
                 End If
+                rkey.Close()
             Else
                 If Trace Then MyTrace("regkey not found")
                 'this is an initial install
@@ -156,10 +159,11 @@ Imports System.Windows.Forms
 
             If savedState Is Nothing Then
                 MyTrace("savedState is nothing")
+            Else
+                For Each ProductCode In savedState.Keys
+                    MyTrace("Uninstall-state: " & ProductCode & "=" & NullString(savedState.Item(ProductCode).ToString))
+                Next
             End If
-            For Each ProductCode In savedState.Keys
-                MyTrace("Uninstall-state: " & ProductCode & "=" & NullString(savedState.Item(ProductCode).ToString))
-            Next
         End If
 
         Dim rkey As RegistryKey
@@ -226,6 +230,8 @@ Imports System.Windows.Forms
                     If Not rkey Is Nothing AndAlso rkey.SubKeyCount = 0 Then
                         rkey.Close()
                         My.Computer.Registry.CurrentUser.DeleteSubKeyTree("SOFTWARE\" & AssemblyCompany())
+                    ElseIf Not rkey Is Nothing Then
+                        rkey.Close()
                     End If
 
                     'cleanup targetdir and EventLogs
@@ -251,6 +257,12 @@ Imports System.Windows.Forms
                         fiRemoveFile.Delete()
                     Next
 
+                Else
+                    EventLog.DeleteEventSource(AssemblyProduct)
+                    diRemoveDir = My.Computer.FileSystem.GetDirectoryInfo(TargetDir)
+                    For Each fiRemoveFile In diRemoveDir.GetFiles("EventLogMsgs.dll")
+                        fiRemoveFile.Delete()
+                    Next
                 End If
             Else
                 EventLog.DeleteEventSource(AssemblyProduct)
@@ -336,7 +348,7 @@ Imports System.Windows.Forms
 
         Dim key, installerMode, PublishDate, OptionCode As String
         Dim Outlook2007 As Boolean
-        Dim rkey As RegistryKey
+        Dim rkey As RegistryKey = Nothing
         Dim UsersRule As SecurityIdentifier = New SecurityIdentifier(WellKnownSidType.BuiltinUsersSid, Nothing)
 
         'This method is executed after the install is committed
@@ -413,6 +425,7 @@ Imports System.Windows.Forms
 
         Catch ex As Exception
             WriteToEventLog(ex.ToString, EventLogEntryType.Error)
+            If Not rkey Is Nothing Then rkey.Close()
             Throw New InstallException("Custom Installer(Committed). Installation cannot continue.", ex)
         End Try
     End Sub
