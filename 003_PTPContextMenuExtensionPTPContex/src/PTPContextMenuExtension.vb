@@ -160,7 +160,7 @@ Imports System.Windows.Forms
         Try
             ' notice that e is also DrawItemEventArgs
             'By default, use the standard background
-            If e.State = (DrawItemState.Selected Or DrawItemState.NoAccelerator) Then
+            If (e.State And DrawItemState.Selected) = DrawItemState.Selected Then
                 e.Graphics.FillRectangle(SystemBrushes.Highlight, e.Bounds)
             Else
                 e.Graphics.FillRectangle(SystemBrushes.Menu, e.Bounds)
@@ -190,7 +190,7 @@ Imports System.Windows.Forms
             End If
 
             'Display the caption
-            If e.State = (DrawItemState.Selected Or DrawItemState.NoAccelerator) Then
+            If (e.State And DrawItemState.Selected) = DrawItemState.Selected Then
                 ' Text starts at x=17, just right of the icon, matching the width set in
                 ' OnMeasureMenuItem.
                 e.Graphics.DrawString(e.MenuItem.Caption, SystemInformation.MenuFont, SystemBrushes.HighlightText, 17, CurrentTop + 2)
