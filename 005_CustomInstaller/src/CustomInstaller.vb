@@ -71,6 +71,10 @@ Imports System.Threading
             If disposing AndAlso components IsNot Nothing Then
                 components.Dispose()
             End If
+            If disposing AndAlso TraceFile IsNot Nothing Then
+                TraceFile.Close()
+                TraceFile = Nothing
+            End If
         Finally
             MyBase.Dispose(disposing)
         End Try
@@ -95,6 +99,7 @@ Imports System.Threading
         RegKey = My.Computer.Registry.LocalMachine.OpenSubKey("SOFTWARE\" & AssemblyCompany() & "\" & AssemblyProduct(), False)
         If RegKey IsNot Nothing Then
             TraceMsgBox = CBool(RegKey.GetValue("InstallTraceMsgBox", 0))
+            RegKey.Close()
         End If
     End Sub
 
@@ -193,6 +198,7 @@ Imports System.Threading
                         MsgBoxStyle.OkCancel + MsgBoxStyle.Exclamation + MsgBoxStyle.SystemModal, AssemblyTitle(True))
                     ' Cancel throws before InstallerMode is saved, so the install aborts.
                     If result = MsgBoxResult.Cancel Then
+                        RegKey.Close()
                         Throw New InstallException(vbCrLf & vbCrLf & _
                             "Install cancelled by user." & vbCrLf & vbCrLf & _
                             "Uninstall will be stopped and " & AssemblyTitle(True) & " will remain installed.")
@@ -214,6 +220,7 @@ Imports System.Threading
                 Else
                     stateSaver.Add("InstallerMode", "update")
                 End If
+                RegKey.Close()
             Else
                 'no product found in registry, so it is an install
                 If Trace Then
@@ -260,10 +267,11 @@ Imports System.Threading
             Next
             If savedState Is Nothing Then
                 MyTrace("savedState is nothing")
+            Else
+                For Each ParmName In savedState.Keys
+                    MyTrace("Uninstall-state: " & ParmName & "=" & NullString(savedState(ParmName).ToString))
+                Next
             End If
-            For Each ParmName In savedState.Keys
-                MyTrace("Uninstall-state: " & ParmName & "=" & NullString(savedState(ParmName).ToString))
-            Next
         End If
 
         ' A non-empty UpgradeCode marks an upgrade. The keep-database prompt is then skipped and
@@ -316,8 +324,8 @@ Imports System.Threading
             ' prompt) takes the Else branch, which removes only the event source and its message
             ' DLL.
             If MyResult = MsgBoxResult.No Then
-                ' If this second prompt returns No, neither branch runs, so the event source,
-                ' files and registry keys all remain.
+                ' If this second prompt returns No, only the event source and its message DLL
+                ' are removed, so files and registry keys remain.
                 If MsgBox("Click YES to confirm complete removal of " & AssemblyTitle(True) & " from your system." & vbCrLf & vbCrLf & _
                     "Click NO to keep your Database.", _
                     MsgBoxStyle.YesNo + MsgBoxStyle.Question + MsgBoxStyle.SystemModal, AssemblyTitle(True)) = MsgBoxResult.Yes Then
@@ -368,6 +376,8 @@ Imports System.Threading
                     If RegKey IsNot Nothing AndAlso RegKey.SubKeyCount = 0 Then
                         RegKey.Close()
                         My.Computer.Registry.CurrentUser.DeleteSubKeyTree("SOFTWARE\" & AssemblyCompany())
+                    ElseIf RegKey IsNot Nothing Then
+                        RegKey.Close()
                     End If
 
                     ' This must run while RegistrySymLink.exe is still in TargetDir, before the
@@ -401,6 +411,12 @@ Imports System.Threading
                         File.Delete()
                     Next
                     Return
+                Else
+                    EventLog.DeleteEventSource(AssemblyProduct)
+                    RootTargetDir = My.Computer.FileSystem.GetDirectoryInfo(targetdir)
+                    For Each File In RootTargetDir.GetFiles("EventLogMsgs.dll")
+                        File.Delete()
+                    Next
                 End If
             Else
                 EventLog.DeleteEventSource(AssemblyProduct)
@@ -653,6 +669,7 @@ Imports System.Threading
             RegKey.Close()
         Catch ex As Exception
             WriteToEventLog(ex.ToString, EventLogEntryType.Error)
+            If RegKey IsNot Nothing Then RegKey.Close()
 
             Throw New InstallException("Custom Installer(Committed). Installation cannot continue.", ex)
         End Try
@@ -973,7 +990,7 @@ Imports System.Threading
             Throw New Exception("OpenSubKey: Exception encountered opening key: " & result.ToString)
         End If
 
-        Return PointerToRegistryKey(New IntPtr(subKeyHandle), Writeable, False)
+        Return PointerToRegistryKey(New IntPtr(subKeyHandle), Writeable, True)
     End Function
 
     ''' <summary>
