@@ -125,7 +125,7 @@ Partial Class ChangePasswordForm
         Me.HeaderLabel.Name = "HeaderLabel"
         Me.HeaderLabel.Size = New System.Drawing.Size(249, 53)
         Me.HeaderLabel.TabIndex = 103
-        Me.HeaderLabel.Text = "WARNING!\nChanging your password has significant consequences. Please read the hel" & _
+        Me.HeaderLabel.Text = "WARNING!" & Global.Microsoft.VisualBasic.ChrW(13) & Global.Microsoft.VisualBasic.ChrW(10) & "Changing your password has significant consequences. Please read the hel" & _
             "p topic (F1) on password changes before proceeding."
         Me.HeaderLabel.TextAlign = System.Drawing.ContentAlignment.MiddleCenter
         '
