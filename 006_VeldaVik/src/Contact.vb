@@ -102,7 +102,7 @@ Imports System.IO
         Dim DeviceRecord As String = ""
         Dim UserID As String = ""
 
-        Util.MyTrace(Util.TraceSeverity.Expanded, UserID)
+        Util.MyTrace(Util.TraceSeverity.Expanded, Me.UserID)
         '---------------------------------------------------------------------------
         'If contact was created by user, there won't be a contact exported on the 
         '   device, so don't do it!
