@@ -44,8 +44,8 @@ Public Class ExceptionForm
                 Application.Exit()
             Else
                 If Main.MainForm.Splash IsNot Nothing Then Main.MainForm.Splash.Timer.Start()
+                Util.MyTrace(TraceFlags.COMMAND, "Continue")
             End If
-            Util.MyTrace(TraceFlags.COMMAND, "Continue")
         End If
     End Sub
 
