@@ -111,6 +111,7 @@ Partial Public Class MainForm
             SetSharing()
             ChangeCaption(PTPFunctions.OwnerContact.UserID)
         Finally
+            SharingDialog.Dispose()
             GlobalLock.ReleaseMutex()
         End Try
     End Sub
@@ -375,7 +376,8 @@ Partial Public Class MainForm
 
             Formats = Clipboard.GetDataObject().GetFormats()
             For Each Format In Formats
-                Util.MyTrace(4, Format & ": " & Clipboard.GetData(Format).GetType.FullName)
+                Dim FormatData As Object = Clipboard.GetData(Format)
+                If FormatData IsNot Nothing Then Util.MyTrace(4, Format & ": " & FormatData.GetType.FullName)
             Next
 
             ' Capture and set the drop effect being passed in via the clipboard (cut or copy)
@@ -485,7 +487,7 @@ Partial Public Class MainForm
 
         If Not VaultEnabled Or VaultOpen = VaultMode Then Exit Sub       ' If member_level does not specify access to vaults or no change then exit
 
-        If Lock And Not GlobalLock.WaitOne(1, False) Then
+        If Lock AndAlso Not GlobalLock.WaitOne(1, False) Then
             Exit Sub
         End If
 
@@ -497,8 +499,11 @@ Partial Public Class MainForm
             ' Invoke blocks until the UI-thread call has finished, so the ReleaseMutex below runs
             ' only after the switch is complete. The re-entered call is passed Lock False, so its
             ' Finally does not release the mutex as well.
-            Invoke(VaultDelegate, New Object() {VaultOpen, VaultFileName, False})
-            GlobalLock.ReleaseMutex()
+            Try
+                Invoke(VaultDelegate, New Object() {VaultOpen, VaultFileName, False})
+            Finally
+                If Lock Then GlobalLock.ReleaseMutex()
+            End Try
 
         Else
             ' Execute only when running on the UI thread
@@ -536,7 +541,14 @@ Partial Public Class MainForm
                     ' VaultMode keeps its old value and the Catch below shows the error. The
                     ' label, font and colour were saved above so that the close branch can restore
                     ' them.
-                    OpenVault(VaultFileName)
+                    Try
+                        OpenVault(VaultFileName)
+                    Catch
+                        ProcessingLabel.Text = SaveLabel
+                        ProcessingLabel.Font = SaveFont
+                        ProcessingListBox.BackColor = SaveBGColor
+                        Throw
+                    End Try
                     VaultMode = VaultOpen
                     ' VaultEnabled is always True at this point, because the method exits early
                     ' when it is not.
