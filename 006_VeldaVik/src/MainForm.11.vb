@@ -184,6 +184,8 @@ Partial Public Class MainForm
         Catch ex As Exception
             Throw New ProgramException("Error extracting file from Vault.", ex)
         Finally
+            If Not WriteStream Is Nothing Then WriteStream.Close()
+            If Not readStream Is Nothing Then readStream.Close()
             StopProgressBar()
         End Try
     End Function
@@ -317,11 +319,12 @@ Partial Public Class MainForm
 
     Private Sub ProcessingListContextNotepad_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ProcessingListContextNotepad.Click
         Dim FileName As String
-        Dim litem As ListViewItem = ProcessingListBox.SelectedItems(0)
+        Dim litem As ListViewItem
         MyTrace(TraceLvl.Call_Trace, "")
         If Not Main.GlobalLock.WaitOne(1, False) Then Exit Sub
         DisplayStatus("Opening file in Notepad...", MsgType.working)
         Try
+            litem = ProcessingListBox.SelectedItems(0)
             ' there can only be one viewer/editor process for each work session
             If Not Main.EditingProcess Is Nothing Then Throw New ProgramException("A file viewing/editing process already running...cannot start another.")
 
@@ -430,11 +433,12 @@ Partial Public Class MainForm
                     ' CountEncryption is False so re-adding an edited file does not use up a
                     ' demonstration operation. The form field OriginalPath supplies the source
                     ' path recorded for the entry.
-                    AddFileToVault(FileInfo.Name, FileInfo.DirectoryName, OriginalPath, False)
-                    ' The plaintext copy is wiped and deleted on both paths, whether or not it was
-                    ' modified.
-                    WipeFile(FileInfo)
-                    FileInfo.Delete()
+                    If AddFileToVault(FileInfo.Name, FileInfo.DirectoryName, OriginalPath, False) Then
+                        ' The plaintext copy is wiped and deleted when it was modified and is back
+                        ' in the vault, or when it was not modified.
+                        WipeFile(FileInfo)
+                        FileInfo.Delete()
+                    End If
                     DisplayVault(False)
                 Finally
                     Main.GlobalLock.ReleaseMutex()
