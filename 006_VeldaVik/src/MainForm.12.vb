@@ -120,11 +120,11 @@ Partial Public Class MainForm
         ' At least one item must be selected. With none, this indexing throws before the lock
         ' is taken.
         ListItem = ProcessingListBox.SelectedItems(0)
-        ProcessingListBox.LabelEdit = True  ' Start label editing.
         ' The lock stays held for the whole label edit and is released in
         ' ProcessingListBox_AfterLabelEdit. It is released here only when BeginEdit throws,
         ' because then no AfterLabelEdit will follow.
         If GlobalLock.WaitOne(1, False) = False Then Exit Sub
+        ProcessingListBox.LabelEdit = True  ' Start label editing.
         Try
             ListItem.BeginEdit()
         Catch
@@ -147,7 +147,7 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub RenameFileInVault(ByVal FileName As String, ByVal Path As String, ByVal NewFileName As String)
-        Dim TempFileName As String
+        Dim TempFileName As String = Nothing
 
         Util.MyTrace(4, Path & "\" & FileName & "->" & NewFileName)
         StartProgressBar("Renaming:" & ControlChars.CrLf & FileName & " to " & NewFileName, "working")
@@ -157,6 +157,7 @@ Partial Public Class MainForm
             ' RenameFile takes a bare name, not a path, so the file stays in TempPath.
             ' NewFileName must therefore hold no directory part.
             My.Computer.FileSystem.RenameFile(TempFileName, NewFileName) 'rename disk file
+            TempFileName = PTPFunctions.TempPath & "\" & NewFileName
             ' The new name is added before the old entry is removed, so the old entry is
             ' dropped only after its copy is in place. If either step throws, CommitUpdate is
             ' skipped and the Catch reports the error.
@@ -168,6 +169,10 @@ Partial Public Class MainForm
             DisplayStatus(New ProgramException("Error Renaming file in Vault.", ex), "error")
         Finally
             StopProgressBar()
+            Try
+                If TempFileName IsNot Nothing Then IO.File.Delete(TempFileName)
+            Catch
+            End Try
         End Try
     End Sub
 #End Region
@@ -443,7 +448,7 @@ Partial Public Class MainForm
         'open a processing list .ptpz vault file and displays its contents in the processing list.
         'CURRENTLY DOES NOT handle FOLDERS WITHIN PTPZ OBJECT.
         Dim ZipEntry As ICSharpCode.SharpZipLib.Zip.ZipEntry, ProcessingListItem As ListViewItem, ExtraData As ICSharpCode.SharpZipLib.Zip.ZipExtraData
-        Dim ZipStream As ICSharpCode.SharpZipLib.Zip.ZipInputStream
+        Dim ZipStream As ICSharpCode.SharpZipLib.Zip.ZipInputStream = Nothing
         Dim FileSize As Long, FileDate As Date, SourcePath, Path, FN As String
 
         Util.MyTrace(3, "")
@@ -472,6 +477,7 @@ Partial Public Class MainForm
             ProcessingLabel.Font = New Font(ProcessingLabel.Font, FontStyle.Bold)
             ZipEntry = ZipStream.GetNextEntry
             DisplayStatus("Listing file:" & ControlChars.CrLf & PTPzFileName, "working")
+            Me.Enabled = False
             While Not ZipEntry Is Nothing   'now loop thru all the entries in the folder file and add the info to the processing list view
                 ExtraData = New ICSharpCode.SharpZipLib.Zip.ZipExtraData(ZipEntry.ExtraData)
                 SourcePath = Util.GetZipExDataValue(ExtraData, Util.ZipExDataID.FileSourcePath, Nothing, Nothing)
@@ -501,6 +507,8 @@ Partial Public Class MainForm
             DisplayStatus(ex, "error")
         Finally
             StopProgressBar()
+            If ZipStream IsNot Nothing Then ZipStream.Close()
+            Me.Enabled = True
             GlobalLock.ReleaseMutex()
         End Try
 
