@@ -448,6 +448,7 @@ Partial Public Class MainForm
         Dim SettingsForm As New SettingsForm
         MyTrace(3, "")
         If Not GlobalLock.WaitOne(1, False) Then
+            SettingsForm.Dispose()
             Exit Sub
         End If
         Try
@@ -462,6 +463,7 @@ Partial Public Class MainForm
             ManageStartLink()
             SetEncryptionMethod(My.Settings.EncryptionMethod)
         Finally
+            SettingsForm.Dispose()
             GlobalLock.ReleaseMutex()
         End Try
     End Sub
