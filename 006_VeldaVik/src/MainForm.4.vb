@@ -760,6 +760,8 @@ Partial Public Class MainForm
 
             For Each FS As ListViewItem In FileListBox.SelectedItems
 
+                If FS.ImageKey = ".folderup" Then Continue For
+
                 If FS.ImageKey.StartsWith(".folder") Then
 
                     Dim DI As IO.DirectoryInfo = My.Computer.FileSystem.GetDirectoryInfo(CType(FS.Tag, String) + "\" + FS.Text)
@@ -798,17 +800,25 @@ Partial Public Class MainForm
         MyTrace(TraceLevel.Info, Folder.FullName)
 
         ' Subfolders are queued before the files of this folder. Failed adds are ignored here.
-        For Each DI As IO.DirectoryInfo In Folder.GetDirectories
+        Try
 
-            RecurseFolder(DI)
+            For Each DI As IO.DirectoryInfo In Folder.GetDirectories
 
-        Next
+                RecurseFolder(DI, Delete)
 
-        For Each FI As IO.FileInfo In Folder.GetFiles
+            Next
 
-            AddFileToProcessingList(FI.Name, FI.DirectoryName, Delete)
+            For Each FI As IO.FileInfo In Folder.GetFiles
 
-        Next
+                AddFileToProcessingList(FI.Name, FI.DirectoryName, Delete)
+
+            Next
+
+        Catch ex As UnauthorizedAccessException
+
+            MyTrace(TraceLevel.Warning, ex.Message)
+
+        End Try
 
     End Sub
 
@@ -907,7 +917,7 @@ Partial Public Class MainForm
                     ' and encrypt are offered whatever their extensions.
                     If ProcessingListBox.Items.Count = 1 Then
 
-                        If ProcessingListBox.Items(0).Text.EndsWith(".ptp") Or ProcessingListBox.Items(0).Text.EndsWith(".ptpz") Then
+                        If ProcessingListBox.Items(0).Text.ToLower.EndsWith(".ptp") Or ProcessingListBox.Items(0).Text.ToLower.EndsWith(".ptpz") Then
 
                             ToolStripDecrypt.Enabled = True
 
