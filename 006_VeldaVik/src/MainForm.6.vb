@@ -179,6 +179,7 @@ Partial Public Class MainForm
         Else
             ' Several files become one .ptpz archive named after the first item, or after
             ' TargetFile. Each file is encrypted into TempPath and then the directory is zipped.
+            Try
             For Each Item In ProcessingListBox.Items
                 If Result.Length = 0 Then
                     If TargetFile.Length = 0 Then
@@ -237,9 +238,15 @@ Partial Public Class MainForm
             If CLIMode And CLIUpdate Then
                 ZipDirUpdate(ZipFile, TempPath, True)
                 ZipFile.Close()
+                ZipFile = Nothing
             Else
                 ZipDir(TempPath, Result, True)
             End If
+            Finally
+                If ZipFile IsNot Nothing Then
+                    ZipFile.Close()
+                End If
+            End Try
         End If
         Return Result
     End Function
@@ -317,6 +324,7 @@ Partial Public Class MainForm
                     End If
                     SfxPasswordScreen.ShowDialog()
                     If SfxPasswordScreen.DialogResult = System.Windows.Forms.DialogResult.Cancel Then
+                        SfxPasswordScreen.Dispose()
                         Throw New StatusException("Encryption cancelled.")
                     End If
                     Password = SfxPasswordScreen.PasswordBox.Text
@@ -325,6 +333,7 @@ Partial Public Class MainForm
                     Else
                         Extension = "ptx"
                     End If
+                    SfxPasswordScreen.Dispose()
                     SfxPasswordScreen = Nothing
                 End If
             Else
