@@ -18,7 +18,7 @@ Partial Public Class MainForm
         Dim TransName As New ZipNameTransform()
         'list of zip files to be added
 
-        Dim ZipStream As New ZipOutputStream(File.Create(FileName))
+        Using ZipStream As New ZipOutputStream(File.Create(FileName))
         ZipStream.SetLevel(9)
         ZipStream.SetComment(AssemblyTitle(False) & " v" & AssemblyInfoVersion() & ControlChars.CrLf & _
           AssemblyCopyRight(False) & ControlChars.CrLf & _
@@ -44,6 +44,7 @@ Partial Public Class MainForm
                 Entry = New ZipEntry(TransName.TransformFile(Item.Text))
             End If
 
+            Try
             Entry.Size = Stream.Length
             ZipEx = New ZipExtraData()
             'Path Name
@@ -64,10 +65,13 @@ Partial Public Class MainForm
                 ZipStream.Write(Buffer, 0, count)
             Loop While count <> 0
             ZipStream.CloseEntry()
-            Stream.Close()
+            Finally
+                Stream.Close()
+            End Try
         Next
         ZipStream.Finish()
         ZipStream.Close()
+        End Using
 
         Return FileName
     End Function
@@ -129,7 +133,7 @@ Partial Public Class MainForm
         ClearDirectory(TempPath, True)
 
         Dim FileCount As Integer
-        Dim ZipInputStream As New ZipInputStream(File.OpenRead(FileName))
+        Using ZipInputStream As New ZipInputStream(File.OpenRead(FileName))
         Dim Entry As ZipEntry
         Entry = ZipInputStream.GetNextEntry()
         Do Until Entry Is Nothing
@@ -154,13 +158,14 @@ Partial Public Class MainForm
                 Dim FileName2 As String = Path.GetFileName(Entry.Name)
                 DirName = Path.GetDirectoryName(Entry.Name)
                 DisplayStatus("Unzipping " & FileName2, "working")
-                Dim streamWriter As New FileStream(DirectoryPath & "\" & FileName2, FileMode.Create)
+                Using streamWriter As New FileStream(DirectoryPath & "\" & FileName2, FileMode.Create)
                 Do
                     size = ZipInputStream.Read(buffer, 0, buffer.Length)
                     streamWriter.Write(buffer, 0, size)
-                Loop While size >= buffer.Length
+                Loop While size > 0
                 streamWriter.Flush()
                 streamWriter.Close()
+                End Using
                 If CLIMode Then
                     CSharpUtility.ADSFile.Write(Name, DirectoryPath & "\" & FileName2, "PTPSourcePath")
                 End If
@@ -168,6 +173,7 @@ Partial Public Class MainForm
             Entry = ZipInputStream.GetNextEntry()
         Loop
         ZipInputStream.Close()
+        End Using
         If CLIMode Then
             DisplayStatus(FileCount.ToString & " file(s) selected from container.", "")
         End If
@@ -189,7 +195,7 @@ Partial Public Class MainForm
             DisplayStatus("Contents of " & DirectoryPath & "\" & FileName & ":", "")
         End If
         Try
-            Dim Zip As New ZipInputStream(File.OpenRead(DirectoryPath & "\" & FileName))
+            Using Zip As New ZipInputStream(File.OpenRead(DirectoryPath & "\" & FileName))
             Entry = Zip.GetNextEntry()
             Dim include As Boolean
             Do Until Entry Is Nothing
@@ -215,6 +221,7 @@ Partial Public Class MainForm
                 Entry = Zip.GetNextEntry()
             Loop
             Zip.Close()
+            End Using
             Length += 2
             For Each Item As KeyValuePair(Of String, ZipEntry) In ContactList
                 ZipEx = New ZipExtraData(Item.Value.ExtraData)
@@ -438,7 +445,9 @@ Partial Public Class MainForm
             SourcePoint.Y = SourcePoint.Y + 3
             Dim DestinationRectangle As New Rectangle(SourcePoint, New Size(12, 12))
             e.Graphics.DrawImage(MyImage, DestinationRectangle)
-            e.Graphics.DrawString(e.SubItem.Text, e.SubItem.Font, New SolidBrush(e.SubItem.ForeColor), CSng(SourcePoint.X + DestinationRectangle.Width), CSng(SourcePoint.Y))
+            Using TextBrush As New SolidBrush(e.SubItem.ForeColor)
+                e.Graphics.DrawString(e.SubItem.Text, e.SubItem.Font, TextBrush, CSng(SourcePoint.X + DestinationRectangle.Width), CSng(SourcePoint.Y))
+            End Using
         End If
     End Sub
 
