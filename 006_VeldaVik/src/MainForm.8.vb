@@ -288,10 +288,8 @@ Partial Public Class MainForm
                         Dim i As Integer
                         For i = 0 To files.Length - 1
                             If My.Computer.FileSystem.FileExists(files(i)) Then
-                                'add file
-                                AddFileToVault(Path.GetFileName(files(i)), Path.GetDirectoryName(files(i)), "", True, True)
-                                'optionally delete original
-                                If RemoteShiftKey Then
+                                'add file, and optionally delete original
+                                If AddFileToVault(Path.GetFileName(files(i)), Path.GetDirectoryName(files(i)), "", True, True) AndAlso RemoteShiftKey Then
                                     ' With RemoteShiftKey set, the original file is deleted once
                                     ' it has been added to the vault.
                                     My.Computer.FileSystem.DeleteFile(Path.GetDirectoryName(files(i)) & "\" & Path.GetFileName(files(i)))
@@ -300,7 +298,7 @@ Partial Public Class MainForm
                                 VaultRecurseFolder(My.Computer.FileSystem.GetDirectoryInfo(files(i)))
                                 'optionally delete original
                                 If RemoteShiftKey Then
-                                    My.Computer.FileSystem.DeleteDirectory(My.Computer.FileSystem.GetDirectoryInfo(files(i)).Name, FileIO.DeleteDirectoryOption.DeleteAllContents)
+                                    My.Computer.FileSystem.DeleteDirectory(My.Computer.FileSystem.GetDirectoryInfo(files(i)).FullName, FileIO.DeleteDirectoryOption.DeleteAllContents)
                                 End If
                             End If
                         Next
