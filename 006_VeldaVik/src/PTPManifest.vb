@@ -36,6 +36,7 @@ Public Class PTPManifest
         MyTrace(3, PTPFileName)
 
         SR = My.Computer.FileSystem.OpenTextFileReader(PTPFileName)
+        Try
 
         ' The Signature or Secure line still passes through the Select before the loop stops.
         ' Lines after it are never read.
@@ -65,7 +66,9 @@ Public Class PTPManifest
 
         Loop While Not (Rec.StartsWith("Signature") Or Rec.StartsWith("Secure"))
 
-        SR.Close()
+        Finally
+            SR.Close()
+        End Try
         ' Date and time are only joined after the loop, so their lines may come in either order.
         ' Date.Parse reads the result with the current culture.
         Me.TimeCreated = Date.Parse(FPart & " " & TPart)
