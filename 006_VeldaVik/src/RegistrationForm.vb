@@ -358,7 +358,7 @@ Public Class RegistrationForm
 
     Private Sub VerifyPasswordBox_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles VerifyPasswordBox.Validating
         ' Validate a duplicate entry of the PTP User Password.
-        If DirectCast(sender, TextBox).Text <> PasswordBox.Text Then
+        If Not String.Equals(DirectCast(sender, TextBox).Text, PasswordBox.Text, StringComparison.Ordinal) Then
             DisplayStatus("Password verification does not match", "warning")
             e.Cancel = True
         End If
