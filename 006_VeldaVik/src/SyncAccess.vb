@@ -29,6 +29,7 @@ Partial Public Class SyncAccess
     Private RemoteObjectReference As ObjRef           'object refrence for Remote object instanced on loggin in
     Private SyncObjectReference As ObjRef          'object refrence for sync object 
     Private SyncServerChannel As TcpServerChannel    'channel in used for sync object
+    Private SyncAuthorized As Boolean                 'set when a synchronizing user has connected with a valid password
 
 #End Region
 
@@ -77,6 +78,7 @@ Partial Public Class SyncAccess
         Dim ErrorList() As String
         Util.MyTrace(3, UserID)
 
+        SyncAuthorized = False
         SynchronizingUserID = UserID
         SynchronizingIpAddress = CStr(Runtime.Remoting.Messaging.CallContext.GetData("ClientIP")) ' retreive ipaddress of connecting system
         If Util.DecryptString(My.Settings.SharingPassword).Equals(Util.DecryptString(Password)) = False Then
@@ -97,12 +99,14 @@ Partial Public Class SyncAccess
 
         Util.MyTrace(3, "client address=" & SynchronizingIpAddress)
         Util.WriteToEventLog("Synchronization request from " & SynchronizingUserID & " on system " & SynchronizingIpAddress, EventLogEntryType.Information, "", "Application")
+        SyncAuthorized = True
         Return PTPFunctions.OwnerContact.UserID
     End Function
 
     Public Sub Disconnect()
         Util.MyTrace(3, "")
 
+        SyncAuthorized = False
         SynchronizingUserID = ""
         SynchronizingIpAddress = ""
     End Sub
@@ -227,6 +231,7 @@ Partial Public Class SyncAccess
                 PTPFunctions.ImportContactRecord(Contact.UserID, ContactRecord) 'this will add contact to ptp file
 
             Catch Ex As ProgramException        'check for contactalreadyexists exception
+                If Ex.ExceptionCode <> AppExceptionCode.Contactalreadyexists Then Throw
                 If Ex.ExceptionCode = AppExceptionCode.Contactalreadyexists And SyncObjectReference Is Nothing Then
                     Util.xMsgBox("Shared Contact \b " & Contact.UserID & "\b0  matches a Contact in your Contact List." & vbCrLf & vbCrLf & _
                                  "However, these two Contacts do not appear to represent the same person and" & vbCrLf & _
@@ -250,6 +255,8 @@ Partial Public Class SyncAccess
 
     Public Function UploadContact(ByVal Contact As Contact, ByVal ContactRecord As String) As Boolean
         Util.MyTrace(3, Contact.UserID)
+
+        If Not SyncAuthorized OrElse Not My.Settings.AcceptContacts Then Return False
 
         'set the synch attribute in the sync user's ptp cache to true for the contact
         Contact.Synched = True
@@ -362,7 +369,11 @@ Partial Public Class SyncAccess
 
 ErrorExit:
         If Not (SyncObject Is Nothing) And SyncConnected Then  'if disconnect failed then try it now
-            SyncObject.Disconnect()
+            Try
+                SyncObject.Disconnect()
+            Catch DisconnectEx As Exception
+                Util.MyTrace(3, DisconnectEx.Message)
+            End Try
         End If
         SyncObject = Nothing
 
@@ -412,7 +423,11 @@ ErrorExit:
 
 ErrorExit:
         If Not (SyncObject Is Nothing) And SyncConnected Then  'if disconnect failed then try it now
-            SyncObject.Disconnect()
+            Try
+                SyncObject.Disconnect()
+            Catch DisconnectEx As Exception
+                Util.MyTrace(3, DisconnectEx.Message)
+            End Try
         End If
         SyncObject = Nothing
 
@@ -468,7 +483,11 @@ ErrorExit:
 
 ErrorExit:
         If Not (SyncObject Is Nothing) And SyncConnected Then  'if disconnect failed then try it now
-            SyncObject.Disconnect()
+            Try
+                SyncObject.Disconnect()
+            Catch DisconnectEx As Exception
+                Util.MyTrace(3, DisconnectEx.Message)
+            End Try
         End If
         SyncObject = Nothing
 
