@@ -11,14 +11,13 @@ Public Class ZipFileSource
     Sub New(ByVal FileName As String)
         Me.FileName = FileName
         ' Throws if the file is missing; the file stays open from here on.
-        Stream = New System.IO.FileStream(Me.FileName, FileMode.Open)
+        Stream = New System.IO.FileStream(Me.FileName, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
     End Sub
 
     Sub New(ByVal FileName As String, ByVal FileStream As System.IO.Stream)
         Me.FileName = FileName
-        ' Only a FileStream passes this cast; any other Stream type throws InvalidCastException,
-        ' and Nothing passes through.
-        Stream = CType(FileStream, FileStream)
+        ' Any Stream type is accepted, and Nothing passes through.
+        Stream = FileStream
     End Sub
 
     Sub New(ByVal Path As String, ByVal FileName As String)
@@ -28,7 +27,7 @@ Public Class ZipFileSource
         Else
             Me.FileName = Path & "\" & FileName
         End If
-        Stream = New System.IO.FileStream(Me.FileName, FileMode.Open)
+        Stream = New System.IO.FileStream(Me.FileName, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
     End Sub
 
     Sub New(ByVal Path As String, ByVal FileName As String, ByVal FileStream As IO.Stream)
@@ -37,10 +36,10 @@ Public Class ZipFileSource
         Else
             Me.FileName = Path & "\" & FileName
         End If
-        Stream = CType(FileStream, FileStream)
+        Stream = FileStream
     End Sub
 
-    Private Stream As System.IO.FileStream
+    Private Stream As System.IO.Stream
     Public FileName As String
 
     ''' <summary>
