@@ -78,7 +78,9 @@ Partial Public Class AddinModule
         Me.UserRegistryKey = My.Computer.Registry.CurrentUser.CreateSubKey("SOFTWARE\" + Util.AssemblyCompany() + "\" + Util.AssemblyProduct(), Microsoft.Win32.RegistryKeyPermissionCheck.ReadWriteSubTree)
         Util.TraceFlag.Level = CInt(Me.UserRegistryKey.GetValue("MailTrace", False))
 
+#If DEBUG Then
         Util.TraceFlag.Level = System.Diagnostics.TraceLevel.Verbose
+#End If
         If Util.TraceFlag.Level <> System.Diagnostics.TraceLevel.Off Then
             Util.OpenTrace()
         End If
@@ -141,7 +143,7 @@ Partial Public Class AddinModule
             Me.ExplorerRTLabel.Caption = "v" & Me.ClientVersion
             Me.InspectorTBLabel.TooltipText = Me.InspectorTBLabel.TooltipText & " v" & Me.ClientVersion
 
-            Me.HTMLHeader = "<!DOCTYPE HTML PUBLIC " & """" & "-//W3C//DTD HTML 4.0 Transitional//EN""" & ">" & "<HTML>" & "<HEAD>" & "<META http-equiv=Content-Type content=" & """" & "text/html;charset=Diso-8859-1" & """" & ">" & "<META content=" & """" & "MSHTML 6.00.6000.16608" & """" & " name=GENERATOR>" & "<STYLE></STYLE>" & "</HEAD>" & "<BODY bgColor=#ffffff>" & "<DIV><FONT face=Arial size=2>" & """"
+            Me.HTMLHeader = "<!DOCTYPE HTML PUBLIC " & """" & "-//W3C//DTD HTML 4.0 Transitional//EN""" & ">" & "<HTML>" & "<HEAD>" & "<META http-equiv=Content-Type content=" & """" & "text/html;charset=iso-8859-1" & """" & ">" & "<META content=" & """" & "MSHTML 6.00.6000.16608" & """" & " name=GENERATOR>" & "<STYLE></STYLE>" & "</HEAD>" & "<BODY bgColor=#ffffff>" & "<DIV><FONT face=Arial size=2>" & """"
             ' The header string ends in a double quote that TrimEnd removes again, so the header
             ' ends with the opening FONT tag. Body text goes between it and HTMLTrailer.
             Me.HTMLHeader = Me.HTMLHeader.TrimEnd(""""c)
