@@ -200,6 +200,7 @@ Partial Public Class AddinModule
             ' displayed.
             If MailItem.To = Nothing OrElse MailItem.To.Length = Nothing Then
                 Util.MyTrace(3, "Email address not defined")
+                Marshal.ReleaseComObject(MailItem)
                 Marshal.ReleaseComObject(item)
                 progress.Close()
                 progress = Nothing
@@ -213,13 +214,17 @@ Partial Public Class AddinModule
             CType(attachment, Object).propertyaccessor.Setproperty("http://schemas.microsoft.com/mapi/proptag/0x3712001E", "ptp32.png")
             Marshal.ReleaseComObject(attachment)
 
-            If (SendKeyFileDefault) Then
-                MailItem.Send()
-            Else
-                MailItem.Display()
-            End If
-
-            Marshal.ReleaseComObject(MailItem)
+            Try
+                If (SendKeyFileDefault) Then
+                    MailItem.Send()
+                Else
+                    MailItem.Display()
+                End If
+            Catch ex As Exception
+                PostException(ex)
+            Finally
+                Marshal.ReleaseComObject(MailItem)
+            End Try
 
         End If
 
@@ -359,8 +364,10 @@ Partial Public Class AddinModule
                 Marshal.ReleaseComObject(resultbtn)
 
                 DecryptMessageContextButton.BeginGroup = True
-                SendKeyFileContextButton.BeginGroup = False
+                If (TheItem.class = Outlook.OlObjectClass.olContact) Or (TheItem.class = Outlook.OlObjectClass.olMail) Then SendKeyFileContextButton.BeginGroup = False
 
+            ElseIf Not resultbtn Is Nothing Then
+                Marshal.ReleaseComObject(resultbtn)
             End If
 
         End If
