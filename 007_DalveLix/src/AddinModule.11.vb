@@ -84,6 +84,9 @@ Partial Public Class AddinModule
 
         Try
             Contact = FindContactFolders(Recipient, EmailIndex, Folders)
+            If Contact Is Nothing Then
+                Contact = FindContactFolders(Recipient, EmailIndex, Folders, 2)
+            End If
         Catch ex As System.Exception
             Util.MyTrace(1, ex.ToString)
         End Try
