@@ -363,15 +363,17 @@ Partial Public Class AddinModule
                 Util.WriteToEventLog(ex.ToString(), EventLogEntryType.Error, "", "Application")
                 ResultButton = MsgBox(Util.AssemblyTitle(True) & " Client did not respond." & vbCrLf & vbCrLf & "Encryption disabled." & vbCrLf & vbCrLf & "See Application Event Log for more information.", MessageBoxIcon.Error, Buttons)
                 Result = False
+            Finally
+                If WaitHandleArray(1) IsNot Nothing Then WaitHandleArray(1).Close()
             End Try
 
             ' The client's replacement text has the form "html|text|sfx", and missing parts fall
             ' back to the first part. For example, "A|B" gives html A, text B and sfx A. When the
-            ' text is empty, only the html and text values are cleared, and the sfx value keeps
-            ' its previous content.
+            ' text is empty, the html, text and sfx values are all cleared.
             If MessageReplacement Is Nothing OrElse MessageReplacement.Length = 0 Then
                 PTPMessageReplacementHtml = ""
                 PTPMessageReplacementText = ""
+                PTPSfxMessageReplacementText = ""
             Else
                 MessageReplacementArray = MessageReplacement.Split("|"c)
                 ' "(c)" is turned into © only in the html part.
