@@ -164,6 +164,8 @@ Partial Public Class AddinModule
                       Or current.FileName.Equals("PTPTrace.zip", StringComparison.InvariantCultureIgnoreCase) Then
                         'contains a public key or a trace cannot be encrypted
                         MyTrace(3, "public key/trace present")
+                        If Not cup Is Nothing Then Marshal.ReleaseComObject(cup)
+                        Marshal.ReleaseComObject(mailcopy)
                         Return
                     End If
                 Catch ex As Exception
@@ -299,6 +301,7 @@ Partial Public Class AddinModule
                     filelist.Add(att)
                 Catch ex As Exception
                     MyTrace(3, ex.ToString)
+                    Throw
                 End Try
                 If att.FileName.Equals("MessageContent.txt", StringComparison.InvariantCultureIgnoreCase) Or _
                     att.FileName.Equals("MessageContent.htm", StringComparison.InvariantCultureIgnoreCase) Or _
@@ -328,7 +331,7 @@ Partial Public Class AddinModule
                 att.Position = 1
                 filelist.Add(att)
 
-                HTMLHeader = "<!DOCTYPE HTML PUBLIC ""-//W3C//DTD HTML 4.0 Transitional//EN""><HTML><HEAD><META http-equiv=Content-Type content=""text/html;charset=Diso-8859-1""><META content=""MSHTML 6.00.6000.16608"" name=GENERATOR><STYLE></STYLE></HEAD><BODY bgColor=#ffffff><DIV><FONT face=Arial size=2>"""
+                HTMLHeader = "<!DOCTYPE HTML PUBLIC ""-//W3C//DTD HTML 4.0 Transitional//EN""><HTML><HEAD><META http-equiv=Content-Type content=""text/html;charset=iso-8859-1""><META content=""MSHTML 6.00.6000.16608"" name=GENERATOR><STYLE></STYLE></HEAD><BODY bgColor=#ffffff><DIV><FONT face=Arial size=2>"""
                 HTMLHeader = HTMLHeader.TrimEnd(""""c)
                 HTMLTrailer = "</FONT></DIV></BODY></HTML>"
                 Select Case CObj(mailcopy).BodyFormat
@@ -460,6 +463,9 @@ Partial Public Class AddinModule
                 ProgressForm.Close()
             End If
             ProgressForm = Nothing
+            If filelist.Count > 0 Then
+                e.Cancel = True
+            End If
             MsgBox(ex.Message, MessageBoxIcon.Exclamation, MessageBoxButtons.OK)
         End Try
         MyTrace(3, "end-------------------------------------------------------------")
