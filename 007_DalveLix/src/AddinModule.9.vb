@@ -37,7 +37,7 @@ Partial Public Class AddinModule
         Try
             ' The send-key buttons are hidden when nothing is selected or when the default
             ' Calendar folder is shown.
-            If OutlookExplorer.Selection.Count = 0 Or OutlookExplorer.CurrentFolder.EntryID = OutLookNS.GetDefaultFolder(Outlook.OlDefaultFolders.olFolderCalendar).EntryID Then
+            If OutlookExplorer.Selection.Count = 0 OrElse (OutlookExplorer.CurrentFolder IsNot Nothing AndAlso OutlookExplorer.CurrentFolder.EntryID = OutLookNS.GetDefaultFolder(Outlook.OlDefaultFolders.olFolderCalendar).EntryID) Then
                 ExplorerTBSendKeyFile.Visible = False
                 ExplorerTBSendKeyFile.Enabled = False
                 ExplorerMBSendKeyFile.Visible = False
@@ -72,7 +72,7 @@ Partial Public Class AddinModule
             InspectorTBSendKeyFile.BeginGroup = True
 
             ' Items in the Outbox are never checked for encrypted attachments.
-            If OutlookExplorer.Selection.Count <> 0 And OutlookExplorer.CurrentFolder.EntryID <> OutLookNS.GetDefaultFolder(Outlook.OlDefaultFolders.olFolderOutbox).EntryID Then
+            If OutlookExplorer.Selection.Count <> 0 AndAlso (OutlookExplorer.CurrentFolder Is Nothing OrElse OutlookExplorer.CurrentFolder.EntryID <> OutLookNS.GetDefaultFolder(Outlook.OlDefaultFolders.olFolderOutbox).EntryID) Then
                 ' Only the first selected item decides whether the decrypt buttons appear.
                 Dim Obj As Object = OutlookExplorer.Selection.Item(1)
                 MyTrace(3, "item class=" & [Enum].GetName(GetType(Outlook.OlObjectClass), Obj.class))
@@ -96,17 +96,20 @@ Partial Public Class AddinModule
                 Dim ptpfound As Boolean = False
                 ' Outlook collections are 1-based, so this runs from 1 to Count. If there are no
                 ' attachments, the loop does not run.
-                For Idx As Integer = 1 To MailItem.Attachments.Count
-                    Dim Attach As Outlook.Attachment = MailItem.Attachments.Item(Idx)
+                Dim AttachList As Outlook.Attachments = MailItem.Attachments
+                For Idx As Integer = 1 To AttachList.Count
+                    Attachment = AttachList.Item(Idx)
                     Try
                         ' The extension match ignores case, so ".PTP" also counts. Attachments
                         ' whose FileName throws are skipped by the empty Catch.
-                        If Path.GetExtension(Attach.FileName).Equals(".ptp", StringComparison.InvariantCultureIgnoreCase) Then
+                        If Path.GetExtension(Attachment.FileName).Equals(".ptp", StringComparison.InvariantCultureIgnoreCase) Then
                             ptpfound = True
                             Exit For
                         End If
                     Catch
                     End Try
+                    ' The .ptp attachment that ends the loop is released below, with the mail.
+                    Runtime.InteropServices.Marshal.ReleaseComObject(Attachment)
                 Next Idx
                 MyTrace(3, "ptpfound=" + ptpfound.ToString)
                 If ptpfound Then
@@ -135,6 +138,8 @@ Partial Public Class AddinModule
                 End If
                 Runtime.InteropServices.Marshal.ReleaseComObject(Obj)
                 Runtime.InteropServices.Marshal.ReleaseComObject(MailItem)
+                If ptpfound Then Runtime.InteropServices.Marshal.ReleaseComObject(Attachment)
+                Runtime.InteropServices.Marshal.ReleaseComObject(AttachList)
             End If
         Catch ex As Exception
             ExplorerTBSendKeyFile.Visible = False
@@ -208,6 +213,7 @@ Partial Public Class AddinModule
         Dim Obj As Object = Nothing
         Dim ItemIndex As Integer = 1
         Dim LastException As System.Exception = Nothing
+        Dim KeyMailOpen As Boolean = False
 
         If AddInEnabled = False Then Exit Sub
         If Explorer.CurrentFolder Is Nothing Then
@@ -304,12 +310,15 @@ Partial Public Class AddinModule
                         Exit While
                     Else
                         KeyMailItem = OutlookApp.CreateItem(Outlook.OlItemType.olMailItem)
+                        KeyMailOpen = True
                         MyTrace(3, "contact=" & ContactItem.Email1DisplayName & ";" & ContactItem.Email1Address)
                         KeyMailItem.To = ContactItem.Email1Address
                         Recipient = KeyMailItem.Recipients.Add(ContactItem.Email1Address)
                         ' The address type is copied from the contact so the recipient resolves
                         ' with the same type.
                         Recipient.AddressEntry.Type = ContactItem.Email1AddressType
+                        Runtime.InteropServices.Marshal.ReleaseComObject(Recipient)
+                        Recipient = Nothing
                         SetKeyFileMessageBody(KeyMailItem)
                         KeyMailItem.Attachments.Add(PublicKeyFilePath(PTPTempDirectory))
                         Attachment = KeyMailItem.Attachments.Add(Path.GetDirectoryName(MyAssembly.Location) + "\ptp32.png", Outlook.OlAttachmentType.olEmbeddeditem, 0, "PTP32.png")
@@ -327,11 +336,13 @@ Partial Public Class AddinModule
                             PostException(ex2)
                         Finally
                             Runtime.InteropServices.Marshal.ReleaseComObject(KeyMailItem)
+                            KeyMailOpen = False
                         End Try
                     End If
                 End If
                 ' Obj is released for every item class, including the skipped ones.
                 Runtime.InteropServices.Marshal.ReleaseComObject(Obj)
+                Obj = Nothing
                 ItemIndex += 1
             End While
         Catch ex As System.Exception
@@ -339,6 +350,8 @@ Partial Public Class AddinModule
             ' has closed.
             LastException = ex
             MyTrace(1, ex.ToString)
+            If Not Recipient Is Nothing Then Runtime.InteropServices.Marshal.ReleaseComObject(Recipient)
+            If Not Obj Is Nothing Then Runtime.InteropServices.Marshal.ReleaseComObject(Obj)
         End Try
         ' ProgressForm is already Nothing if the contact branch closed it.
         If Not ProgressForm Is Nothing Then ProgressForm.Close()
@@ -352,6 +365,7 @@ Partial Public Class AddinModule
                 MsgBox(LastException.Message, MessageBoxIcon.Exclamation, MessageBoxButtons.OK)
             End If
         End If
+        If KeyMailOpen Then Runtime.InteropServices.Marshal.ReleaseComObject(KeyMailItem)
 
     End Sub
 
