@@ -47,12 +47,21 @@ Public Class SentItemsEvents
                     ' Removing shifts the later indexes, so the loop must exit right after. The
                     ' marker is dropped before the save below, so it is not kept on the sent mail.
                     newmail.UserProperties.Remove(i)
+                    Marshal.ReleaseComObject(propitem)
+                    propitem = Nothing
                     Exit For
                 End If
+                Marshal.ReleaseComObject(propitem)
+                propitem = Nothing
             Next
             If Not origid Is Nothing Then
                 Util.MyTrace(3, "Locating PTPOriginalID=" + origid)
-                origmail = CType(Me.AddInModule.OutLookNS.GetItemFromID(origid), Outlook.MailItem)
+                Try
+                    origmail = CType(Me.AddInModule.OutLookNS.GetItemFromID(origid), Outlook.MailItem)
+                Catch ex As Exception
+                    Util.MyTrace(3, ex.ToString())
+                    newmail.Save()
+                End Try
                 If Not origmail Is Nothing Then
                     Util.MyTrace(3, "Attaching PTPOriginalID=" + origid)
 
@@ -75,6 +84,8 @@ Public Class SentItemsEvents
                     origmail = Nothing
                 End If
             End If
+            Marshal.ReleaseComObject(newmail)
+            newmail = Nothing
         End If
     End Sub
 
