@@ -221,7 +221,7 @@ Partial Module Util
     ''' Asks whether to overwrite a file that already exists at the target.
     ''' </summary>
     Public Function AlreadyExistsMsgBox(ByVal Existing As FileInfo, ByVal NewDate As Date) As MsgBoxResult
-        Return xMsgBox("\b " & Existing.Name & " \b0 already exists in " & Existing.DirectoryName & "." & vbCrLf & vbCrLf &
+        Return xMsgBox("\b " & RtfText(Existing.Name) & " \b0 already exists in " & RtfText(Existing.DirectoryName) & "." & vbCrLf & vbCrLf &
                        "Existing file: " & FormatShortDateTime(Existing.LastWriteTime) & ", " & FormatFileSize(Existing.Length, True) & vbCrLf &
                        "File to extract: " & FormatShortDateTime(NewDate) & vbCrLf & vbCrLf & "Replace the existing file?",
                        MessageBoxIcon.Question, MessageBoxButtons.YesNo, "", 0)

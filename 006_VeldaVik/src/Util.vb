@@ -154,6 +154,14 @@ Partial Module Util
     End Function
 
     ''' <summary>
+    ''' Plain text for the RTF of MessageForm, whose callers mark words bold with \b: backslashes and
+    ''' braces are escaped, so a path or a brace shows as it is.
+    ''' </summary>
+    Public Function RtfText(ByVal Text As String) As String
+        Return Text.Replace("\", "\\").Replace("{", "\{").Replace("}", "\}")
+    End Function
+
+    ''' <summary>
     ''' Deletes the files in DirectoryPath and, with Recurse, its subfolders; the folder stays.
     ''' Files in use are left.
     ''' </summary>

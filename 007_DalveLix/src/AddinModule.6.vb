@@ -158,6 +158,7 @@ Partial Public Class AddinModule
           Optional ByVal Buttons As MessageBoxButtons = MessageBoxButtons.OK) As MessageBoxButtons
 
             Util.MyTrace(3, Message)
+            Message = Util.RtfText(Message)
             Dim Timeout As Integer = 0
 
             If Buttons = MessageBoxButtons.OKCancel Then
