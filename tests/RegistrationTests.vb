@@ -22,7 +22,8 @@ Public Class RegistrationTests
             Client.Driver.SetValue("RegistrationForm", "FreeButton.Checked", True)
             For Each Entry In {("alice@ex", "short", "short", "Password must be 6 to 32 characters long."),
                                ("alice", "secret-one", "secret-one", "User Identity must be 8 to 100 characters long."),
-                               ("alice@example.org", "secret-one", "secret-two", "Password verification does not match")}
+                               ("alice@example.org", "secret-one", "secret-two", "Password verification does not match"),
+                               ("alice@example.org", "secret-one", "Secret-One", "Password verification does not match")}
                 Client.Driver.SetValue("RegistrationForm", "UserIdentityBox.Text", Entry.Item1)
                 Client.Driver.SetValue("RegistrationForm", "PasswordBox.Text", Entry.Item2)
                 Client.Driver.SetValue("RegistrationForm", "VerifyPasswordBox.Text", Entry.Item3)

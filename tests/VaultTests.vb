@@ -78,6 +78,8 @@ Public Class VaultTests
             D.Click("MainForm", "ProcessingListContextRename")
             VaultSteps.EditLabel(D, "note.txt")
             VaultSteps.Idle(D)
+            ' The copy renamed on its way back into the vault doesn't stay behind in plain text.
+            Assert.False(File.Exists(Path.Combine(Client.UserFolder, ".local", "share", "BRIROTEC Security", "VeldaVik", "Temp", "note.txt")))
             VaultSteps.SelectItem(D, "ProcessingListBox", "note.txt")
             D.Click("MainForm", "ProcessingListContextRename")
             VaultSteps.EditLabel(D, "nöte.txt")
@@ -106,14 +108,17 @@ Public Class VaultTests
         Using Client As ClientSession = VaultSteps.Start(UserId, Password, "letter.txt")
             Dim D As ClientDriver = Client.Driver
             Dim Letter As String = Path.Combine(Client.UserFolder, "work", "letter.txt")
+            Dim Letters As String = Directory.CreateDirectory(Path.Combine(Client.UserFolder, "work", "letters")).FullName
+            File.WriteAllText(Path.Combine(Letters, "memo.txt"), "Call Bob")
             UserFolder = Client.UserFolder
-            ' Explorer's "Add to Vault" with Shift held, as its call reaches the client's remoting object.
-            D.CallAndWait("Main", "RemoteAccessObject.SetContextMenuOperation", "addvault+shift", Letter, Path.GetDirectoryName(Letter), True)
+            ' Explorer's "Add to Vault" with Shift held on a file and a folder, as its call reaches the client's remoting object.
+            D.CallAndWait("Main", "RemoteAccessObject.SetContextMenuOperation", "addvault+shift", Letter & "|" & Letters, Path.GetDirectoryName(Letter), True)
             Assert.True(D.WaitForForm("MessageForm"))
             D.Click("MessageForm", "ButtonLayoutPanel.Controls(0)")
-            Assert.True(D.WaitFor("MainForm", "StatusArea.Text", "2 file(s) in Vault."))
+            Assert.True(D.WaitFor("MainForm", "StatusArea.Text", "3 file(s) in Vault."))
             VaultSteps.Idle(D)
             Assert.False(File.Exists(Letter))
+            Assert.False(Directory.Exists(Letters))
             ' Settings > Display Vault on Login.
             D.Click("MainForm", "ToolStripSettings")
             Assert.True(D.WaitForForm("SettingsForm"))
@@ -125,7 +130,7 @@ Public Class VaultTests
         End Using
         Using Client As ClientSession = StartClient(UserFolder)
             LogIn(Client, Password)
-            Assert.True(Client.Driver.WaitFor("MainForm", "StatusArea.Text", "2 file(s) in Vault."))
+            Assert.True(Client.Driver.WaitFor("MainForm", "StatusArea.Text", "3 file(s) in Vault."))
             VaultSteps.Idle(Client.Driver)
         End Using
         ' /vault=<file> opens that vault file after the login: a copy that holds the letter alone.
@@ -133,6 +138,7 @@ Public Class VaultTests
         File.Copy(Path.Combine(UserFolder, ".local", "share", "BRIROTEC Security", "VeldaVik", "Vault.ptpv"), Copy)
         Using Vault As ZipArchive = ZipFile.Open(Copy, ZipArchiveMode.Update)
             Vault.GetEntry("Data Vault ReadMe.txt").Delete()
+            Vault.GetEntry("memo.txt").Delete()
         End Using
         Using Client As New ClientSession(UserFolder, "/vault=" & Copy)
             LogIn(Client, Password)
