@@ -10,7 +10,7 @@ Public MyAssembly As System.Reflection.Assembly = System.Reflection.Assembly.Get
     Dim ProgramFile As String
 
     'C:\Documents and Settings\$user$\Local Settings\Temp
-    Dim PtxNewtDir As String = My.Computer.FileSystem.SpecialDirectories.Temp & "\" & AssemblyProduct()
+    Dim PtxTempDir As String = My.Computer.FileSystem.SpecialDirectories.Temp & "\" & AssemblyProduct()
 
     Dim StartExplorer As Boolean = True
 
@@ -28,23 +28,23 @@ Public MyAssembly As System.Reflection.Assembly = System.Reflection.Assembly.Get
             End If
         End Using
 
-        If Not My.Computer.FileSystem.DirectoryExists(PtxNewtDir) Then
-            My.Computer.FileSystem.CreateDirectory(PtxNewtDir) 'Fail if we cant create our own dir.
+        If Not My.Computer.FileSystem.DirectoryExists(PtxTempDir) Then
+            My.Computer.FileSystem.CreateDirectory(PtxTempDir) 'Fail if we cant create our own dir.
         End If
 
         If ClearTempDir Then
-            My.Computer.FileSystem.DeleteDirectory(PtxNewtDir, FileIO.DeleteDirectoryOption.DeleteAllContents)
+            My.Computer.FileSystem.DeleteDirectory(PtxTempDir, FileIO.DeleteDirectoryOption.DeleteAllContents)
         End If
 
         Dim ProgramArgument As String = Arguments(0) 'The ONLY thing a user can send.
 
-        ProgramFile = PtxNewtDir & "\" & System.IO.Path.GetFileName(ProgramArgument).Replace(".ptx", ".exe") 'Use this, to make EXTRA SURE we are copying and running an EXE.
+        ProgramFile = PtxTempDir & "\" & System.IO.Path.GetFileName(ProgramArgument).Replace(".ptx", ".exe") 'Use this, to make EXTRA SURE we are copying and running an EXE.
 
         My.Computer.FileSystem.CopyFile(ProgramArgument, ProgramFile, True) 'Overwrite if the same name,
         My.Computer.FileSystem.GetFileInfo(ProgramFile).Attributes = IO.FileAttributes.Normal 'REMOVE READONLY/ARCHIVE FLAGS
 
         If ProgramArgument.Contains("Temporary") Or ProgramArgument.Contains("Internet") Then
-            UnzipParam = " -unzipDir """ & PtxNewtDir & """"
+            UnzipParam = " -unzipDir """ & PtxTempDir & """"
         End If
 
         Shell("""" & ProgramFile & """" & UnzipParam, AppWinStyle.NormalFocus, True) 'utilize the alternate ONLINE UNZIP METHOD. Wait for it to return.
@@ -52,7 +52,7 @@ Public MyAssembly As System.Reflection.Assembly = System.Reflection.Assembly.Get
         My.Computer.FileSystem.DeleteFile(ProgramFile) 'Delete Executable :)
 
         If StartExplorer And (ProgramArgument.Contains("Temporary") Or ProgramArgument.Contains("Internet")) Then
-            Shell("explorer.exe /e,""" & PtxNewtDir & """", AppWinStyle.NormalFocus) 'open the ONLINE PROGRAM folder if it selected Temporary / Internet
+            Shell("explorer.exe /e,""" & PtxTempDir & """", AppWinStyle.NormalFocus) 'open the ONLINE PROGRAM folder if it selected Temporary / Internet
         End If
 
     Catch ex As Exception

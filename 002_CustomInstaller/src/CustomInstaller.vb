@@ -47,7 +47,7 @@ Imports System.Windows.Forms
         Dim c As CultureInfo = Thread.CurrentThread.CurrentCulture
         Dim evlCreateData As EventSourceCreationData = Nothing
         Dim CurrentVersion As String = Nothing
-        Dim ProductCode As String
+        Dim ParmName As String
         Dim evlExists As Boolean
         Dim rkey As RegistryKey
 
@@ -76,8 +76,8 @@ Imports System.Windows.Forms
             End If
 
             If Trace Then
-                For Each ProductCode In Context.Parameters.Keys
-                    MyTrace("Install-parm: " & ProductCode & "=" & NullString(Context.Parameters.Item(ProductCode).ToString))
+                For Each ParmName In Context.Parameters.Keys
+                    MyTrace("Install-parm: " & ParmName & "=" & NullString(Context.Parameters.Item(ParmName).ToString))
                 Next
             End If
 
@@ -151,17 +151,17 @@ Imports System.Windows.Forms
         If Trace Then MyTrace("Uninstall: " & MyAssembly.FullName)
 
         If Trace Then
-            Dim ProductCode As String
-            For Each ProductCode In Context.Parameters.Keys
-                MyTrace("Uninstall-parm: " & ProductCode & "=" & NullString(Context.Parameters.Item(ProductCode).ToString))
+            Dim ParmName As String
+            For Each ParmName In Context.Parameters.Keys
+                MyTrace("Uninstall-parm: " & ParmName & "=" & NullString(Context.Parameters.Item(ParmName).ToString))
             Next
 
 
             If savedState Is Nothing Then
                 MyTrace("savedState is nothing")
             Else
-                For Each ProductCode In savedState.Keys
-                    MyTrace("Uninstall-state: " & ProductCode & "=" & NullString(savedState.Item(ProductCode).ToString))
+                For Each ParmName In savedState.Keys
+                    MyTrace("Uninstall-state: " & ParmName & "=" & NullString(savedState.Item(ParmName).ToString))
                 Next
             End If
         End If

@@ -667,7 +667,7 @@ Partial Public Class MainForm
 
     Private Sub FileListContextVaultAdd_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FileListContextVaultAdd.Click
         Dim DirInfo As System.IO.DirectoryInfo
-        Dim FolderAlreadyInVault As Boolean
+        Dim FileAdded As Boolean
         Dim AddedOnlyNewFiles As Boolean
         Dim DeleteSourceFiles As Boolean
         Dim LV As ListViewItem
@@ -720,8 +720,8 @@ Partial Public Class MainForm
                     ' A True result leads to wiping and deleting the source when that was
                     ' requested. A False result keeps the source and makes DisplayVault run with
                     ' SuppressFileCount True.
-                    FolderAlreadyInVault = AddFileToVault(LV.Text, CStr(LV.Tag), "", True, True)
-                    If FolderAlreadyInVault Then
+                    FileAdded = AddFileToVault(LV.Text, CStr(LV.Tag), "", True, True)
+                    If FileAdded Then
                         If DeleteSourceFiles Then
 
                             ' If the delete source files option has been specified, delete the file

@@ -184,7 +184,7 @@ Partial Public Class MainForm
         Dim ZipEx As ZipExtraData
         Dim Length As Integer
         Dim Tally As Integer
-        Dim ContactList As New SortedList(Of String, ZipEntry)
+        Dim EntryList As New SortedList(Of String, ZipEntry)
         Dim Entry As ZipEntry
         Dim FileName2 As String
         Dim Name As String
@@ -213,7 +213,7 @@ Partial Public Class MainForm
                 End If
                 If include Then
                     Tally += 1
-                    ContactList.Add(FileName2 & Tally.ToString, Entry)
+                    EntryList.Add(FileName2 & Tally.ToString, Entry)
                     If FileName2.Length > Length Then
                         Length = FileName2.Length
                     End If
@@ -223,7 +223,7 @@ Partial Public Class MainForm
             Zip.Close()
             End Using
             Length += 2
-            For Each Item As KeyValuePair(Of String, ZipEntry) In ContactList
+            For Each Item As KeyValuePair(Of String, ZipEntry) In EntryList
                 ZipEx = New ZipExtraData(Item.Value.ExtraData)
                 Name = CStr(GetZipExDataValue(ZipEx, ZipExDataID.FileSourcePath, Nothing, Nothing))
                 Dim Size As Integer = CInt(GetZipExDataValue(ZipEx, ZipExDataID.FileSize, Nothing, Nothing))
@@ -236,7 +236,7 @@ Partial Public Class MainForm
                 End Select
 
             Next
-            DisplayStatus(ContactList.Count.ToString & " file(s) listed from container.", "")
+            DisplayStatus(EntryList.Count.ToString & " file(s) listed from container.", "")
         Catch ex As Exception
             Throw New ProgramException("Error listing file: " & ex.Message)
         End Try
