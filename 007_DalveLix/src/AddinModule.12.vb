@@ -10,7 +10,7 @@ Partial Public Class AddinModule
     ''' Unchecking leaves neither on, so images is cleared too, as it is only kept alongside one of
     ''' them. The state read is btn.Pressed, the value after the click.
     ''' </summary>
-    Private Sub AdxRibbonCheckBox1_OnClick(ByVal sender As System.Object, ByVal control As AddinExpress.MSO.IRibbonControl, ByVal pressed As System.Boolean) Handles ResponseRTEncryptContents.OnClick
+    Private Sub ResponseRTEncryptContents_OnClick(ByVal sender As System.Object, ByVal control As AddinExpress.MSO.IRibbonControl, ByVal pressed As System.Boolean) Handles ResponseRTEncryptContents.OnClick
         Dim btn As AddinExpress.MSO.ADXRibbonCheckBox = sender
 
         If btn.Pressed Then
@@ -26,7 +26,7 @@ Partial Public Class AddinModule
     ''' <summary>
     ''' This mirrors the contents handler with the two roles swapped.
     ''' </summary>
-    Private Sub AdxRibbonCheckBox2_OnClick(ByVal sender As System.Object, ByVal control As AddinExpress.MSO.IRibbonControl, ByVal pressed As System.Boolean) Handles ResponseRTEncryptAttachments.OnClick
+    Private Sub ResponseRTEncryptAttachments_OnClick(ByVal sender As System.Object, ByVal control As AddinExpress.MSO.IRibbonControl, ByVal pressed As System.Boolean) Handles ResponseRTEncryptAttachments.OnClick
         Dim btn As AddinExpress.MSO.ADXRibbonCheckBox = sender
 
         If btn.Pressed Then
@@ -42,7 +42,7 @@ Partial Public Class AddinModule
     ''' <summary>
     ''' This only logs. Images is cleared indirectly by the other two handlers.
     ''' </summary>
-    Private Sub AdxRibbonCheckBox3_OnClick(ByVal sender As System.Object, ByVal control As AddinExpress.MSO.IRibbonControl, ByVal pressed As System.Boolean) Handles ResponseRTEncryptImages.OnClick
+    Private Sub ResponseRTEncryptImages_OnClick(ByVal sender As System.Object, ByVal control As AddinExpress.MSO.IRibbonControl, ByVal pressed As System.Boolean) Handles ResponseRTEncryptImages.OnClick
         Dim btn As AddinExpress.MSO.ADXRibbonCheckBox = sender
 
         Util.MyTrace(3, btn.Caption & "=" & btn.Pressed.ToString)
