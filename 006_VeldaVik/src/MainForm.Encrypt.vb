@@ -180,68 +180,68 @@ Partial Public Class MainForm
             ' Several files become one .ptpz archive named after the first item, or after
             ' TargetFile. Each file is encrypted into TempPath and then the directory is zipped.
             Try
-            For Each Item In ProcessingListBox.Items
-                If Result.Length = 0 Then
-                    If TargetFile.Length = 0 Then
-                        Result = TargetPath + "\" + Path.GetFileNameWithoutExtension(Item.Text) + ".ptpz"
-                    Else
-                        Result = TargetPath + "\" + TargetFile + ".ptpz"
-                    End If
-                    If CLIMode = False And OutLookMode = False AndAlso My.Computer.FileSystem.FileExists(Result) Then
-                        If MsgBox("Target file already exists. Overwrite?", MsgBoxStyle.Question Or MsgBoxStyle.YesNo Or MsgBoxStyle.Critical, AssemblyTitle(True)) = MsgBoxResult.No Then
-                            Throw New StatusException("Encryption cancelled.")
-                        End If
-                    End If
-                    If CLIMode = True And CLIUpdate = False And CLIOverwrite = False AndAlso My.Computer.FileSystem.FileExists(Result) Then
-                        Throw New ProgramException("Target file already exists, operation cancelled.")
-                    End If
-                    ' CLI update mode adds to an existing archive. If that archive cannot be
-                    ' opened, CLIUpdate is cleared and a fresh archive is written instead. That
-                    ' setting stays cleared afterwards.
-                    If CLIMode = True And CLIUpdate = True AndAlso My.Computer.FileSystem.FileExists(Result) Then
-                        Try
-                            ZipFile = New ZipFile(Result)
-                        Catch ex As Exception
-                            MyTrace(3, ex.Message)
-                            CLIUpdate = False
-                        End Try
-                    Else
-                        CLIUpdate = False
-                    End If
-                    If CLIMode = False Then
-                        StartProgressBar("", "")
-                    End If
-                End If
-                If CLIMode = True AndAlso Path.Combine(Item.ToolTipText, Item.Text).Equals(Result, StringComparison.InvariantCultureIgnoreCase) Then
-                    ' "skip" is appended to the tag, so any text already in the tag is kept.
-                    Item.Tag += "skip"
-                ElseIf CLIMode = True And CLIUpdate = True AndAlso SourceAndTargetSame(ZipFile, Item.ToolTipText, Item.Text) Then
-                    Item.Tag += "skip"
-                Else
-                    TotalSize = CInt(My.Computer.FileSystem.GetFileInfo(Item.ToolTipText + "\" + Item.Text).Length)
-                    DisplayStatus("Encrypting " + Item.Text + " (" + FormatFileSize(TotalSize, True) + ")", "working")
-                    Try
-                        EncryptFileAndWait(Item.ToolTipText + "\" + Item.Text, TempPath, Nothing, ExpirationDate)
-                    Catch ex As ProgramException
-                        ' In CLI mode, exception code 18 turns into a warning and the loop
-                        ' continues with the next file. Every other error aborts the run.
-                        If CLIMode AndAlso ex.ExceptionCode = 18 Then
-                            DisplayStatus(ex.Message, "warning")
+                For Each Item In ProcessingListBox.Items
+                    If Result.Length = 0 Then
+                        If TargetFile.Length = 0 Then
+                            Result = TargetPath + "\" + Path.GetFileNameWithoutExtension(Item.Text) + ".ptpz"
                         Else
-                            Throw ex
+                            Result = TargetPath + "\" + TargetFile + ".ptpz"
                         End If
-                    End Try
-                    ' The ButtonFace background marks an item as processed.
-                    Item.BackColor = System.Drawing.SystemColors.ButtonFace
+                        If CLIMode = False And OutLookMode = False AndAlso My.Computer.FileSystem.FileExists(Result) Then
+                            If MsgBox("Target file already exists. Overwrite?", MsgBoxStyle.Question Or MsgBoxStyle.YesNo Or MsgBoxStyle.Critical, AssemblyTitle(True)) = MsgBoxResult.No Then
+                                Throw New StatusException("Encryption cancelled.")
+                            End If
+                        End If
+                        If CLIMode = True And CLIUpdate = False And CLIOverwrite = False AndAlso My.Computer.FileSystem.FileExists(Result) Then
+                            Throw New ProgramException("Target file already exists, operation cancelled.")
+                        End If
+                        ' CLI update mode adds to an existing archive. If that archive cannot be
+                        ' opened, CLIUpdate is cleared and a fresh archive is written instead. That
+                        ' setting stays cleared afterwards.
+                        If CLIMode = True And CLIUpdate = True AndAlso My.Computer.FileSystem.FileExists(Result) Then
+                            Try
+                                ZipFile = New ZipFile(Result)
+                            Catch ex As Exception
+                                MyTrace(3, ex.Message)
+                                CLIUpdate = False
+                            End Try
+                        Else
+                            CLIUpdate = False
+                        End If
+                        If CLIMode = False Then
+                            StartProgressBar("", "")
+                        End If
+                    End If
+                    If CLIMode = True AndAlso Path.Combine(Item.ToolTipText, Item.Text).Equals(Result, StringComparison.InvariantCultureIgnoreCase) Then
+                        ' "skip" is appended to the tag, so any text already in the tag is kept.
+                        Item.Tag += "skip"
+                    ElseIf CLIMode = True And CLIUpdate = True AndAlso SourceAndTargetSame(ZipFile, Item.ToolTipText, Item.Text) Then
+                        Item.Tag += "skip"
+                    Else
+                        TotalSize = CInt(My.Computer.FileSystem.GetFileInfo(Item.ToolTipText + "\" + Item.Text).Length)
+                        DisplayStatus("Encrypting " + Item.Text + " (" + FormatFileSize(TotalSize, True) + ")", "working")
+                        Try
+                            EncryptFileAndWait(Item.ToolTipText + "\" + Item.Text, TempPath, Nothing, ExpirationDate)
+                        Catch ex As ProgramException
+                            ' In CLI mode, exception code 18 turns into a warning and the loop
+                            ' continues with the next file. Every other error aborts the run.
+                            If CLIMode AndAlso ex.ExceptionCode = 18 Then
+                                DisplayStatus(ex.Message, "warning")
+                            Else
+                                Throw ex
+                            End If
+                        End Try
+                        ' The ButtonFace background marks an item as processed.
+                        Item.BackColor = System.Drawing.SystemColors.ButtonFace
+                    End If
+                Next
+                If CLIMode And CLIUpdate Then
+                    ZipDirUpdate(ZipFile, TempPath, True)
+                    ZipFile.Close()
+                    ZipFile = Nothing
+                Else
+                    ZipDir(TempPath, Result, True)
                 End If
-            Next
-            If CLIMode And CLIUpdate Then
-                ZipDirUpdate(ZipFile, TempPath, True)
-                ZipFile.Close()
-                ZipFile = Nothing
-            Else
-                ZipDir(TempPath, Result, True)
-            End If
             Finally
                 If ZipFile IsNot Nothing Then
                     ZipFile.Close()

@@ -19,58 +19,58 @@ Partial Public Class MainForm
         'list of zip files to be added
 
         Using ZipStream As New ZipOutputStream(File.Create(FileName))
-        ZipStream.SetLevel(9)
-        ZipStream.SetComment(AssemblyTitle(False) & " v" & AssemblyInfoVersion() & ControlChars.CrLf & _
-          AssemblyCopyRight(False) & ControlChars.CrLf & _
-          "Encrypted by " & OwnerContact.UserID & " on " & _
-          Now.ToUniversalTime.ToLongDateString & " " & _
-          Now.ToUniversalTime.ToLongTimeString & " UTC")
+            ZipStream.SetLevel(9)
+            ZipStream.SetComment(AssemblyTitle(False) & " v" & AssemblyInfoVersion() & ControlChars.CrLf & _
+              AssemblyCopyRight(False) & ControlChars.CrLf & _
+              "Encrypted by " & OwnerContact.UserID & " on " & _
+              Now.ToUniversalTime.ToLongDateString & " " & _
+              Now.ToUniversalTime.ToLongTimeString & " UTC")
 
-        For Each Item As ListViewItem In ProcessingListBox.Items
-            'Do Not Zip Not Converting files
-            If Not Item.Tag Is Nothing AndAlso CStr(Item.Tag).Contains("skip") Then
-                Continue For
-            End If
-            DisplayStatus("Zipping " & Item.Text, "working")
-            Dim SourcePath As String
-            Dim Stream As FileStream
-            If Encrypted Then
-                SourcePath = Item.ToolTipText & "\" & Item.Text
-                Stream = File.OpenRead(DirectoryPath & "\" & Path.GetFileNameWithoutExtension(Item.Text) & ".ptp")
-                Entry = New ZipEntry(TransName.TransformFile(Item.ToolTipText & "\" & Path.GetFileNameWithoutExtension(Item.Text) & ".ptp"))
-            Else
-                SourcePath = DirectoryPath & "\" & Item.Text
-                Stream = File.OpenRead(SourcePath)
-                Entry = New ZipEntry(TransName.TransformFile(Item.Text))
-            End If
+            For Each Item As ListViewItem In ProcessingListBox.Items
+                'Do Not Zip Not Converting files
+                If Not Item.Tag Is Nothing AndAlso CStr(Item.Tag).Contains("skip") Then
+                    Continue For
+                End If
+                DisplayStatus("Zipping " & Item.Text, "working")
+                Dim SourcePath As String
+                Dim Stream As FileStream
+                If Encrypted Then
+                    SourcePath = Item.ToolTipText & "\" & Item.Text
+                    Stream = File.OpenRead(DirectoryPath & "\" & Path.GetFileNameWithoutExtension(Item.Text) & ".ptp")
+                    Entry = New ZipEntry(TransName.TransformFile(Item.ToolTipText & "\" & Path.GetFileNameWithoutExtension(Item.Text) & ".ptp"))
+                Else
+                    SourcePath = DirectoryPath & "\" & Item.Text
+                    Stream = File.OpenRead(SourcePath)
+                    Entry = New ZipEntry(TransName.TransformFile(Item.Text))
+                End If
 
-            Try
-            Entry.Size = Stream.Length
-            ZipEx = New ZipExtraData()
-            'Path Name
-            ZipEx.StartNewEntry()
-            ZipEx.AddData(System.Text.Encoding.UTF8.GetBytes(SourcePath))
-            ZipEx.AddNewEntry(0)
-            'ModifiedDateTime
-            ZipEx.StartNewEntry()
-            ZipEx.AddData(String2Byte(My.Computer.FileSystem.GetFileInfo(SourcePath).LastWriteTime.Ticks.ToString))
-            ZipEx.AddNewEntry(2)
-            'Size
-            ZipEx.AddEntry(3, String2Byte(My.Computer.FileSystem.GetFileInfo(SourcePath).Length.ToString))
-            Entry.ExtraData = ZipEx.GetEntryData()
-            ZipStream.PutNextEntry(Entry)
-            Dim count As Integer
-            Do
-                count = Stream.Read(Buffer, 0, Buffer.Length)
-                ZipStream.Write(Buffer, 0, count)
-            Loop While count <> 0
-            ZipStream.CloseEntry()
-            Finally
-                Stream.Close()
-            End Try
-        Next
-        ZipStream.Finish()
-        ZipStream.Close()
+                Try
+                    Entry.Size = Stream.Length
+                    ZipEx = New ZipExtraData()
+                    'Path Name
+                    ZipEx.StartNewEntry()
+                    ZipEx.AddData(System.Text.Encoding.UTF8.GetBytes(SourcePath))
+                    ZipEx.AddNewEntry(0)
+                    'ModifiedDateTime
+                    ZipEx.StartNewEntry()
+                    ZipEx.AddData(String2Byte(My.Computer.FileSystem.GetFileInfo(SourcePath).LastWriteTime.Ticks.ToString))
+                    ZipEx.AddNewEntry(2)
+                    'Size
+                    ZipEx.AddEntry(3, String2Byte(My.Computer.FileSystem.GetFileInfo(SourcePath).Length.ToString))
+                    Entry.ExtraData = ZipEx.GetEntryData()
+                    ZipStream.PutNextEntry(Entry)
+                    Dim count As Integer
+                    Do
+                        count = Stream.Read(Buffer, 0, Buffer.Length)
+                        ZipStream.Write(Buffer, 0, count)
+                    Loop While count <> 0
+                    ZipStream.CloseEntry()
+                Finally
+                    Stream.Close()
+                End Try
+            Next
+            ZipStream.Finish()
+            ZipStream.Close()
         End Using
 
         Return FileName
@@ -134,45 +134,45 @@ Partial Public Class MainForm
 
         Dim FileCount As Integer
         Using ZipInputStream As New ZipInputStream(File.OpenRead(FileName))
-        Dim Entry As ZipEntry
-        Entry = ZipInputStream.GetNextEntry()
-        Do Until Entry Is Nothing
-            If CLIMode Then
-                ZipEx = New ZipExtraData(Entry.ExtraData)
-                Name = CStr(GetZipExDataValue(ZipEx, ZipExDataID.FileSourcePath, Nothing, Nothing))
-                If CLIDecryptFilter.Length <> 0 Then
-                    MyTrace(TraceLevel.Info, "name=" & Name & ";filter=" & CLIDecryptFilter)
-                    If Name Like CLIDecryptFilter Then
-                        include = True
+            Dim Entry As ZipEntry
+            Entry = ZipInputStream.GetNextEntry()
+            Do Until Entry Is Nothing
+                If CLIMode Then
+                    ZipEx = New ZipExtraData(Entry.ExtraData)
+                    Name = CStr(GetZipExDataValue(ZipEx, ZipExDataID.FileSourcePath, Nothing, Nothing))
+                    If CLIDecryptFilter.Length <> 0 Then
+                        MyTrace(TraceLevel.Info, "name=" & Name & ";filter=" & CLIDecryptFilter)
+                        If Name Like CLIDecryptFilter Then
+                            include = True
+                        Else
+                            include = False
+                        End If
                     Else
-                        include = False
+                        include = True
                     End If
                 Else
                     include = True
                 End If
-            Else
-                include = True
-            End If
-            If include Then
-                FileCount += 1
-                Dim FileName2 As String = Path.GetFileName(Entry.Name)
-                DirName = Path.GetDirectoryName(Entry.Name)
-                DisplayStatus("Unzipping " & FileName2, "working")
-                Using streamWriter As New FileStream(DirectoryPath & "\" & FileName2, FileMode.Create)
-                Do
-                    size = ZipInputStream.Read(buffer, 0, buffer.Length)
-                    streamWriter.Write(buffer, 0, size)
-                Loop While size > 0
-                streamWriter.Flush()
-                streamWriter.Close()
-                End Using
-                If CLIMode Then
-                    CSharpUtility.ADSFile.Write(Name, DirectoryPath & "\" & FileName2, "PTPSourcePath")
+                If include Then
+                    FileCount += 1
+                    Dim FileName2 As String = Path.GetFileName(Entry.Name)
+                    DirName = Path.GetDirectoryName(Entry.Name)
+                    DisplayStatus("Unzipping " & FileName2, "working")
+                    Using streamWriter As New FileStream(DirectoryPath & "\" & FileName2, FileMode.Create)
+                        Do
+                            size = ZipInputStream.Read(buffer, 0, buffer.Length)
+                            streamWriter.Write(buffer, 0, size)
+                        Loop While size > 0
+                        streamWriter.Flush()
+                        streamWriter.Close()
+                    End Using
+                    If CLIMode Then
+                        CSharpUtility.ADSFile.Write(Name, DirectoryPath & "\" & FileName2, "PTPSourcePath")
+                    End If
                 End If
-            End If
-            Entry = ZipInputStream.GetNextEntry()
-        Loop
-        ZipInputStream.Close()
+                Entry = ZipInputStream.GetNextEntry()
+            Loop
+            ZipInputStream.Close()
         End Using
         If CLIMode Then
             DisplayStatus(FileCount.ToString & " file(s) selected from container.", "")
@@ -196,31 +196,31 @@ Partial Public Class MainForm
         End If
         Try
             Using Zip As New ZipInputStream(File.OpenRead(DirectoryPath & "\" & FileName))
-            Entry = Zip.GetNextEntry()
-            Dim include As Boolean
-            Do Until Entry Is Nothing
-                FileName2 = Path.GetFileName(Entry.Name)
-                If CLIDecryptFilter.Length <> 0 Then
-                    ZipEx = New ZipExtraData(Entry.ExtraData)
-                    Name = CStr(GetZipExDataValue(ZipEx, ZipExDataID.FileSourcePath, Nothing, Nothing))
-                    If Name Like CLIDecryptFilter Then
-                        include = True
-                    Else
-                        include = False
-                    End If
-                Else
-                    include = True
-                End If
-                If include Then
-                    Tally += 1
-                    EntryList.Add(FileName2 & Tally.ToString, Entry)
-                    If FileName2.Length > Length Then
-                        Length = FileName2.Length
-                    End If
-                End If
                 Entry = Zip.GetNextEntry()
-            Loop
-            Zip.Close()
+                Dim include As Boolean
+                Do Until Entry Is Nothing
+                    FileName2 = Path.GetFileName(Entry.Name)
+                    If CLIDecryptFilter.Length <> 0 Then
+                        ZipEx = New ZipExtraData(Entry.ExtraData)
+                        Name = CStr(GetZipExDataValue(ZipEx, ZipExDataID.FileSourcePath, Nothing, Nothing))
+                        If Name Like CLIDecryptFilter Then
+                            include = True
+                        Else
+                            include = False
+                        End If
+                    Else
+                        include = True
+                    End If
+                    If include Then
+                        Tally += 1
+                        EntryList.Add(FileName2 & Tally.ToString, Entry)
+                        If FileName2.Length > Length Then
+                            Length = FileName2.Length
+                        End If
+                    End If
+                    Entry = Zip.GetNextEntry()
+                Loop
+                Zip.Close()
             End Using
             Length += 2
             For Each Item As KeyValuePair(Of String, ZipEntry) In EntryList

@@ -38,33 +38,33 @@ Public Class PTPManifest
         SR = My.Computer.FileSystem.OpenTextFileReader(PTPFileName)
         Try
 
-        ' The Signature or Secure line still passes through the Select before the loop stops.
-        ' Lines after it are never read.
-        Do
-            Rec = SR.ReadLine
-            F = Rec.Split(SplitChrs)
-            Key = F(0)
-            ' Option Compare Text makes these keys match regardless of case.
-            Select Case Key
-                Case "Date"
-                    FPart = F(2).Trim & "/" & F(1) & "/" & F(3)
-                Case "Time"
-                    TPart = F(1).Trim & ":" & F(2) & ":" & F(3)
-                Case "Sender"
-                    Me.Sender = F(1).Trim
-                Case "File 1 Name"
-                    Me.FileName1 = F(1).Trim
-                Case "File 2 Name"
-                    Me.FileName2 = F(1).Trim
-                Case "File 3 Name"
-                    Me.FileName3 = F(1).Trim
-                Case "File 4 Name"
-                    Me.FileName4 = F(1).Trim
-                Case "File 5 Name"
-                    Me.FileName5 = F(1).Trim
-            End Select
+            ' The Signature or Secure line still passes through the Select before the loop stops.
+            ' Lines after it are never read.
+            Do
+                Rec = SR.ReadLine
+                F = Rec.Split(SplitChrs)
+                Key = F(0)
+                ' Option Compare Text makes these keys match regardless of case.
+                Select Case Key
+                    Case "Date"
+                        FPart = F(2).Trim & "/" & F(1) & "/" & F(3)
+                    Case "Time"
+                        TPart = F(1).Trim & ":" & F(2) & ":" & F(3)
+                    Case "Sender"
+                        Me.Sender = F(1).Trim
+                    Case "File 1 Name"
+                        Me.FileName1 = F(1).Trim
+                    Case "File 2 Name"
+                        Me.FileName2 = F(1).Trim
+                    Case "File 3 Name"
+                        Me.FileName3 = F(1).Trim
+                    Case "File 4 Name"
+                        Me.FileName4 = F(1).Trim
+                    Case "File 5 Name"
+                        Me.FileName5 = F(1).Trim
+                End Select
 
-        Loop While Not (Rec.StartsWith("Signature") Or Rec.StartsWith("Secure"))
+            Loop While Not (Rec.StartsWith("Signature") Or Rec.StartsWith("Secure"))
 
         Finally
             SR.Close()
