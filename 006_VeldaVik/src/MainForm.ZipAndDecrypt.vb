@@ -50,13 +50,13 @@ Partial Public Class MainForm
                     'Path Name
                     ZipEx.StartNewEntry()
                     ZipEx.AddData(System.Text.Encoding.UTF8.GetBytes(SourcePath))
-                    ZipEx.AddNewEntry(0)
+                    ZipEx.AddNewEntry(ZipExDataID.FileSourcePath)
                     'ModifiedDateTime
                     ZipEx.StartNewEntry()
                     ZipEx.AddData(String2Byte(My.Computer.FileSystem.GetFileInfo(SourcePath).LastWriteTime.Ticks.ToString))
-                    ZipEx.AddNewEntry(2)
+                    ZipEx.AddNewEntry(ZipExDataID.FileLastWriteTime)
                     'Size
-                    ZipEx.AddEntry(3, String2Byte(My.Computer.FileSystem.GetFileInfo(SourcePath).Length.ToString))
+                    ZipEx.AddEntry(ZipExDataID.FileSize, String2Byte(My.Computer.FileSystem.GetFileInfo(SourcePath).Length.ToString))
                     Entry.ExtraData = ZipEx.GetEntryData()
                     ZipStream.PutNextEntry(Entry)
                     Dim count As Integer
@@ -103,13 +103,13 @@ Partial Public Class MainForm
             'Path Name
             ZipEx.StartNewEntry()
             ZipEx.AddData(System.Text.Encoding.UTF8.GetBytes(SourcePath))
-            ZipEx.AddNewEntry(0)
+            ZipEx.AddNewEntry(ZipExDataID.FileSourcePath)
             'ModifiedDateTime
             ZipEx.StartNewEntry()
             ZipEx.AddData(String2Byte(My.Computer.FileSystem.GetFileInfo(SourcePath).LastWriteTime.Ticks.ToString))
-            ZipEx.AddNewEntry(2)
+            ZipEx.AddNewEntry(ZipExDataID.FileLastWriteTime)
             'Size
-            ZipEx.AddEntry(3, String2Byte(My.Computer.FileSystem.GetFileInfo(SourcePath).Length.ToString))
+            ZipEx.AddEntry(ZipExDataID.FileSize, String2Byte(My.Computer.FileSystem.GetFileInfo(SourcePath).Length.ToString))
 
             ZipFile.Add(ZipSource, New ZipEntry(TargetPath) With {.CompressionMethod = CompressionMethod.Deflated, .Comment = AssemblyInfoVersion(), .ExtraData = ZipEx.GetEntryData()})
             ZipFile.CommitUpdate()
