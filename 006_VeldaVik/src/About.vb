@@ -9,7 +9,7 @@ Option Strict On
 Public Class About
 
     Private Sub About_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
-        MyTrace(3, "")
+        MyTrace(TraceLevel.Info, "")
         Icon = Main.MainForm.Icon
         Text = "About " & AssemblyTitle(True)
         TitleLabel.Text = AssemblyTitle(False)
@@ -18,7 +18,7 @@ Public Class About
     End Sub
 
     Private Sub LibraryButton_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles LibraryButton.Click
-        MyTrace(3, "")
+        MyTrace(TraceLevel.Info, "")
         Using Info As New DLLInfoForm
             Info.ShowDialog(Me)
         End Using

@@ -12,7 +12,7 @@ Public Class ContactSelectForm
       ' This call is required by the Windows Form Designer.
       InitializeComponent()
 
-      MyTrace(3, Prompt & "(" & Icon.ToString _
+      MyTrace(TraceLevel.Info, Prompt & "(" & Icon.ToString _
                   & "," & Buttons.ToString & ")")
 
       If Title.Length = 0 Then
@@ -166,7 +166,7 @@ Public Class ContactSelectForm
    End Sub
 
    Private Sub Ok_Button_Click(ByVal sender As Object, ByVal e As EventArgs)
-      MyTrace(3, ContactBox.SelectedIndex.ToString)
+      MyTrace(TraceLevel.Info, ContactBox.SelectedIndex.ToString)
 
       ' With nothing selected the dialog stays open.
       If ContactBox.SelectedIndex = -1 Then

@@ -12,7 +12,7 @@ Public Class DLLInfoForm
    End Sub
 
    Private Sub DLLInfoForm_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
-      MyTrace(3, "")
+      MyTrace(TraceLevel.Info, "")
 
       ' Borrows the main window's icon.
       Icon = Main.MainForm.Icon

@@ -112,12 +112,12 @@ Module Main
 
                 Try
                     If Util.AttachConsole(-1) Then
-                        Util.MyTrace(3, "attach console")
+                        Util.MyTrace(TraceLevel.Info, "attach console")
                     End If
                 Catch
                     Util.AllocConsole()
                     AllocConsoleFlag = True
-                    Util.MyTrace(3, "allocate console")
+                    Util.MyTrace(TraceLevel.Info, "allocate console")
                 End Try
 
                 Console.WriteLine(vbCrLf & Util.AssemblyTitle(True) & " v" & Util.AssemblyInfoVersion() & "  " & Util.AssemblyCopyRight(True) & vbCrLf)
@@ -135,7 +135,7 @@ Module Main
                 My.Settings.Upgrade()
                 My.Settings.UpgradeSettings = False
                 My.Settings.DateUpgraded = Now
-                Util.MyTrace(3, "Settings Upgraded...")
+                Util.MyTrace(TraceLevel.Info, "Settings Upgraded...")
                 Util.WriteToEventLog("Settings Upgraded...", EventLogEntryType.Warning, "", "Application")
             End If
 
@@ -148,24 +148,24 @@ Module Main
             End If
 
             DateInstalled = SystemRegistryKey.GetValue("DateInstalled", "")
-            Util.MyTrace(4, "DateInstalled=" & DateInstalled)
+            Util.MyTrace(TraceLevel.Verbose, "DateInstalled=" & DateInstalled)
 
             If DateInstalled.Length <> 0 Then
                 Try
                     My.Settings.DateInstalled = Date.Parse(DateInstalled, System.Globalization.DateTimeFormatInfo.InvariantInfo)
                 Catch e As Exception
-                    Util.MyTrace(4, e.Message)
+                    Util.MyTrace(TraceLevel.Verbose, e.Message)
                 End Try
             End If
 
             DateUpdated = SystemRegistryKey.GetValue("DateUpdated", "")
-            Util.MyTrace(4, "DateUpdated=" & DateUpdated)
+            Util.MyTrace(TraceLevel.Verbose, "DateUpdated=" & DateUpdated)
 
             If DateUpdated.Length <> 0 Then
                 Try
                     My.Settings.DateUpdated = Date.Parse(DateUpdated, System.Globalization.DateTimeFormatInfo.InvariantInfo)
                 Catch e As Exception
-                    Util.MyTrace(4, e.Message)
+                    Util.MyTrace(TraceLevel.Verbose, e.Message)
                 End Try
             End If
 
@@ -241,10 +241,10 @@ Module Main
                 PTPFunctions.PTPClose(PTPFunctions.PTPHandle)
             End If
 
-            Util.MyTrace(3, "End")
+            Util.MyTrace(TraceLevel.Info, "End")
 
         Catch ex As ProgramException
-            Util.MyTrace(1, ex.ToString)
+            Util.MyTrace(TraceLevel.Error, ex.ToString)
             Util.xMsgBox(ex.Message, MessageBoxIcon.Exclamation, MessageBoxButtons.OK, Util.AssemblyTitle(True), 0)
 
         Catch ex As Exception
@@ -273,16 +273,16 @@ Module Main
         Dim UserDataDirectoryCollection As System.Collections.ObjectModel.ReadOnlyCollection(Of String)
         Dim DirectoryIndex As Integer
 
-        Util.MyTrace(3, "")
+        Util.MyTrace(TraceLevel.Info, "")
 
         ' List all the application settings.
 
         For Each CurrentSettingsValue In My.Settings.PropertyValues
 
             If CurrentSettingsValue.PropertyValue Is Nothing Then
-                Util.MyTrace(3, CurrentSettingsValue.Name & "=nothing")
+                Util.MyTrace(TraceLevel.Info, CurrentSettingsValue.Name & "=nothing")
             Else
-                Util.MyTrace(3, CurrentSettingsValue.Name & "(" & CurrentSettingsValue.PropertyValue.GetType.Name & ")" & "=" & CurrentSettingsValue.PropertyValue.ToString)
+                Util.MyTrace(TraceLevel.Info, CurrentSettingsValue.Name & "(" & CurrentSettingsValue.PropertyValue.GetType.Name & ")" & "=" & CurrentSettingsValue.PropertyValue.ToString)
             End If
 
         Next
@@ -321,7 +321,7 @@ Module Main
             For DirectoryIndex = 0 To UserDataDirectoryCollection.Count - 1
 
                 If UserDataDirectoryCollection(DirectoryIndex) Like "*#.*#.*#" Then
-                    Util.MyTrace(4, "delete directory: " & UserDataDirectoryCollection(DirectoryIndex))
+                    Util.MyTrace(TraceLevel.Verbose, "delete directory: " & UserDataDirectoryCollection(DirectoryIndex))
                     My.Computer.FileSystem.DeleteDirectory(UserDataDirectoryCollection(DirectoryIndex), DeleteDirectoryOption.DeleteAllContents)
                 End If
 
@@ -332,7 +332,7 @@ Module Main
             For DirectoryIndex = 0 To UserDataDirectoryCollection.Count - 1
 
                 If UserDataDirectoryCollection(DirectoryIndex) Like "*#.*#.*#" And UserDataDirectoryCollection(DirectoryIndex).EndsWith(Util.AssemblyVersion) = False Then
-                    Util.MyTrace(4, "delete directory: " & UserDataDirectoryCollection(DirectoryIndex))
+                    Util.MyTrace(TraceLevel.Verbose, "delete directory: " & UserDataDirectoryCollection(DirectoryIndex))
                     My.Computer.FileSystem.DeleteDirectory(UserDataDirectoryCollection(DirectoryIndex), DeleteDirectoryOption.DeleteAllContents)
                 End If
 
@@ -343,14 +343,14 @@ Module Main
             For DirectoryIndex = 0 To UserDataDirectoryCollection.Count - 1
 
                 If UserDataDirectoryCollection(DirectoryIndex) Like "*#.*#.*#" Then
-                    Util.MyTrace(4, "delete directory: " & UserDataDirectoryCollection(DirectoryIndex))
+                    Util.MyTrace(TraceLevel.Verbose, "delete directory: " & UserDataDirectoryCollection(DirectoryIndex))
                     My.Computer.FileSystem.DeleteDirectory(UserDataDirectoryCollection(DirectoryIndex), DeleteDirectoryOption.DeleteAllContents)
                 End If
 
             Next
 
         Catch e As Exception
-            Util.MyTrace(3, e.Message)
+            Util.MyTrace(TraceLevel.Info, e.Message)
         End Try
 
         LoadExtractedFileLocations()
@@ -372,10 +372,10 @@ Module Main
 
     Public Sub ShutDown()
 
-        Util.MyTrace(3, "")
+        Util.MyTrace(TraceLevel.Info, "")
 
         If WaitHandle Is Nothing = False Then
-            Util.MyTrace(4, "signal outlook")
+            Util.MyTrace(TraceLevel.Verbose, "signal outlook")
             WaitHandle.Set()
             WaitHandle.Close()
         End If
@@ -405,7 +405,7 @@ Module Main
                 Runtime.Remoting.RemotingServices.Disconnect(RemoteAccessObject)
 
             Catch ex As Exception
-                Util.MyTrace(2, ex.ToString)
+                Util.MyTrace(TraceLevel.Warning, ex.ToString)
             End Try
 
         End If
@@ -431,7 +431,7 @@ Module Main
     Public Sub SaveSettings()
         Dim MenuItem As ToolStripItem
 
-        Util.MyTrace(3, "")
+        Util.MyTrace(TraceLevel.Info, "")
 
         ' Save plain contact details.
 
@@ -530,7 +530,7 @@ Module Main
         Dim ContactSerializer As Xml.Serialization.XmlSerializer
         Dim StringWriter As IO.StringWriter
 
-        Util.MyTrace(3, "")
+        Util.MyTrace(TraceLevel.Info, "")
 
         If PTPContacts Is Nothing OrElse PTPContacts.Count = 0 Then Exit Sub
 
@@ -555,7 +555,7 @@ Module Main
         Dim Result As String
         Dim Parts() As String
 
-        Util.MyTrace(3, "")
+        Util.MyTrace(TraceLevel.Info, "")
 
         If My.Settings.ExtractedFileLocations Is Nothing Then Exit Sub
 
@@ -584,7 +584,7 @@ Module Main
     Public Sub SaveExtractedFileLocations()
         Dim Result As String
 
-        Util.MyTrace(3, "")
+        Util.MyTrace(TraceLevel.Info, "")
 
         My.Settings.ExtractedFileLocations = New Collections.Specialized.StringCollection
 
@@ -605,7 +605,7 @@ Module Main
     Public Sub OnThreadException(ByVal sender As Object, ByVal t As Threading.ThreadExceptionEventArgs)
 
         If GetType(ProgramException).Equals(t.Exception.GetType) Then
-            Util.MyTrace(1, t.Exception.ToString)
+            Util.MyTrace(TraceLevel.Error, t.Exception.ToString)
 
             If t.Exception.InnerException Is Nothing Then
                 MsgBox(t.Exception.Message, CType(MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, MsgBoxStyle), Util.AssemblyTitle(True))
@@ -679,7 +679,7 @@ Module Main
             Util.OpenTrace()
         End If
 
-        Util.MyTrace(3, Debug)
+        Util.MyTrace(TraceLevel.Info, Debug)
 
     End Sub
 
@@ -695,7 +695,7 @@ Module Main
 
         Dim ConfigFile As String = IO.Path.GetDirectoryName(MyAssembly.Location) & "\PTPContextMenuExtension.dll"
 
-        Util.MyTrace(3, "")
+        Util.MyTrace(TraceLevel.Info, "")
 
         ' Parse and accumulate operation arguments.
 
@@ -770,11 +770,11 @@ Module Main
         Try
 
             If IO.File.Exists(UserSignatureFile) Then
-                Util.MyTrace(3, UserSignatureFile)
+                Util.MyTrace(TraceLevel.Info, UserSignatureFile)
                 Signature = IO.File.ReadAllText(UserSignatureFile)
 
             ElseIf IO.File.Exists(DefaultSignatureFile) Then
-                Util.MyTrace(3, DefaultSignatureFile)
+                Util.MyTrace(TraceLevel.Info, DefaultSignatureFile)
                 Signature = IO.File.ReadAllText(DefaultSignatureFile)
             End If
 
@@ -807,11 +807,11 @@ Module Main
         Try
 
             If IO.File.Exists(SfxUserSignatureFile) Then
-                Util.MyTrace(3, SfxUserSignatureFile)
+                Util.MyTrace(TraceLevel.Info, SfxUserSignatureFile)
                 Signature = IO.File.ReadAllText(SfxUserSignatureFile)
 
             ElseIf IO.File.Exists(SfxDefaultSignatureFile) Then
-                Util.MyTrace(3, SfxDefaultSignatureFile)
+                Util.MyTrace(TraceLevel.Info, SfxDefaultSignatureFile)
                 Signature = IO.File.ReadAllText(SfxDefaultSignatureFile)
             End If
 
@@ -844,11 +844,11 @@ Module Main
         Try
 
             If IO.File.Exists(SfxUserSignatureFile) Then
-                Util.MyTrace(3, SfxUserSignatureFile)
+                Util.MyTrace(TraceLevel.Info, SfxUserSignatureFile)
                 Signature = IO.File.ReadAllText(SfxUserSignatureFile)
 
             ElseIf IO.File.Exists(SfxDefaultSignatureFile) Then
-                Util.MyTrace(3, SfxDefaultSignatureFile)
+                Util.MyTrace(TraceLevel.Info, SfxDefaultSignatureFile)
                 Signature = IO.File.ReadAllText(SfxDefaultSignatureFile)
             End If
 
@@ -879,11 +879,11 @@ Module Main
         Try
 
             If IO.File.Exists(UserKeyFile) Then
-                Util.MyTrace(3, UserKeyFile)
+                Util.MyTrace(TraceLevel.Info, UserKeyFile)
                 Signature = IO.File.ReadAllText(UserKeyFile)
 
             ElseIf IO.File.Exists(DefaultKeyFile) Then
-                Util.MyTrace(3, DefaultKeyFile)
+                Util.MyTrace(TraceLevel.Info, DefaultKeyFile)
                 Signature = IO.File.ReadAllText(DefaultKeyFile)
             End If
 
@@ -914,11 +914,11 @@ Module Main
         Try
 
             If IO.File.Exists(UserKeyFile) Then
-                Util.MyTrace(3, UserKeyFile)
+                Util.MyTrace(TraceLevel.Info, UserKeyFile)
                 Signature = IO.File.ReadAllText(UserKeyFile)
 
             ElseIf IO.File.Exists(DefaultKeyFile) Then
-                Util.MyTrace(3, DefaultKeyFile)
+                Util.MyTrace(TraceLevel.Info, DefaultKeyFile)
                 Signature = IO.File.ReadAllText(DefaultKeyFile)
             End If
 
@@ -948,11 +948,11 @@ Module Main
         Try
 
             If IO.File.Exists(UserReplacementFile) Then
-                Util.MyTrace(3, UserReplacementFile)
+                Util.MyTrace(TraceLevel.Info, UserReplacementFile)
                 Replacement = IO.File.ReadAllText(UserReplacementFile)
 
             ElseIf IO.File.Exists(DefaultReplacementFile) Then
-                Util.MyTrace(3, DefaultReplacementFile)
+                Util.MyTrace(TraceLevel.Info, DefaultReplacementFile)
                 Replacement = IO.File.ReadAllText(DefaultReplacementFile)
             End If
 
@@ -965,11 +965,11 @@ Module Main
         Try
 
             If IO.File.Exists(UserPlainReplacementFile) Then
-                Util.MyTrace(3, UserPlainReplacementFile)
+                Util.MyTrace(TraceLevel.Info, UserPlainReplacementFile)
                 Replacement &= "|" & IO.File.ReadAllText(UserPlainReplacementFile)
 
             ElseIf IO.File.Exists(DefaultPlainReplacementFile) Then
-                Util.MyTrace(3, DefaultPlainReplacementFile)
+                Util.MyTrace(TraceLevel.Info, DefaultPlainReplacementFile)
                 Replacement &= "|" & IO.File.ReadAllText(DefaultPlainReplacementFile)
             End If
 
@@ -985,9 +985,9 @@ Module Main
         Dim EnableDecryptPTX As Boolean
         Dim EnableCheckLicense As Boolean
 
-        Util.MyTrace(3, Operation & "=" & TargetList)
-        Util.MyTrace(3, "dir=" & TargetDirectory)
-        Util.MyTrace(3, "execute=" & Execute.ToString)
+        Util.MyTrace(TraceLevel.Info, Operation & "=" & TargetList)
+        Util.MyTrace(TraceLevel.Info, "dir=" & TargetDirectory)
+        Util.MyTrace(TraceLevel.Info, "execute=" & Execute.ToString)
 
         RemoteAccessObject.LastErrorCode = 0
         InactivityCounter = 0
@@ -1252,11 +1252,11 @@ Module Main
 
                 AutoAction = Operation.ToLower
                 AutoActionTargetList = TargetList
-                Util.MyTrace(3, "AutoAction queued")
+                Util.MyTrace(TraceLevel.Info, "AutoAction queued")
 
             End If
 
-            Util.MyTrace(3, "End " & MainForm.SavedWindowState.ToString)
+            Util.MyTrace(TraceLevel.Info, "End " & MainForm.SavedWindowState.ToString)
 
         Finally
             GlobalLock.ReleaseMutex()
@@ -1273,18 +1273,18 @@ Module Main
         Try
             OptionCodes = Util.DecryptString(SystemRegistryKey.GetValue("ProductOptionCode", " |").ToString).Split("|"c)
 
-            Util.MyTrace(4, OptionCodes(0) & "|" & OptionCodes(1))
+            Util.MyTrace(TraceLevel.Verbose, OptionCodes(0) & "|" & OptionCodes(1))
 
             If Date.Compare(My.Settings.DateInstalled, Date.Parse(OptionCodes(0), System.Globalization.DateTimeFormatInfo.InvariantInfo)) = 0 Then
-                Util.MyTrace(4, "date matched")
+                Util.MyTrace(TraceLevel.Verbose, "date matched")
                 Return Integer.Parse(OptionCodes(1))
             Else
-                Util.MyTrace(4, "date not matched")
+                Util.MyTrace(TraceLevel.Verbose, "date not matched")
                 Return 0
             End If
 
         Catch ex As Exception
-            Util.MyTrace(4, ex.Message)
+            Util.MyTrace(TraceLevel.Verbose, ex.Message)
         End Try
 
         Return 0
@@ -1295,14 +1295,14 @@ Module Main
     Private Sub SaveOps(ByVal Operations As Integer)
         Dim DateString As String = My.Settings.DateInstalled.ToString(System.Globalization.DateTimeFormatInfo.InvariantInfo)
 
-        Util.MyTrace(4, DateString & "|" & Operations.ToString)
+        Util.MyTrace(TraceLevel.Verbose, DateString & "|" & Operations.ToString)
         SystemRegistryKey.SetValue("ProductOptionCode", Util.EncryptString(DateString & "|" & Operations.ToString))
     End Sub
 
     ' Define function to publish or unpublish the database.
 
     Public Sub SetSharing()
-        Util.MyTrace(3, "")
+        Util.MyTrace(TraceLevel.Info, "")
 
         If My.Settings.ShareContacts And SyncAccessObject Is Nothing Then
             SyncAccessObject = New SyncAccess(MainForm)
@@ -1319,7 +1319,7 @@ Module Main
     ' Define function to open vault file.
 
     Public Sub OpenVault(ByVal FileName As String)
-        Util.MyTrace(3, FileName)
+        Util.MyTrace(TraceLevel.Info, FileName)
 
         Try
             VaultFile = New ZipFile(FileName)
@@ -1344,7 +1344,7 @@ Module Main
     Public Sub CloseVault()
         Dim VaultParameters() As String = New String() {""}
 
-        Util.MyTrace(3, "")
+        Util.MyTrace(TraceLevel.Info, "")
 
         If VaultFile Is Nothing Then
             Exit Sub
@@ -1396,7 +1396,7 @@ Module Main
         Dim FileList() As String
         Dim Options As IO.SearchOption = IO.SearchOption.TopDirectoryOnly
 
-        Util.MyTrace(3, AutoAction & "," & AutoActionTargetList)
+        Util.MyTrace(TraceLevel.Info, AutoAction & "," & AutoActionTargetList)
 
         SkipConsentPrompt = True
         DecryptToWD = True
@@ -1567,7 +1567,7 @@ Module Main
     End Function
 
     Private Sub DisplayCLIHelp()
-        Util.MyTrace(3, "")
+        Util.MyTrace(TraceLevel.Info, "")
         Console.WriteLine("Command Line Inteface help:")
         Console.WriteLine(vbCrLf & "veldavik.exe /cli command {options}")
         Console.WriteLine(vbCrLf & "Commands:")

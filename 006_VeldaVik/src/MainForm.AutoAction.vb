@@ -19,7 +19,7 @@ Partial Public Class MainForm
         Dim ex1 As Exception
         Dim fi As System.IO.FileInfo
 
-        MyTrace(3, "alt=" & FileListContextMenuAlt.ToString & ";shift=" & FileListContextMenuShift.ToString & ";control=" & FileListContextMenuControl.ToString)
+        MyTrace(TraceLevel.Info, "alt=" & FileListContextMenuAlt.ToString & ";shift=" & FileListContextMenuShift.ToString & ";control=" & FileListContextMenuControl.ToString)
 
         ' WaitOne with a 1 ms timeout only tries the mutex; if another operation holds it, the
         ' click is dropped silently. Exit Sub comes before the Try, so the Finally releases the
@@ -96,7 +96,7 @@ Partial Public Class MainForm
 
         Dim ContactID As String = ""
 
-        MyTrace(3, AutoAction)
+        MyTrace(TraceLevel.Info, AutoAction)
         If AutoAction.Length = 0 Then
             Return
         End If
@@ -338,7 +338,7 @@ Partial Public Class MainForm
     ''' </summary>
     Friend Sub AutoSelectContact(ByVal ContactID As String)
 
-        MyTrace(3, ContactID)
+        MyTrace(TraceLevel.Info, ContactID)
         ContactListBox.SelectedItems.Clear()
         ' FindItemWithText matches the first item whose text begins with ContactID. Clearing the
         ' selection first leaves nothing selected when there is no match.
@@ -373,7 +373,7 @@ Partial Public Class MainForm
                                                                               ToolStripKeyFileMail.Click
 
 
-        MyTrace(3, "")
+        MyTrace(TraceLevel.Info, "")
 
         If Not GlobalLock.WaitOne(1, False) Then
             Exit Sub
@@ -412,7 +412,7 @@ Partial Public Class MainForm
     Friend Sub SendKeyFileEmail(Optional ByVal Recipient As String = " ")
 
         Dim nvc As New Specialized.NameValueCollection
-        MyTrace(3, Recipient)
+        MyTrace(TraceLevel.Info, Recipient)
         ' An empty recipient becomes a single space, the same value as the default.
         If Recipient.Length = 0 Then
             Recipient = " "
@@ -425,7 +425,7 @@ Partial Public Class MainForm
     Friend Sub SendCommonKeyFileEmail(Optional ByVal Recipient As String = " ")
 
         Dim nvc As New Specialized.NameValueCollection
-        MyTrace(3, Recipient)
+        MyTrace(TraceLevel.Info, Recipient)
         If Recipient.Length = 0 Then
             Recipient = " "
         End If
@@ -441,7 +441,7 @@ Partial Public Class MainForm
 
         Dim RegForm As New RegistrationForm
 
-        MyTrace(3, "")
+        MyTrace(TraceLevel.Info, "")
 
         If Not GlobalLock.WaitOne(1, False) Then
             Exit Sub
@@ -473,7 +473,7 @@ Partial Public Class MainForm
     ''' </summary>
     Private Sub MainForm_SizeChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.SizeChanged
 
-        MyTrace(3, "state=" & Me.WindowState.ToString & ",size=" & Me.Size.ToString & ",locn=" & Me.Location.ToString)
+        MyTrace(TraceLevel.Info, "state=" & Me.WindowState.ToString & ",size=" & Me.Size.ToString & ",locn=" & Me.Location.ToString)
 
         'if minimizing and taskbar hiding enabled, cause form to "disappear".
         'a click on the icon will restore it by raising the NotifyIcon_Click() 'event.
@@ -502,12 +502,12 @@ Partial Public Class MainForm
     ''' </summary>
     Public Sub NotifyIcon_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles NotifyIcon.Click
 
-        MyTrace(3, SavedWindowState.ToString)
+        MyTrace(TraceLevel.Info, SavedWindowState.ToString)
 
         'make form 'reappear'
         Me.Visible = True
         Me.WindowState = SavedWindowState
-        MyTrace(3, WindowState.ToString & "," & FileListSize.ToString & "," & Location.ToString)
+        MyTrace(TraceLevel.Info, WindowState.ToString & "," & FileListSize.ToString & "," & Location.ToString)
 
     End Sub
 
@@ -533,7 +533,7 @@ Partial Public Class MainForm
         ContactLI = Hit.Item
         ContactSI = Hit.SubItem
         Column = ContactLI.SubItems.IndexOf(ContactSI)
-        MyTrace(3, ContactLI.Text & "," & Column.ToString)
+        MyTrace(TraceLevel.Info, ContactLI.Text & "," & Column.ToString)
         ' The first cell is the item itself, named by the item.
         Select Case If(Column = 0, ContactLI.Name, ContactSI.Name)
             Case "userid"
@@ -569,7 +569,7 @@ Partial Public Class MainForm
         Dim EditContact As Contact
 
         If e.KeyCode = Keys.Enter Then
-            MyTrace(3, ContactLI.Text & "," & sender.Name)
+            MyTrace(TraceLevel.Info, ContactLI.Text & "," & sender.Name)
             EditContact = GetContact(ContactLI.Text)
             If sender Is UserIdInputBox Then
                 EditContact.UserID = sender.Text
@@ -603,7 +603,7 @@ Partial Public Class MainForm
     ''' </summary>
     Private Sub ContactListContextMenuSendKeyFile_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ContactListMenuSendKeyFile.Click
 
-        MyTrace(3, "")
+        MyTrace(TraceLevel.Info, "")
 
         If Not GlobalLock.WaitOne(1, False) Then
             Exit Sub
@@ -637,7 +637,7 @@ Partial Public Class MainForm
 
     Private Sub FileListContextMenuNotepad_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles FileListContextNotepad.Click
 
-        MyTrace(3, "")
+        MyTrace(TraceLevel.Info, "")
 
         If Not GlobalLock.WaitOne(1, False) Then
             Exit Sub
@@ -652,7 +652,7 @@ Partial Public Class MainForm
                     Dim Notepad As New ProcessStartInfo("Notepad.exe", """" & WorkingPath & "\" & item.Text & """")
                     Notepad.ErrorDialog = True
                     Notepad.UseShellExecute = False
-                    MyTrace(4, Notepad.Arguments)
+                    MyTrace(TraceLevel.Verbose, Notepad.Arguments)
                     Dim NotepadProcess As Process = Process.Start(Notepad)
                 End If
             Next
@@ -668,7 +668,7 @@ Partial Public Class MainForm
 
         Dim Item As ListViewItem
 
-        MyTrace(3, "")
+        MyTrace(TraceLevel.Info, "")
 
         If Not GlobalLock.WaitOne(1, False) Then
             Exit Sub
@@ -695,7 +695,7 @@ Partial Public Class MainForm
 
     Private Sub FileListContextMenuCopy_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles FileListContextCopy.Click
 
-        MyTrace(3, "")
+        MyTrace(TraceLevel.Info, "")
 
         If Not GlobalLock.WaitOne(1, False) Then
             Exit Sub
@@ -722,7 +722,7 @@ Partial Public Class MainForm
 
     Private Sub FileListContextMenuCut_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles FileListContextCut.Click
 
-        MyTrace(3, "")
+        MyTrace(TraceLevel.Info, "")
 
         If Not GlobalLock.WaitOne(1, False) Then
             Exit Sub
@@ -754,7 +754,7 @@ Partial Public Class MainForm
         Dim AutoOpenProcess As Process
         Dim AutoOpenFile As ProcessStartInfo
 
-        MyTrace(3, e.FullPath)
+        MyTrace(TraceLevel.Info, e.FullPath)
 
         ' Changes to this file are ignored so they never touch the list or trigger an auto-open.
         If e.Name.Equals("ptptest.txt", StringComparison.InvariantCultureIgnoreCase) Then
@@ -788,7 +788,7 @@ Partial Public Class MainForm
                    Not Path.GetFileNameWithoutExtension(e.Name).Equals("MyPublickey", StringComparison.InvariantCultureIgnoreCase) Then
 
                 AutoOpenFile = New ProcessStartInfo(e.FullPath)
-                MyTrace(4, "starting process: " & e.FullPath)
+                MyTrace(TraceLevel.Verbose, "starting process: " & e.FullPath)
                 AutoOpenFile.ErrorDialog = True
                 AutoOpenFile.UseShellExecute = True
                 SingleDecrypt = False

@@ -13,7 +13,7 @@ Partial Public Class MainForm
     ''' existing "Temp" folder row is left as it is.
     ''' </summary>
     Private Sub WorkingDirectoryWatcher_Created(ByVal sender As Object, ByVal e As FileSystemEventArgs) Handles WorkingDirectoryWatcher.Created
-        MyTrace(3, e.FullPath)
+        MyTrace(TraceLevel.Info, e.FullPath)
         If e.Name.Equals("ptptest.txt", StringComparison.InvariantCultureIgnoreCase) Then Exit Sub
         ' The string indexer looks up by item key (the name) and returns Nothing when no row has
         ' that key. Any old row is removed before re-adding so a name never appears twice.
@@ -46,7 +46,7 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub WorkingDirectoryWatcher_Deleted(ByVal sender As Object, ByVal e As FileSystemEventArgs) Handles WorkingDirectoryWatcher.Deleted
-        MyTrace(3, e.FullPath)
+        MyTrace(TraceLevel.Info, e.FullPath)
         If e.Name.Equals("ptptest.txt", StringComparison.InvariantCultureIgnoreCase) Then Exit Sub
         Dim FileListItem As ListViewItem = FileListBox.Items(e.Name)
         If FileListItem IsNot Nothing Then
@@ -58,7 +58,7 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub WorkingDirectoryWatcher_Renamed(ByVal sender As Object, ByVal e As RenamedEventArgs) Handles WorkingDirectoryWatcher.Renamed
-        MyTrace(3, e.OldFullPath & "->" & e.FullPath)
+        MyTrace(TraceLevel.Info, e.OldFullPath & "->" & e.FullPath)
         Dim FileListItem As ListViewItem = FileListBox.Items(e.OldName)
         If FileListItem IsNot Nothing Then
             FileListItem.Remove()
@@ -86,7 +86,7 @@ Partial Public Class MainForm
     End Sub
 
 	Private Sub UpDirectory()
-		MyTrace(3, "")
+		MyTrace(TraceLevel.Info, "")
 		' Waits only 1 ms. If another operation holds the lock, the action is dropped. The Exit
 		' Sub comes before the Try, so Finally only releases a mutex this call acquired.
 		If Not GlobalLock.WaitOne(1, False) Then Exit Sub
@@ -106,7 +106,7 @@ Partial Public Class MainForm
 	End Sub
 
     Private Sub FileListContextMenuOpen_Click(ByVal sender As Object, ByVal e As EventArgs) Handles FileListContextOpen.Click
-        MyTrace(3, "")
+        MyTrace(TraceLevel.Info, "")
         If Not GlobalLock.WaitOne(1, False) Then Exit Sub
         Try
             DisplayStatus("Opening file...", "working")
@@ -117,7 +117,7 @@ Partial Public Class MainForm
                     Dim pInfo As New ProcessStartInfo(PTPFunctions.WorkingPath & "\" & LVI.Text)
                     ' Shell execute opens the file with its associated application.
                     pInfo.UseShellExecute = True
-                    MyTrace(4, pInfo.FileName)
+                    MyTrace(TraceLevel.Verbose, pInfo.FileName)
                     Process.Start(pInfo)
                 End If
             Next
@@ -130,7 +130,7 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub FileMenuExportContacts_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles FileMenuExportContacts.Click
-		MyTrace(3, "")
+		MyTrace(TraceLevel.Info, "")
 		If Not GlobalLock.WaitOne(1, False) Then Exit Sub
 		Try
 			' Logged in means a nonzero handle and a non-empty password. Both sides of Or are
@@ -161,7 +161,7 @@ Partial Public Class MainForm
     ''' </summary>
     Private Sub ExportContacts(ByVal FileName As String)
         Dim XML As New XmlDocument
-        MyTrace(3, FileName)
+        MyTrace(TraceLevel.Info, FileName)
         Dim ContactsDocElement As XmlElement = XML.CreateElement("ContactList")
         Dim ContactsDocAttribute As XmlAttribute
         ContactsDocAttribute = XML.CreateAttribute("userid")
@@ -192,7 +192,7 @@ Partial Public Class MainForm
     Private Sub FileMenuImportContacts_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles FileMenuImportContacts.Click
         Dim i As Integer
         Dim ContactsDocument As New XmlDocument
-        MyTrace(3, "")
+        MyTrace(TraceLevel.Info, "")
         If Not GlobalLock.WaitOne(1, False) Then Exit Sub
         Try
             If PTPHandle = 0 Or PTPPassword.Length = 0 Then Throw New ProgramException("Not logged in.")
@@ -205,7 +205,7 @@ Partial Public Class MainForm
             OpenFileDialog.FileName = OwnerContact.UserID
             If OpenFileDialog.ShowDialog(Me) = DialogResult.Cancel Then Throw New StatusException("Import cancelled.")
             Try
-                MyTrace(3, OpenFileDialog.FileName)
+                MyTrace(TraceLevel.Info, OpenFileDialog.FileName)
                 ContactsDocument.Load(OpenFileDialog.FileName)
             Catch e1 As Exception
                 Throw New ProgramException("Open of Contact Export file failed: " & e1.Message)
@@ -227,7 +227,7 @@ Partial Public Class MainForm
 			For Each ContactElement In ContactsDocElement.ChildNodes
 				Dim UserIDElement As XmlElement
 				UserIDElement = ContactElement("UserID")
-				MyTrace(4, "importing: " & UserIDElement.InnerText)
+				MyTrace(TraceLevel.Verbose, "importing: " & UserIDElement.InnerText)
 				' Yes overwrites and No skips. Cancel aborts through the outer Catch, so contacts
 				' imported earlier in the loop stay and the refresh below is not reached.
 				If GetContact(UserIDElement.InnerText) IsNot Nothing Then
@@ -263,7 +263,7 @@ Partial Public Class MainForm
     ''' </summary>
     Public Sub ImportContact(ByVal ContactElement As XmlElement)
 		Dim UserIDElement As XmlElement = ContactElement("UserID")
-		MyTrace(3, UserIDElement.InnerText)
+		MyTrace(TraceLevel.Info, UserIDElement.InnerText)
 		SaveContacts()
 		Dim RecordElement As XmlElement = ContactElement("Record")
 		Dim Contact As Contact
@@ -295,7 +295,7 @@ Partial Public Class MainForm
 	End Sub
 
 	Private Sub FileMenuExportDatabase_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles FileMenuExportDatabase.Click
-		MyTrace(3, "")
+		MyTrace(TraceLevel.Info, "")
 		If Not GlobalLock.WaitOne(1, False) Then Exit Sub
 		Try
 			If PTPHandle = 0 Or PTPPassword.Length = 0 Then Throw New ProgramException("Not logged in.")
@@ -334,7 +334,7 @@ Partial Public Class MainForm
 	End Sub
 
 	Private Sub FileMenuImportDatabase_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles FileMenuImportDatabase.Click
-		MyTrace(3, "")
+		MyTrace(TraceLevel.Info, "")
 		If Not GlobalLock.WaitOne(1, False) Then Exit Sub
 		Try
 			If PTPHandle = 0 Or PTPPassword.Length = 0 Then Throw New ProgramException("Not logged in.")
@@ -376,7 +376,7 @@ Partial Public Class MainForm
 	''' </summary>
 	Public Sub UpdateContacts(ByVal FileName As String)
 		Dim ContactsDocument As New XmlDocument
-		MyTrace(3, FileName)
+		MyTrace(TraceLevel.Info, FileName)
 		If PTPHandle = 0 Or PTPPassword.Length = 0 Then Throw New ProgramException("Not logged in.")
 		Try
 			ContactsDocument.Load(FileName)
@@ -387,7 +387,7 @@ Partial Public Class MainForm
 		Dim ContactElement As XmlElement
 		For Each ContactElement In ContactsDocElement.ChildNodes
 			Dim UserIDElement As XmlElement = ContactElement("UserID")
-			MyTrace(4, "updating: " & UserIDElement.InnerText)
+			MyTrace(TraceLevel.Verbose, "updating: " & UserIDElement.InnerText)
 			Dim Contact As Contact = GetContact(UserIDElement.InnerText)
 			Contact.FromXml(ContactElement)
 		Next
@@ -429,7 +429,7 @@ Partial Public Class MainForm
         Dim DirList As New Collections.ObjectModel.Collection(Of String)
         Dim InstallSource As String = SystemRegistryKey.GetValue("InstallSource", "")
         Dim TempFile As String = PTPFunctions.TempPath & "\" & Path.GetFileNameWithoutExtension(InstallSource)
-        MyTrace(3, "")
+        MyTrace(TraceLevel.Info, "")
         If Not GlobalLock.WaitOne(1, False) Then Exit Sub
         Try
             If PTPHandle = 0 Or PTPPassword.Length = 0 Then Throw New ProgramException("Not logged in. Installation Files Send not available.")

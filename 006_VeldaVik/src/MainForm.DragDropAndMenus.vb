@@ -29,7 +29,7 @@ Partial Public Class MainForm
         Dim File As FileInfo
         Dim FileError As Boolean
 
-        MyTrace(3, "")
+        MyTrace(TraceLevel.Info, "")
         ' Waits only 1 ms for the shared mutex. If another handler holds it, the drop is ignored
         ' rather than queued. Every handler that takes the lock releases it in Finally, including
         ' the early Exit Sub paths inside Try.
@@ -170,7 +170,7 @@ Partial Public Class MainForm
     Friend Sub ToolStripKeyFile_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) _
         Handles ToolStripKeyFile.Click, FileMenuKeyFile.Click
 
-        MyTrace(3, "")
+        MyTrace(TraceLevel.Info, "")
         If Not GlobalLock.WaitOne(1, False) Then
             Exit Sub
         End If
@@ -230,7 +230,7 @@ Partial Public Class MainForm
         Dim ContextItem As ToolStripItem
         Dim PLItem As ListViewItem
 
-        MyTrace(3, "")
+        MyTrace(TraceLevel.Info, "")
         If Not GlobalLock.WaitOne(1, False) Then
             e.Cancel = True
             Exit Sub
@@ -317,7 +317,7 @@ Partial Public Class MainForm
     Private Sub ToolStripClearProcessing_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) _
         Handles ToolStripClearProcessing.Click
 
-        MyTrace(3, "")
+        MyTrace(TraceLevel.Info, "")
         If Not GlobalLock.WaitOne(1, False) Then
             Exit Sub
         End If
@@ -342,7 +342,7 @@ Partial Public Class MainForm
 
         Dim ChangePasswordF As New ChangePasswordForm
 
-        MyTrace(3, "")
+        MyTrace(TraceLevel.Info, "")
         If Not GlobalLock.WaitOne(1, False) Then
             Exit Sub
         End If
@@ -369,7 +369,7 @@ Partial Public Class MainForm
         Dim FileList As New Collection
         Dim Parms As New NameValueCollection
 
-        MyTrace(3, "")
+        MyTrace(TraceLevel.Info, "")
         If Not GlobalLock.WaitOne(1, False) Then
             Exit Sub
         End If
@@ -491,7 +491,7 @@ Partial Public Class MainForm
         Dim ContextItem As ToolStripItem
         Dim FileItem As ListViewItem
 
-        MyTrace(3, "")
+        MyTrace(TraceLevel.Info, "")
         If Not GlobalLock.WaitOne(1, False) Then
             e.Cancel = True
             Exit Sub
@@ -578,7 +578,7 @@ Partial Public Class MainForm
         (ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) _
         Handles ContactListContextMenu.Opening
 
-        MyTrace(3, "")
+        MyTrace(TraceLevel.Info, "")
 
         ' The selection is checked before the lock, so an empty selection cancels without touching
         ' the mutex.

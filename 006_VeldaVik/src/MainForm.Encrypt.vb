@@ -18,7 +18,7 @@ Partial Public Class MainForm
         Dim Target As String = " "
 
         Dim p As NameValueCollection = New NameValueCollection
-        MyTrace(3, CType(sender, Object).name)
+        MyTrace(TraceLevel.Info, CType(sender, Object).name)
 
         ' Wait only 1 ms for the lock, so a click during a running operation is silently ignored.
         ' The Exit Sub sits outside the Try, so Finally's ReleaseMutex runs only after the lock
@@ -134,13 +134,13 @@ Partial Public Class MainForm
         Dim ExpirationDate As DateTime = Nothing
         Dim Item As ListViewItem
         Dim TotalSize As Integer
-        MyTrace(3, "count=" + ProcessingListBox.Items.Count.ToString)
+        MyTrace(TraceLevel.Info, "count=" + ProcessingListBox.Items.Count.ToString)
         ' TempPath must start empty, because the whole directory is zipped later. Leftover files
         ' would end up inside the archive.
         ClearDirectory(TempPath, True)
         If My.Settings.EncryptionExpirationDays <> 0 Then
             ExpirationDate = Now().AddDays(My.Settings.EncryptionExpirationDays)
-            MyTrace(4, "  expiration=" + ExpirationDate.ToString)
+            MyTrace(TraceLevel.Verbose, "  expiration=" + ExpirationDate.ToString)
         End If
         ' One file becomes a single .ptp written straight to TargetPath. The name computed here
         ' only feeds the same-file and overwrite checks. The real path is the return value of
@@ -202,7 +202,7 @@ Partial Public Class MainForm
                             Try
                                 ZipFile = New ZipFile(Result)
                             Catch ex As Exception
-                                MyTrace(3, ex.Message)
+                                MyTrace(TraceLevel.Info, ex.Message)
                                 CLIUpdate = False
                             End Try
                         Else
@@ -261,28 +261,28 @@ Partial Public Class MainForm
         Dim EntryExtraData As ZipExtraData
         Dim LastWriteTime As Long
         Dim Size As Long
-        MyTrace(4, "src=" + FilePath + ";" + FileName)
-        MyTrace(4, "zip=" + ZipFile.NameTransform.TransformFile(FilePath + "\" + Path.GetFileNameWithoutExtension(FileName) + ".ptp"))
+        MyTrace(TraceLevel.Verbose, "src=" + FilePath + ";" + FileName)
+        MyTrace(TraceLevel.Verbose, "zip=" + ZipFile.NameTransform.TransformFile(FilePath + "\" + Path.GetFileNameWithoutExtension(FileName) + ".ptp"))
         ' The entry name goes through the archive's NameTransform, so it is compared in the same
         ' form the zip stores names.
         Entry = ZipFile.GetEntry(ZipFile.NameTransform.TransformFile(FilePath + "\" + Path.GetFileNameWithoutExtension(FileName) + ".ptp"))
         If Entry Is Nothing Then
-            MyTrace(4, "zip entry not found")
+            MyTrace(TraceLevel.Verbose, "zip entry not found")
             Result = False
         Else
             EntryExtraData = New ZipExtraData(Entry.ExtraData)
             Size = Long.Parse(CStr(GetZipExDataValue(EntryExtraData, ZipExDataID.FileSize, Nothing, Nothing)))
-            MyTrace(4, "zipsize=" + Size.ToString + ";filesize=" + My.Computer.FileSystem.GetFileInfo(FilePath + "\" + FileName).Length.ToString)
+            MyTrace(TraceLevel.Verbose, "zipsize=" + Size.ToString + ";filesize=" + My.Computer.FileSystem.GetFileInfo(FilePath + "\" + FileName).Length.ToString)
             If Size <> My.Computer.FileSystem.GetFileInfo(FilePath + "\" + FileName).Length Then
                 Result = False
             End If
             LastWriteTime = Long.Parse(CStr(GetZipExDataValue(EntryExtraData, ZipExDataID.FileLastWriteTime, Nothing, Nothing)))
-            MyTrace(4, "zipdate=" + LastWriteTime.ToString + ";filedate=" + My.Computer.FileSystem.GetFileInfo(FilePath + "\" + FileName).LastWriteTime.Ticks.ToString)
+            MyTrace(TraceLevel.Verbose, "zipdate=" + LastWriteTime.ToString + ";filedate=" + My.Computer.FileSystem.GetFileInfo(FilePath + "\" + FileName).LastWriteTime.Ticks.ToString)
             If LastWriteTime <> My.Computer.FileSystem.GetFileInfo(FilePath + "\" + FileName).LastWriteTime.Ticks Then
                 Result = False
             End If
         End If
-        MyTrace(4, Result.ToString)
+        MyTrace(TraceLevel.Verbose, Result.ToString)
         Return Result
     End Function
 
@@ -298,7 +298,7 @@ Partial Public Class MainForm
         Dim SfxPasswordScreen As New SfxPasswordForm
         Dim TotalSize As Integer
         Dim RunOptions As String = ""
-        MyTrace(3, "count=" & ProcessingListBox.Items.Count.ToString + ";ext=" + Extension + ";tf=" & TargetFile)
+        MyTrace(TraceLevel.Info, "count=" & ProcessingListBox.Items.Count.ToString + ";ext=" + Extension + ";tf=" & TargetFile)
         Util.ClearDirectory(TempPath, True)
         ' CLI mode cannot prompt, so it falls back to SelfDecryptPassword. If that is empty too,
         ' the check below throws.

@@ -61,7 +61,7 @@ Partial Public Class MainForm
 
     Private Sub LoadProcessingListNewMenu()
 
-        Util.MyTrace(3, "")
+        Util.MyTrace(TraceLevel.Info, "")
 
         'sets up the submenu for creating new Vault Files
         Dim NewMenuItems As String(,), I As Integer
@@ -82,7 +82,7 @@ Partial Public Class MainForm
 
     Private Sub ProcessingListContextNewItem_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         Dim FP As String
-        Util.MyTrace(4, CType(sender, ToolStripItem).Text)
+        Util.MyTrace(TraceLevel.Verbose, CType(sender, ToolStripItem).Text)
         ' This waits only 1 ms. If another operation holds GlobalLock, the click is ignored
         ' instead of queued.
         If GlobalLock.WaitOne(1, False) = False Then Exit Sub
@@ -115,7 +115,7 @@ Partial Public Class MainForm
     Private Sub ProcessingListContextRename_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ProcessingListContextRename.Click
         Dim ListItem As System.Windows.Forms.ListViewItem
 
-        Util.MyTrace(4, "")
+        Util.MyTrace(TraceLevel.Verbose, "")
 
         ' At least one item must be selected. With none, this indexing throws before the lock
         ' is taken.
@@ -134,7 +134,7 @@ Partial Public Class MainForm
 
     Private Sub ProcessingListBox_AfterLabelEdit(ByVal sender As Object, ByVal e As System.Windows.Forms.LabelEditEventArgs) Handles ProcessingListBox.AfterLabelEdit
 
-        Util.MyTrace(4, "")
+        Util.MyTrace(TraceLevel.Verbose, "")
 
         ' e.Label is Nothing when the user cancels the edit, and then no rename is done.
         ' ToolTipText holds the item's vault path.
@@ -149,7 +149,7 @@ Partial Public Class MainForm
     Private Sub RenameFileInVault(ByVal FileName As String, ByVal Path As String, ByVal NewFileName As String)
         Dim TempFileName As String = Nothing
 
-        Util.MyTrace(4, Path & "\" & FileName & "->" & NewFileName)
+        Util.MyTrace(TraceLevel.Verbose, Path & "\" & FileName & "->" & NewFileName)
         StartProgressBar("Renaming:" & ControlChars.CrLf & FileName & " to " & NewFileName, "working")
         Try
             'Start Vault Update
@@ -181,7 +181,7 @@ Partial Public Class MainForm
 
     Private Sub HelpMenuRegisterAdmin_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles HelpMenuRegisterAdmin.Click
         Dim frm As New AdminRegistrationForm
-        Util.MyTrace(3, "")
+        Util.MyTrace(TraceLevel.Info, "")
 
         If GlobalLock.WaitOne(1, False) = False Then Exit Sub
         Try
@@ -196,7 +196,7 @@ Partial Public Class MainForm
 
     Private Sub HelpMenuDownload_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles HelpMenuDownload.Click
 
-        Util.MyTrace(3, "")
+        Util.MyTrace(TraceLevel.Info, "")
 
         If Not GlobalLock.WaitOne(1, False) Then Exit Sub
         Try
@@ -207,7 +207,7 @@ Partial Public Class MainForm
             SI.ErrorDialog = True
             SI.UseShellExecute = True
             ' Only the URL's length is traced.
-            Util.MyTrace(4, SI.FileName.Length.ToString)
+            Util.MyTrace(TraceLevel.Verbose, SI.FileName.Length.ToString)
             System.Diagnostics.Process.Start(SI)
             DisplayStatus("Done.", "")
         Finally
@@ -241,14 +241,14 @@ Partial Public Class MainForm
     Private Sub FileListBox_DragDrop(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles FileListBox.DragDrop
         Dim FileList(), FormatStr As String, I As Integer
 
-        Util.MyTrace(3, "")
+        Util.MyTrace(TraceLevel.Info, "")
 
         If GlobalLock.WaitOne(1, False) = False Then Exit Sub
 
         Try
             ' This traces every format the drop offers, with its .NET type.
             For Each FormatStr In e.Data.GetFormats()
-                Util.MyTrace(4, FormatStr & ": " & e.Data.GetData(FormatStr).GetType.FullName)
+                Util.MyTrace(TraceLevel.Verbose, FormatStr & ": " & e.Data.GetData(FormatStr).GetType.FullName)
             Next
 
             FileList = CType(e.Data.GetData(DataFormats.FileDrop), String())
@@ -260,12 +260,12 @@ Partial Public Class MainForm
             Try
                 For Each FormatStr In FileList
                     If e.Effect = DragDropEffects.Move Then
-                        Util.MyTrace(4, ("Move " & FormatStr & " to " & WorkingPath & "\" & IO.Path.GetFileName(FormatStr)))
+                        Util.MyTrace(TraceLevel.Verbose, ("Move " & FormatStr & " to " & WorkingPath & "\" & IO.Path.GetFileName(FormatStr)))
                         ' AllDialogs shows the shell's progress and overwrite dialogs. Files
                         ' land in WorkingPath under their original names.
                         My.Computer.FileSystem.MoveFile(FormatStr, WorkingPath & "\" & IO.Path.GetFileName(FormatStr), FileIO.UIOption.AllDialogs)
                     Else
-                        Util.MyTrace(4, ("Copy " & FormatStr & " to " & WorkingPath & "\" & IO.Path.GetFileName(FormatStr)))
+                        Util.MyTrace(TraceLevel.Verbose, ("Copy " & FormatStr & " to " & WorkingPath & "\" & IO.Path.GetFileName(FormatStr)))
                         ' Mono's My.Computer.FileSystem.CopyFile with a UIOption copies a folder.
                         FileIO.FileSystem.CopyFile(FormatStr, WorkingPath & "\" & IO.Path.GetFileName(FormatStr), FileIO.UIOption.AllDialogs)
                     End If
@@ -299,7 +299,7 @@ Partial Public Class MainForm
         Dim NewContact As Contact
         Dim NewUser, CurrentUser As ListViewItem    'for adding a new user to list
 
-        Util.MyTrace(3, "")
+        Util.MyTrace(TraceLevel.Info, "")
         CurrentUser = Nothing
 
         If GlobalLock.WaitOne(1, False) = False Then Exit Sub
@@ -353,7 +353,7 @@ Partial Public Class MainForm
         Dim ListItem As ListViewItem
         Dim OldContact As Contact
 
-        Util.MyTrace(3, "")
+        Util.MyTrace(TraceLevel.Info, "")
 
         If GlobalLock.WaitOne(1, False) = False Then Exit Sub
         Try
@@ -386,7 +386,7 @@ Partial Public Class MainForm
     Private Sub ContactListMenuSendCommonKeyFile_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ContactListMenuSendCommonKeyFile.Click
         Dim ListItem As ListViewItem
 
-        Util.MyTrace(3, "")
+        Util.MyTrace(TraceLevel.Info, "")
 
         If GlobalLock.WaitOne(1, False) = False Then Exit Sub
         Try
@@ -419,7 +419,7 @@ Partial Public Class MainForm
         Dim ListItem As ListViewItem, FileName As String
 
         ListItem = ProcessingListBox.SelectedItems(0)
-        Util.MyTrace(3, "")
+        Util.MyTrace(TraceLevel.Info, "")
 
         If GlobalLock.WaitOne(1, False) = False Then Exit Sub
         DisplayStatus("Opening file(s)...", "working")
@@ -451,7 +451,7 @@ Partial Public Class MainForm
         Dim ZipStream As ICSharpCode.SharpZipLib.Zip.ZipInputStream = Nothing
         Dim FileSize As Long, FileDate As Date, SourcePath, Path, FN As String
 
-        Util.MyTrace(3, "")
+        Util.MyTrace(TraceLevel.Info, "")
 
         If GlobalLock.WaitOne(1, False) = False Then Exit Sub
         Try
@@ -462,7 +462,7 @@ Partial Public Class MainForm
             ' ToolTipText holds the directory. For example, "C:\Vault" and "a.ptpz" give
             ' "C:\Vault\a.ptpz".
             PTPzFileName = ProcessingListItem.ToolTipText & "\" & ProcessingListItem.Text   'get the full file path and name for the .ptpz file
-            Util.MyTrace(3, PTPzFileName)
+            Util.MyTrace(TraceLevel.Info, PTPzFileName)
             StartProgressBar("Opening file:" & ControlChars.CrLf & PTPzFileName, "working")
             ZipStream = New ICSharpCode.SharpZipLib.Zip.ZipInputStream(System.IO.File.OpenRead(PTPzFileName))
             ProcessingListBox.Items.Clear() 'start with a clear processing list

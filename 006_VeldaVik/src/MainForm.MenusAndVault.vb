@@ -16,7 +16,7 @@ Partial Public Class MainForm
         Dim AttachmentList As New Collection(Of String)
         Dim TraceZipName As String = PTPFunctions.TempPath & "\PTPTrace"
 
-        Util.MyTrace(3, "")
+        Util.MyTrace(TraceLevel.Info, "")
         ' WaitOne waits only 1 ms. If another operation holds GlobalLock, the click is dropped
         ' without a message. The lock is taken before Try, so the Finally releases it only when it
         ' was actually acquired.
@@ -86,7 +86,7 @@ Partial Public Class MainForm
 
         Dim SharingDialog As New SharingForm
 
-        Util.MyTrace(3, "")
+        Util.MyTrace(TraceLevel.Info, "")
         ' This check runs before the lock is taken, so exiting here needs no release.
         If PTPFunctions.PTPHandle = 0 Or PTPFunctions.PTPPassword.Length = 0 Then
             DisplayStatus("Not logged in.", "warning")
@@ -121,7 +121,7 @@ Partial Public Class MainForm
 #Region " ToolStrip Sync Handlers "
 
     Private Sub ToolStripSync_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripSync.Click
-        Util.MyTrace(3, "")
+        Util.MyTrace(TraceLevel.Info, "")
         If Not GlobalLock.WaitOne(1, False) Then Exit Sub
         Try
             If PTPFunctions.PTPHandle = 0 Or PTPFunctions.PTPPassword.Length = 0 Then Throw New ProgramException("Not logged in.")
@@ -155,7 +155,7 @@ Partial Public Class MainForm
     ''' the two methods matching.
     ''' </summary>
     Private Sub SetDownloadMode()
-        Util.MyTrace(3, "")
+        Util.MyTrace(TraceLevel.Info, "")
         FileListBox.Enabled = False
         ProcessingListBox.Enabled = False
         ToolStrip.Enabled = False
@@ -172,7 +172,7 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub ResetDownloadMode()
-        Util.MyTrace(3, "")
+        Util.MyTrace(TraceLevel.Info, "")
         FileListBox.Enabled = True
         ProcessingListBox.Enabled = True
         ToolStrip.Enabled = True
@@ -188,7 +188,7 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub DownloadCancelButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DownloadCancelButton.Click
-        Util.MyTrace(3, "")
+        Util.MyTrace(TraceLevel.Info, "")
         SyncAccessObject = Nothing
         ResetDownloadMode()
         RefreshContactList(PTPContacts)
@@ -201,7 +201,7 @@ Partial Public Class MainForm
     ''' sync click replaces it.
     ''' </summary>
     Private Sub DownloadButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DownloadButton.Click
-        Util.MyTrace(3, "")
+        Util.MyTrace(TraceLevel.Info, "")
         If Not GlobalLock.WaitOne(1, False) Then Exit Sub
         Try
             If PTPFunctions.PTPHandle = 0 Or PTPFunctions.PTPPassword.Length = 0 Then Throw New ProgramException("Not logged in.")
@@ -251,7 +251,7 @@ Partial Public Class MainForm
 #Region " Help UI Event Handlers "
 
     Private Sub HelpMenuPurchase_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles HelpMenuPurchase.Click
-        Util.MyTrace(3, "")
+        Util.MyTrace(TraceLevel.Info, "")
         If Not GlobalLock.WaitOne(1, False) Then Exit Sub
         Try
             DisplayStatus("Opening " & DistribWebLicense & "...", "working")
@@ -269,7 +269,7 @@ Partial Public Class MainForm
             ProcessInfo.UseShellExecute = True
             ' Only the length of the target is traced, so the user ID in the query is not written
             ' to the trace.
-            Util.MyTrace(4, ProcessInfo.FileName.Length.ToString)
+            Util.MyTrace(TraceLevel.Verbose, ProcessInfo.FileName.Length.ToString)
             Process.Start(ProcessInfo)
             DisplayStatus("Done.", "")
         Finally
@@ -289,8 +289,8 @@ Partial Public Class MainForm
         ' Outlook's temp folder is never recorded, either in the history or in the
         ' recent-directories menu.
         If Util.DirectoriesEqual(Path, CStr(OutLookTempPath)) Then Exit Sub
-        Util.MyTrace(3, CStr(OutLookTempPath))
-        Util.MyTrace(3, Path)
+        Util.MyTrace(TraceLevel.Info, CStr(OutLookTempPath))
+        Util.MyTrace(TraceLevel.Info, Path)
 
         ' Theory of operation: User can click backwards and forewards through the working directory history
         ' list by clicking on the toolstrip left and right arrows.  He can also load directories into the
@@ -335,7 +335,7 @@ Partial Public Class MainForm
         ' Disable Next or Prev directory toolstrip button when we are at the beginning or end of the list of recent 
         ' directories in this session
 
-        Util.MyTrace(4, "")
+        Util.MyTrace(TraceLevel.Verbose, "")
         ' The Prev and Next handlers do no bounds checks. They stay within 1 to Count only because
         ' these buttons are disabled at index 1 and at Count.
         If WorkingDirHistoryIndex = 1 Then
@@ -351,13 +351,13 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub ToolStripWorkingDirPrev_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripWorkingDirPrev.Click
-        Util.MyTrace(4, "")
+        Util.MyTrace(TraceLevel.Verbose, "")
         WorkingDirHistoryIndex -= 1
         WorkingPath = DisplayWorkingDirectory(CStr(WorkingDirHistory.Item(WorkingDirHistoryIndex)), True)
     End Sub
 
     Private Sub ToolStripWorkingDirNext_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripWorkingDirNext.Click
-        Util.MyTrace(4, "")
+        Util.MyTrace(TraceLevel.Verbose, "")
         WorkingDirHistoryIndex += 1
         WorkingPath = DisplayWorkingDirectory(CStr(WorkingDirHistory.Item(WorkingDirHistoryIndex)), True)
     End Sub
@@ -368,7 +368,7 @@ Partial Public Class MainForm
         Dim DropInfoStream As MemoryStream
         Dim FileList As New StringCollection
 
-        Util.MyTrace(3, "")
+        Util.MyTrace(TraceLevel.Info, "")
         If Not GlobalLock.WaitOne(1, False) Then Exit Sub
         Try
 
@@ -377,7 +377,7 @@ Partial Public Class MainForm
             Formats = Clipboard.GetDataObject().GetFormats()
             For Each Format In Formats
                 Dim FormatData As Object = Clipboard.GetData(Format)
-                If FormatData IsNot Nothing Then Util.MyTrace(4, Format & ": " & FormatData.GetType.FullName)
+                If FormatData IsNot Nothing Then Util.MyTrace(TraceLevel.Verbose, Format & ": " & FormatData.GetType.FullName)
             Next
 
             ' Capture and set the drop effect being passed in via the clipboard (cut or copy)
@@ -410,10 +410,10 @@ Partial Public Class MainForm
                 ' kept, and "Done." is still shown.
                 For Each ThisItem As String In FileList
                     If DropEffect = DragDropEffects.Move Then
-                        Util.MyTrace(4, "Move " & ThisItem & " to " & WorkingPath & "\" & Path.GetFileName(ThisItem))
+                        Util.MyTrace(TraceLevel.Verbose, "Move " & ThisItem & " to " & WorkingPath & "\" & Path.GetFileName(ThisItem))
                         My.Computer.FileSystem.MoveFile(ThisItem, WorkingPath & "\" & Path.GetFileName(ThisItem), Microsoft.VisualBasic.FileIO.UIOption.AllDialogs)
                     Else
-                        Util.MyTrace(4, "Copy " & ThisItem & " to " & WorkingPath & "\" & Path.GetFileName(ThisItem))
+                        Util.MyTrace(TraceLevel.Verbose, "Copy " & ThisItem & " to " & WorkingPath & "\" & Path.GetFileName(ThisItem))
                         ' Mono's My.Computer.FileSystem.CopyFile with a UIOption copies a folder.
                         FileIO.FileSystem.CopyFile(ThisItem, WorkingPath & "\" & Path.GetFileName(ThisItem), Microsoft.VisualBasic.FileIO.UIOption.AllDialogs)
                     End If
@@ -435,7 +435,7 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub FileMenuRecentDirectoriesDirectory_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        Util.MyTrace(3, CType(sender, ToolStripItem).Text)
+        Util.MyTrace(TraceLevel.Info, CType(sender, ToolStripItem).Text)
         WorkingPath = DisplayWorkingDirectory(CType(sender, ToolStripItem).Text, False)
     End Sub
 
@@ -444,7 +444,7 @@ Partial Public Class MainForm
 #Region " ToolStrip Event Handlers "
 
     Private Sub ToolStripHome_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripHome.Click
-        Util.MyTrace(4, "")
+        Util.MyTrace(TraceLevel.Verbose, "")
         WorkingPath = DisplayWorkingDirectory(My.Settings.HomePath, False)
     End Sub
 
@@ -509,7 +509,7 @@ Partial Public Class MainForm
             ' Execute only when running on the UI thread
 
             If VaultFileName.Length = 0 Then VaultFileName = VaultPath & "\Vault.ptpv" ' If the filename is not passed in, default to the user's vault file
-            Util.MyTrace(4, "vaultmode=" & VaultMode.ToString & ",vaultopen=" & VaultOpen.ToString & ",file=" & VaultFileName)
+            Util.MyTrace(TraceLevel.Verbose, "vaultmode=" & VaultMode.ToString & ",vaultopen=" & VaultOpen.ToString & ",file=" & VaultFileName)
             ' A PTPz listing replaces the panel's label, font and colour. They are restored before
             ' either branch runs, so the open branch saves the normal values and not the
             ' listing's.
@@ -589,7 +589,7 @@ Partial Public Class MainForm
 
         ' Load the processing listbox with the current data vault contents
 
-        Util.MyTrace(3, "")
+        Util.MyTrace(TraceLevel.Info, "")
         If ProcessingListBox.InvokeRequired Then
             DisplayVaultDelegate = New _DisplayVault(AddressOf DisplayVault)
             Invoke(DisplayVaultDelegate, New Object() {SuppressFileCount})
@@ -615,7 +615,7 @@ Partial Public Class MainForm
 
         ' Add a file stored in the User Vault to the processing list
 
-        Util.MyTrace(3, VaultEntry.Name)
+        Util.MyTrace(TraceLevel.Info, VaultEntry.Name)
         ListItem = ProcessingListBox.Items.Add(VaultEntry.Name)
         ListItem.ImageKey = GetFileIcon(VaultEntry.Name, ProcessingListBox, False, False, False)
 
@@ -677,7 +677,7 @@ Partial Public Class MainForm
         ' already in the vault (i.e., OpenVault) then OpenVault processing will occur in addition to the file
         ' add
 
-        Util.MyTrace(3, "")
+        Util.MyTrace(TraceLevel.Info, "")
         If Not GlobalLock.WaitOne(1, False) Then Exit Sub
         DisplayStatus("Processing files && folders...", "working")
         ' This thread already holds GlobalLock here. A Mutex can be taken again by the thread that
@@ -713,7 +713,7 @@ Partial Public Class MainForm
                             ' next item is processed.
                             My.Computer.FileSystem.DeleteDirectory(DirInfo.FullName, Microsoft.VisualBasic.FileIO.DeleteDirectoryOption.DeleteAllContents)
                         Catch ex As Exception
-                            Util.MyTrace(1, ex.ToString)
+                            Util.MyTrace(TraceLevel.Error, ex.ToString)
                         End Try
                     End If
                 Else
@@ -733,7 +733,7 @@ Partial Public Class MainForm
                             Try
                                 My.Computer.FileSystem.DeleteFile(CStr(LV.Tag + "\" + LV.Text))
                             Catch ex As Exception
-                                Util.MyTrace(1, ex.ToString)
+                                Util.MyTrace(TraceLevel.Error, ex.ToString)
                             End Try
                         End If
                     Else
@@ -764,7 +764,7 @@ Partial Public Class MainForm
 
         ' Add the folder contents to the data vault recursively
 
-        Util.MyTrace(3, Folder.FullName)
+        Util.MyTrace(TraceLevel.Info, Folder.FullName)
         Dim SubFolderList() As System.IO.DirectoryInfo = Folder.GetDirectories
         For Each SubFolder As System.IO.DirectoryInfo In SubFolderList
             VaultRecurseFolder(SubFolder)

@@ -17,7 +17,7 @@ Partial Public Class MainForm
     Private Sub MainForm_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' The form stays minimized behind the splash until Init restores it.
         Me.WindowState = FormWindowState.Minimized
-        MyTrace(3, "")
+        MyTrace(TraceLevel.Info, "")
         ToolStrip.ImageList = SmallImageList
         If My.Settings.SaveLocation AndAlso My.Settings.SavedLocation <> Nothing Then
             Me.Location = My.Settings.SavedLocation
@@ -51,7 +51,7 @@ Partial Public Class MainForm
     End Sub
 
     Friend Sub Init()
-        MyTrace(3, "")
+        MyTrace(TraceLevel.Info, "")
         ' Init marks the end of the splash phase.
         Splash = Nothing
         ' A nonzero Count converts to True.
@@ -135,7 +135,7 @@ Partial Public Class MainForm
     ''' An empty Text means not logged in. The caption is rebuilt from scratch on every call.
     ''' </summary>
     Public Sub ChangeCaption(Optional ByVal Text As String = "")
-        MyTrace(3, Text)
+        MyTrace(TraceLevel.Info, Text)
         Me.Text = AssemblyTitle(True) & Chr(32) & AssemblyInfoVersion()
 
         If Text.Length Then
@@ -242,11 +242,11 @@ Partial Public Class MainForm
                 End If
                 Me.Text &= " - " & Text
             End If
-            MyTrace(3, "fl=" & FullLicense.ToString & ",mo=" & MaxOperations.ToString & ",ptpro=" & PTPro.ToString & ",ro=" & RemainingOperations.ToString)
+            MyTrace(TraceLevel.Info, "fl=" & FullLicense.ToString & ",mo=" & MaxOperations.ToString & ",ptpro=" & PTPro.ToString & ",ro=" & RemainingOperations.ToString)
         Else
             Me.Text &= " - Not Logged In"
         End If
-        MyTrace(3, Me.Text)
+        MyTrace(TraceLevel.Info, Me.Text)
     End Sub
 
     Public Sub DisplayStatus(ByVal MsgObj As Object, Optional ByVal ImageKey As String = "")
@@ -271,10 +271,10 @@ Partial Public Class MainForm
                     ImageKey = "error"
                 End If
             End If
-            MyTrace(3, MsgObj.ToString & ",imagekey=" & ImageKey)
+            MyTrace(TraceLevel.Info, MsgObj.ToString & ",imagekey=" & ImageKey)
         Else
             Msg = CStr(MsgObj)
-            MyTrace(3, Msg & ",imagekey=" & ImageKey)
+            MyTrace(TraceLevel.Info, Msg & ",imagekey=" & ImageKey)
         End If
         ' In CLI mode the message goes to the console only, and no form state changes.
         If CLIMode Then
@@ -349,7 +349,7 @@ Partial Public Class MainForm
         ' timeout disables it.
         If My.Settings.InactivityTimeOut AndAlso PTPHandle AndAlso PTPPassword.Length AndAlso (Not My.Settings.ShareContacts) Then
             InactivityCounter += 1
-            MyTrace(3, "inactcounter=" & InactivityCounter.ToString)
+            MyTrace(TraceLevel.Info, "inactcounter=" & InactivityCounter.ToString)
             ' The counter counts timer ticks, so this assumes one tick per second. With
             ' InactivityTimeOut = 5 the logout happens on tick 301. Any key press in the form
             ' resets the counter to zero.
@@ -368,7 +368,7 @@ Partial Public Class MainForm
 
 
     Private Sub MainForm_FormClosing(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
-        MyTrace(3, "")
+        MyTrace(TraceLevel.Info, "")
         ' Not asked during Windows shutdown. Answering No discards unsaved changes and restores
         ' DecryptToWD to its saved value.
         If SettingsChanged AndAlso e.CloseReason <> CloseReason.WindowsShutDown Then
@@ -389,7 +389,7 @@ Partial Public Class MainForm
 
     Private Sub HelpMenuAbout_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles HelpMenuAbout.Click
         Dim AboutForm As New About
-        MyTrace(3, "")
+        MyTrace(TraceLevel.Info, "")
         AboutForm.Show()
     End Sub
 
@@ -410,18 +410,18 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub FormHelp()
-        MyTrace(3, "")
+        MyTrace(TraceLevel.Info, "")
         Help.ShowHelp(Me, HelpPath(), HelpNavigator.Topic, Me.Name & ".htm")
     End Sub
 
     Private Sub HelpContents_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles HelpMenuContents.Click, ToolStripHelp.Click
-        MyTrace(3, "")
+        MyTrace(TraceLevel.Info, "")
         Help.ShowHelp(Me, HelpPath(), HelpNavigator.TableOfContents)
     End Sub
 
 
     Private Sub Print_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FileMenuPrint.Click, ToolStripPrintScreen.Click
-        MyTrace(3, "")
+        MyTrace(TraceLevel.Info, "")
         ' A click arriving while another operation holds the lock is dropped instead of queued.
         ' Finally always releases the lock, including on an Exit Sub inside the Try.
         If Not GlobalLock.WaitOne(1, False) Then
@@ -438,7 +438,7 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub FileMenuPrinterSetup_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FileMenuPrinterSetup.Click
-        MyTrace(3, "")
+        MyTrace(TraceLevel.Info, "")
         PageSetupDialog.Document = PrintScreenDocument
         PageSetupDialog.ShowDialog()
         FileMenuPrint.Text = FileMenuPrintCaption & " (" & PrintScreenDocument.PrinterSettings.PrinterName & ")"
@@ -446,7 +446,7 @@ Partial Public Class MainForm
 
     Private Sub Settings_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SettingsMenuSettings.Click, ToolStripSettings.Click
         Dim SettingsForm As New SettingsForm
-        MyTrace(3, "")
+        MyTrace(TraceLevel.Info, "")
         If Not GlobalLock.WaitOne(1, False) Then
             SettingsForm.Dispose()
             Exit Sub
@@ -469,7 +469,7 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub SettingsMenuSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SettingsMenuSave.Click
-        MyTrace(3, "")
+        MyTrace(TraceLevel.Info, "")
         SaveSettings()
         SettingsChanged = False
         DisplayStatus("Settings have been saved...")
@@ -492,7 +492,7 @@ Partial Public Class MainForm
     ''' </summary>
     Friend Function DoLogin(Optional ByVal StartAutoActionTimer As Object = True) As Boolean
         Dim LoginForm As New LoginForm
-        MyTrace(3, "")
+        MyTrace(TraceLevel.Info, "")
         ' Shown first so the status is accurate if the dialog is cancelled.
         DisplayStatus("Not logged in.", "warning")
         If CLIMode Then

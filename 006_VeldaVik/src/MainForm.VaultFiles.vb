@@ -24,7 +24,7 @@ Partial Public Class MainForm
         Dim fsize As Integer
         If Path.EndsWith("\") Then Path = Path.TrimEnd("\")
         FilePath = Path & "\" & FileName
-        MyTrace(4, FileName)
+        MyTrace(TraceLevel.Verbose, FileName)
         If Not Util.ByteCheckFileName(FileName) Then
             DisplayStatus("File name contains unsupported characters, cannot process.", MsgType.error)
             Return False
@@ -95,7 +95,7 @@ Partial Public Class MainForm
     End Function
 
     Private Sub RemoveFileFromVault(ByVal FileName As String, ByVal Path As String)
-        MyTrace(4, Path & "\" & FileName)
+        MyTrace(TraceLevel.Verbose, Path & "\" & FileName)
         If Not Main.GlobalLock.WaitOne(1, False) Then Exit Sub
         StartProgressBar("Removing:" & vbNewLine & FileName, "working")
         Try
@@ -120,7 +120,7 @@ Partial Public Class MainForm
         Dim CtcID As Integer
 
 
-        MyTrace(4, Path & "," & FileName)
+        MyTrace(TraceLevel.Verbose, Path & "," & FileName)
         Try
             FileEntry = Main.VaultFile.GetEntry(FileName)
             If FileEntry Is Nothing Then Throw New ProgramException("File not found")

@@ -13,7 +13,7 @@ Partial Public Class MainForm
     ''' Main.NewVersionNotice is set for the status timer to show.
     ''' </summary>
     Friend Sub CheckVersionNoWait()
-        MyTrace(3, DownloadUrl)
+        MyTrace(TraceLevel.Info, DownloadUrl)
         Threading.ThreadPool.QueueUserWorkItem(AddressOf CheckVersion)
     End Sub
 
@@ -29,7 +29,7 @@ Partial Public Class MainForm
             Next
             If Newest > Version.Parse(AssemblyInfoVersion()) Then NewVersionNotice = " - Version " & Newest.ToString & " available"
         Catch ex As Exception
-            MyTrace(3, ex.Message)
+            MyTrace(TraceLevel.Info, ex.Message)
         End Try
     End Sub
 
@@ -44,7 +44,7 @@ Partial Public Class MainForm
     ''' user's); the files are wiped with DecryptPath at logout or exit.
     ''' </summary>
     Friend Sub DecryptPTX(ByVal TargetList As String)
-        MyTrace(3, TargetList)
+        MyTrace(TraceLevel.Info, TargetList)
         If Not GlobalLock.WaitOne(1, False) Then Exit Sub
         Try
             For Each PtxFile As String In TargetList.Split("|"c)

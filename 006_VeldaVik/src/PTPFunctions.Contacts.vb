@@ -21,13 +21,13 @@ Partial Module PTPFunctions
         Dim Saved As New List(Of Contact)
         Dim Serializer As New Xml.Serialization.XmlSerializer(GetType(Contact))
 
-        MyTrace(3, "")
+        MyTrace(TraceLevel.Info, "")
         If My.Settings.ContactXML IsNot Nothing Then
             For Each ContactXML As String In My.Settings.ContactXML
                 Try
                     Saved.Add(CType(Serializer.Deserialize(New IO.StringReader(ContactXML)), Contact))
                 Catch ex As Exception
-                    MyTrace(2, ex.Message)
+                    MyTrace(TraceLevel.Warning, ex.Message)
                 End Try
             Next
         End If
@@ -53,7 +53,7 @@ Partial Module PTPFunctions
             End If
             If Index = 0 Then OwnerContact = Contact
             PTPContacts.Add(Contact)
-            MyTrace(4, Contact.ToString)
+            MyTrace(TraceLevel.Verbose, Contact.ToString)
         Next
         PTPContacts.AddRange(Saved.FindAll(Function(Item) Item.UserCreated AndAlso Item.IDType = Contact.ContactIDType.NotInitialized))
         Return 0
@@ -63,7 +63,7 @@ Partial Module PTPFunctions
     ''' The contact with this index, UserID, e-mail address or (Pro) tag; Nothing if none.
     ''' </summary>
     Public Function GetContact(ByVal ContactID As String) As Contact
-        MyTrace(3, ContactID)
+        MyTrace(TraceLevel.Info, ContactID)
         Return PTPContacts.Find(AddressOf New ContactIDPredicate(ContactID).FindContact)
     End Function
 

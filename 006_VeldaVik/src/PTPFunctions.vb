@@ -157,7 +157,7 @@ Partial Module PTPFunctions
         Dim MessageBuffer(512) As Byte
         Dim MessageBuffer2(512) As Byte
 
-        Util.MyTrace(3, ErrorNumber.ToString)
+        Util.MyTrace(TraceLevel.Info, ErrorNumber.ToString)
         ' These four codes get fixed wording and never query the library, so they work even when
         ' the handle is not usable.
         Select Case ErrorNumber
@@ -180,7 +180,7 @@ Partial Module PTPFunctions
         If ErrorNumber = 38 Or ErrorNumber > 99 Then
             MessageString = PTPGetErrorMessage(Handle, MessageBuffer2, MessageBuffer2.Length, 99)
             If MessageString = 0 Then
-                MyTrace(1, "(" & ErrorNumber.ToString & ") " & Util.Byte2String(MessageBuffer) & ".|" & Util.Byte2String(MessageBuffer2).Replace(vbCrLf, " ") & ".")
+                MyTrace(TraceLevel.Error, "(" & ErrorNumber.ToString & ") " & Util.Byte2String(MessageBuffer) & ".|" & Util.Byte2String(MessageBuffer2).Replace(vbCrLf, " ") & ".")
                 Select Case ErrorNumber
                     Case 127
                         Return "(127) Contact Verification error.|" & vbCrLf & vbCrLf _
@@ -210,13 +210,13 @@ Partial Module PTPFunctions
         Dim StartIndex As Integer
         Dim EndIndex As Integer
 
-        MyTrace(3, MessageText)
+        MyTrace(TraceLevel.Info, MessageText)
         ' The name is the text between the first "Details. " and the last "InBox.ptp". If
         ' "Details. " is absent, IndexOf gives -1 and the start becomes 8. If "InBox.ptp" is
         ' absent, the length is negative and Substring throws.
         StartIndex = MessageText.IndexOf("Details. ") + "Details. ".Length
         EndIndex = MessageText.LastIndexOf("InBox.ptp")
-        MyTrace(3, "si=" & StartIndex.ToString & ",ei=" & EndIndex.ToString)
+        MyTrace(TraceLevel.Info, "si=" & StartIndex.ToString & ",ei=" & EndIndex.ToString)
         Return (MessageText.Substring(StartIndex, EndIndex - StartIndex)).Trim
     End Function
 
@@ -227,13 +227,13 @@ Partial Module PTPFunctions
         Dim ReturnValue As Integer
         Dim ErrorMessage As String
 
-        Util.MyTrace(3, "")
+        Util.MyTrace(TraceLevel.Info, "")
         ' Opening with an empty password skips both the password check and the contact load in
         ' OpenDataBase.
         If PTPHandle = 0 Then OpenDataBase("")
         ReturnValue = PTPRegistrationStatus(PTPHandle, Status)
         If ReturnValue <> 0 Then Throw New ProgramException(DLLErrorMessage(PTPHandle, ReturnValue), ReturnValue)
-        Util.MyTrace(3, "=" & Status.ToString)
+        Util.MyTrace(TraceLevel.Info, "=" & Status.ToString)
         ' The common ID upgrade runs once, only for status 1 while the DLL229Upgrade setting is
         ' set. The setting is cleared only after success, so a failed upgrade closes the database
         ' and is tried again on the next call.
@@ -258,7 +258,7 @@ Partial Module PTPFunctions
         Dim ErrorMessage As String
 
         ReturnValue = PTPFreeOpsOverride(PTPHandle, 1732959871)
-        Util.MyTrace(3, "")
+        Util.MyTrace(TraceLevel.Info, "")
         If ReturnValue <> 0 Then
             ErrorMessage = DLLErrorMessage(PTPHandle, ReturnValue)
             CloseDataBase()
@@ -275,7 +275,7 @@ Partial Module PTPFunctions
         Dim ThisFile As System.IO.FileStream
         Dim Buffer(MAXBUFFER) As Byte
 
-        MyTrace(3, FileName)
+        MyTrace(TraceLevel.Info, FileName)
         CloseDataBase()
         Main.MainForm.ToolStripLogout.Enabled = False
         ' Only files are collected, so empty subfolders of Data.ptp are not archived.
@@ -295,7 +295,7 @@ Partial Module PTPFunctions
                          " UTC")
         End With
         For Index = 0 To Filenames.Count - 1
-            MyTrace(4, "zipping: " & Filenames(Index))
+            MyTrace(TraceLevel.Verbose, "zipping: " & Filenames(Index))
             ThisFile = System.IO.File.OpenRead(Filenames(Index))
             ' The entry name is the full path of the source file. ImportDatabase depends on
             ' "Data.ptp" appearing in it to rebuild the target path.
@@ -324,7 +324,7 @@ Partial Module PTPFunctions
         Dim Count As Integer
         Dim DataFolder As String
 
-        MyTrace(3, FileName)
+        MyTrace(TraceLevel.Info, FileName)
 
         ' The database is closed first; this also saves contacts and clears PTPHandle, so later
         ' calls reopen it.
@@ -348,12 +348,12 @@ Partial Module PTPFunctions
             ' Entries whose resolved path leaves the Data.ptp folder, for example through "..",
             ' are skipped rather than written.
             If Not EntryFileName.StartsWith(DataFolder, StringComparison.OrdinalIgnoreCase) Then
-                MyTrace(1, "skipping: " & ZipEntry.Name)
+                MyTrace(TraceLevel.Error, "skipping: " & ZipEntry.Name)
                 ZipEntry = ThisUnzipFile.GetNextEntry
                 Continue Do
             End If
 
-            MyTrace(4, "unzipping: " & EntryFileName)
+            MyTrace(TraceLevel.Verbose, "unzipping: " & EntryFileName)
             OutStream = New System.IO.FileStream(EntryFileName, IO.FileMode.Create)
             Do
                 Count = ThisUnzipFile.Read(Buffer, 0, Buffer.Length)
@@ -381,7 +381,7 @@ Partial Module PTPFunctions
         Dim ArgumentCount As Integer
         Dim Delimeter() As Char = {"="}
 
-        MyTrace(3, "")
+        MyTrace(TraceLevel.Info, "")
         For Index = 0 To UBound(Arguments)
             'NOTE:
             'using the "/" for command line keywords means that commands cannot use file paths as arguments
@@ -470,7 +470,7 @@ Partial Module PTPFunctions
 
     Public Sub ParseDBPath(ByVal ParsedCommand() As String)
         Dim Path As String
-        MyTrace(3, StringArray2String(ParsedCommand))
+        MyTrace(TraceLevel.Info, StringArray2String(ParsedCommand))
         ' Surrounding double quotes are stripped and a trailing "\" is added. The folder must
         ' already hold data.ptp\interlock.ptp\identitycertificate.bin. Without "=value",
         ' ParsedCommand(1) raises IndexOutOfRangeException rather than ProgramException.
@@ -487,7 +487,7 @@ Partial Module PTPFunctions
 
     Public Sub ParseWorkingPath(ByVal ParsedCommand() As String)
         Dim Path As String
-        MyTrace(3, StringArray2String(ParsedCommand))
+        MyTrace(TraceLevel.Info, StringArray2String(ParsedCommand))
         Path = ParsedCommand(1).Trim(Chr(34))
         If Not Path.EndsWith("\") Then Path &= "\"
         If Not My.Computer.FileSystem.DirectoryExists(Path) Then
@@ -498,7 +498,7 @@ Partial Module PTPFunctions
     End Sub
 
     Public Sub SetAutoAction(ByVal ParsedCommand() As String, Optional ByVal HasParameter As Boolean = True)
-        MyTrace(3, StringArray2String(ParsedCommand))
+        MyTrace(TraceLevel.Info, StringArray2String(ParsedCommand))
         Try
             ' Trim removes "/" from both ends, for example "/decrypt" becomes "decrypt".
             ' ParsedCommand(0) always exists after Split, so the error message below can name the
@@ -539,7 +539,7 @@ Partial Module PTPFunctions
         Dim ReturnValue As Integer
         Dim ErrorMessage As String
 
-        MyTrace(3, DataBasePath)
+        MyTrace(TraceLevel.Info, DataBasePath)
 
         'close the current database
         CloseDataBase()
@@ -579,11 +579,11 @@ Partial Module PTPFunctions
     Public Function GetProductOptionCode() As Integer
         Dim ReturnValue As Integer
 
-        MyTrace(3, "")
+        MyTrace(TraceLevel.Info, "")
         ' The ByRef Integer is copied back into the enum variable. The return code is handed to
         ' the caller unchecked here.
         ReturnValue = PTPProductOptionCode(PTPHandle, ProductOptionCode)
-        MyTrace(3, "ProductCodeRaw=" & ProductOptionCode.ToString)
+        MyTrace(TraceLevel.Info, "ProductCodeRaw=" & ProductOptionCode.ToString)
         ' The raw code is kept before it is folded into one of the editions below.
         OriginalProductOptionCode = ProductOptionCode
         ' The mapping is: Administrator (6) to Standard, CommonIdAdministrator (4) to Pro, Vault
@@ -597,7 +597,7 @@ Partial Module PTPFunctions
         ElseIf ProductOptionCode < -1 Or ProductOptionCode > ProductOptionCodes.VaultEdition Then
             ProductOptionCode = ProductOptionCodes.FreeEdition
         End If
-        MyTrace(3, "ProductCodeAdjusted=" & ProductOptionCode.ToString)
+        MyTrace(TraceLevel.Info, "ProductCodeAdjusted=" & ProductOptionCode.ToString)
         ' This is set on every call, regardless of the edition.
         Main.VaultEnabled = True        'always make vault available
         Return ReturnValue
@@ -612,7 +612,7 @@ Partial Module PTPFunctions
         Dim AsyncOpen As AsyncOpenDataBase
         Dim AsyncResult As IAsyncResult
 
-        MyTrace(3, "")
+        MyTrace(TraceLevel.Info, "")
         AsyncOpen = AddressOf OpenDataBase
         AsyncResult = AsyncOpen.BeginInvoke(Password, Nothing, Nothing)
         Do Until AsyncResult.IsCompleted
@@ -629,7 +629,7 @@ Partial Module PTPFunctions
     ''' </summary>
     Public Sub CloseDataBase()
 
-        MyTrace(3, "")
+        MyTrace(TraceLevel.Info, "")
         'if there is no currently open data base, or clear contact records and proceed
         If PTPHandle = 0 Then Exit Sub
         ' Contacts are saved while PTPHandle is still set, before the handle is released.
@@ -646,7 +646,7 @@ Partial Module PTPFunctions
         Dim AboutBuffer(501) As Byte
         Dim ReturnValue As Integer
 
-        MyTrace(3, "")
+        MyTrace(TraceLevel.Info, "")
         ' OpenDataBase itself calls AboutMessage once the handle is set, so this reopen does not
         ' repeat. Errors are returned as text, not thrown.
         If PTPHandle = 0 Then OpenDataBase(PTPPassword)
@@ -654,7 +654,7 @@ Partial Module PTPFunctions
         If ReturnValue <> 0 Then
             Return DLLErrorMessage(PTPHandle, ReturnValue)
         Else
-            MyTrace(3, Util.Byte2String(AboutBuffer))
+            MyTrace(TraceLevel.Info, Util.Byte2String(AboutBuffer))
             Return Util.Byte2String(AboutBuffer)
         End If
     End Function
@@ -664,7 +664,7 @@ Partial Module PTPFunctions
 #Region " password routines "
 
     Public Sub SetPassword(ByVal ParsedCommand() As String)
-        MyTrace(3, ParsedCommand(0))
+        MyTrace(TraceLevel.Info, ParsedCommand(0))
         ' A length of 2 means the argument had an "=". Everything after the first "=" is taken as
         ' the password.
         If ParsedCommand.Length <> 2 Then Throw New ProgramException("Password missing.")
@@ -674,14 +674,14 @@ Partial Module PTPFunctions
     End Sub
 
     Public Sub SetSelfDecryptPassword(ByVal ParsedCommand() As String)
-        MyTrace(3, ParsedCommand(0))
+        MyTrace(TraceLevel.Info, ParsedCommand(0))
         If ParsedCommand.Length <> 2 Then Throw New ProgramException("Password missing.")
         SelfDecryptPassword = ParsedCommand(1)
         Debug.WriteLine("sdpw=" & EncryptString(SelfDecryptPassword))
     End Sub
 
     Public Sub SetTargetFile(ByVal ParsedCommand() As String)
-        MyTrace(3, StringArray2String(ParsedCommand))
+        MyTrace(TraceLevel.Info, StringArray2String(ParsedCommand))
         If ParsedCommand.Length <> 2 Then Throw New ProgramException("Target file missing.")
         ' Only the file name without its last extension is kept, so "C:\in\report.txt.ptp" becomes
         ' "report.txt".
@@ -690,7 +690,7 @@ Partial Module PTPFunctions
     End Sub
 
     Public Sub SetListFormat(ByVal ParsedCommand() As String)
-        MyTrace(3, StringArray2String(ParsedCommand))
+        MyTrace(TraceLevel.Info, StringArray2String(ParsedCommand))
         If ParsedCommand.Length <> 2 Then Throw New ProgramException("Format value missing.")
         Try
             CLIFormat = Integer.Parse(ParsedCommand(1))
@@ -703,28 +703,28 @@ Partial Module PTPFunctions
     End Sub
 
     Public Sub SetDecryptFilter(ByVal ParsedCommand() As String)
-        MyTrace(3, StringArray2String(ParsedCommand))
+        MyTrace(TraceLevel.Info, StringArray2String(ParsedCommand))
         If ParsedCommand.Length <> 2 Then Throw New ProgramException("File selection missing.")
         CLIDecryptFilter = ParsedCommand(1)
         Debug.WriteLine("sel=" & CLIDecryptFilter)
     End Sub
 
     Public Sub SetExcludeFilter(ByVal ParsedCommand() As String)
-        MyTrace(3, StringArray2String(ParsedCommand))
+        MyTrace(TraceLevel.Info, StringArray2String(ParsedCommand))
         If ParsedCommand.Length <> 2 Then Throw New ProgramException("File exclude selection missing.")
         CLIExcludeFilter = ParsedCommand(1)
         Debug.WriteLine("exc=" & CLIExcludeFilter)
     End Sub
 
     Public Sub SetSigningPassword(ByVal ParsedCommand() As String)
-        MyTrace(3, ParsedCommand(0))
+        MyTrace(TraceLevel.Info, ParsedCommand(0))
         If ParsedCommand.Length <> 2 Then Throw New ProgramException("Password missing.")
         My.Settings.SigningPassPhrase = ParsedCommand(1)
         Debug.WriteLine("snpw=" & EncryptString(My.Settings.SigningPassPhrase))
     End Sub
 
     Public Sub SetEncryptionMethod(ByVal ParsedCommand() As String)
-        MyTrace(3, StringArray2String(ParsedCommand))
+        MyTrace(TraceLevel.Info, StringArray2String(ParsedCommand))
         If ParsedCommand.Length <> 2 Then Throw New ProgramException("Encryption method missing.")
         ' Option Compare Text makes these checks case-insensitive, so "aes" is accepted and stored
         ' as typed. The Select in the String overload also matches it, for the same reason.
@@ -736,7 +736,7 @@ Partial Module PTPFunctions
     End Sub
 
     Public Sub SetSecurePassword(ByVal ParsedCommand() As String)
-        MyTrace(3, StringArray2String(ParsedCommand))
+        MyTrace(TraceLevel.Info, StringArray2String(ParsedCommand))
         If ParsedCommand.Length <> 2 Then Throw New ProgramException("Password missing.")
         ' The value is passed through DecryptString before use, and ManageStartLink runs
         ' afterwards.
@@ -750,7 +750,7 @@ Partial Module PTPFunctions
     Public Sub ChangePassword(ByVal Password As String)
         Dim ReturnValue As Integer
 
-        MyTrace(3, "")
+        MyTrace(TraceLevel.Info, "")
         If PTPHandle = 0 Then OpenDataBase(PTPPassword)
         ReturnValue = PTPChangePassword(PTPHandle, String2Byte(Password))
         If ReturnValue <> 0 Then Throw New ProgramException(DLLErrorMessage(PTPHandle, ReturnValue), ReturnValue)
@@ -765,7 +765,7 @@ Partial Module PTPFunctions
         Dim AsyncJob As AsyncChangePassword
         Dim AsyncResult As IAsyncResult
 
-        MyTrace(3, "")
+        MyTrace(TraceLevel.Info, "")
         AsyncJob = AddressOf ChangePassword
         AsyncResult = AsyncJob.BeginInvoke(Password, Nothing, Nothing)
         Do Until AsyncResult.IsCompleted
@@ -785,7 +785,7 @@ Partial Module PTPFunctions
     Public Sub DeleteContact(Optional ByVal UserID As String = "")
         Dim ReturnValue As Integer
 
-        MyTrace(3, UserID)
+        MyTrace(TraceLevel.Info, UserID)
         If PTPHandle = 0 Then OpenDataBase(PTPPassword)
         ReturnValue = PTPDeleteContact(PTPHandle, String2Byte(UserID))
         If ReturnValue <> 0 Then Throw New ProgramException(DLLErrorMessage(PTPHandle, ReturnValue), ReturnValue)
@@ -797,7 +797,7 @@ Partial Module PTPFunctions
     Public Sub RegisterFull(ByVal UserID As String, ByVal Password As String, ByVal RegCode As String, ByVal SetupCode As String)
         Dim ReturnValue As Integer
 
-        MyTrace(3, UserID & "," & RegCode & "," & SetupCode)
+        MyTrace(TraceLevel.Info, UserID & "," & RegCode & "," & SetupCode)
         If PTPHandle = 0 Then OpenDataBase(PTPPassword)
         ReturnValue = PTPRegisterFullLicense(PTPHandle, String2Byte(RegCode), String2Byte(UserID), String2Byte(SetupCode), String2Byte(Password))
         If ReturnValue <> 0 Then Throw New ProgramException(DLLErrorMessage(PTPHandle, ReturnValue), ReturnValue)
@@ -813,7 +813,7 @@ Partial Module PTPFunctions
         Dim AsyncJob As AsyncRegisterFull
         Dim AsyncResult As IAsyncResult
 
-        MyTrace(3, "")
+        MyTrace(TraceLevel.Info, "")
         AsyncJob = AddressOf RegisterFull
         AsyncResult = AsyncJob.BeginInvoke(UserID, Password, RegCode, SetupCode, Nothing, Nothing)
         Do Until AsyncResult.IsCompleted
@@ -835,7 +835,7 @@ Partial Module PTPFunctions
     Public Sub RegisterAdmin(ByVal UserID As String, ByVal Password As String, ByVal RegCode As String, ByVal SetupCode As String)
         Dim ReturnValue As Integer
 
-        MyTrace(3, UserID & "," & RegCode & "," & SetupCode)
+        MyTrace(TraceLevel.Info, UserID & "," & RegCode & "," & SetupCode)
         If PTPHandle = 0 Then OpenDataBase(PTPPassword)
         ReturnValue = PTPRegisterAdminLicense(PTPHandle, String2Byte(RegCode), String2Byte(UserID), String2Byte(SetupCode), String2Byte(Password))
         If ReturnValue <> 0 Then Throw New ProgramException(DLLErrorMessage(PTPHandle, ReturnValue), ReturnValue)
@@ -845,7 +845,7 @@ Partial Module PTPFunctions
         Dim AsyncJob As AsyncRegisterAdmin
         Dim AsyncResult As IAsyncResult
 
-        MyTrace(3, "")
+        MyTrace(TraceLevel.Info, "")
         AsyncJob = AddressOf RegisterAdmin
         AsyncResult = AsyncJob.BeginInvoke(UserID, Password, RegCode, SetupCode, Nothing, Nothing)
         Do Until AsyncResult.IsCompleted
@@ -863,7 +863,7 @@ Partial Module PTPFunctions
     Public Sub RegisterFree(ByVal UserID As String, ByVal Password As String)
         Dim ReturnValue As Integer
 
-        MyTrace(3, UserID)
+        MyTrace(TraceLevel.Info, UserID)
         If PTPHandle = 0 Then OpenDataBase(PTPPassword)
         ReturnValue = PTPRegisterFreeLicense(PTPHandle, String2Byte(UserID), String2Byte(Password))
         If ReturnValue <> 0 Then Throw New ProgramException(DLLErrorMessage(PTPHandle, ReturnValue), ReturnValue)
@@ -876,7 +876,7 @@ Partial Module PTPFunctions
         Dim AsyncJob As AsyncRegisterFree
         Dim AsyncResult As IAsyncResult
 
-        MyTrace(3, "")
+        MyTrace(TraceLevel.Info, "")
         AsyncJob = AddressOf RegisterFree
         AsyncResult = AsyncJob.BeginInvoke(UserID, Password, Nothing, Nothing)
         Do Until AsyncResult.IsCompleted
@@ -894,7 +894,7 @@ Partial Module PTPFunctions
     Public Sub RegisterUpgrade(ByVal UserID As String, ByVal Password As String, ByVal RegCode As String, ByVal SetupCode As String)
         Dim ReturnValue As Integer
 
-        MyTrace(3, UserID & "," & RegCode & "," & SetupCode)
+        MyTrace(TraceLevel.Info, UserID & "," & RegCode & "," & SetupCode)
         If PTPHandle = 0 Then OpenDataBase(PTPPassword)
         ReturnValue = PTPUpgradeLicense(PTPHandle, String2Byte(RegCode), String2Byte(UserID), String2Byte(SetupCode), String2Byte(Password))
         If ReturnValue <> 0 Then Throw New ProgramException(DLLErrorMessage(PTPHandle, ReturnValue), ReturnValue)
@@ -908,7 +908,7 @@ Partial Module PTPFunctions
         Dim AsyncJob As AsyncRegisterUpgrade
         Dim AsyncResult As IAsyncResult
 
-        MyTrace(3, "")
+        MyTrace(TraceLevel.Info, "")
         AsyncJob = AddressOf RegisterUpgrade
         AsyncResult = AsyncJob.BeginInvoke(UserID, Password, RegCode, SetupCode, Nothing, Nothing)
         Do Until AsyncResult.IsCompleted
@@ -929,7 +929,7 @@ Partial Module PTPFunctions
     Public Sub RegisterUpdate(ByVal RegCode As String, ByVal SetupCode As String)
         Dim ReturnValue As Integer
 
-        MyTrace(3, RegCode & "," & SetupCode)
+        MyTrace(TraceLevel.Info, RegCode & "," & SetupCode)
         If PTPHandle = 0 Then OpenDataBase(PTPPassword)
         ReturnValue = PTPUpgradeRegistration(PTPHandle, String2Byte(RegCode), String2Byte(SetupCode))
         If ReturnValue <> 0 Then Throw New ProgramException(DLLErrorMessage(PTPHandle, ReturnValue), ReturnValue)
@@ -941,7 +941,7 @@ Partial Module PTPFunctions
         Dim AsyncJob As AsyncRegisterUpdate
         Dim AsyncResult As IAsyncResult
 
-        MyTrace(3, "")
+        MyTrace(TraceLevel.Info, "")
         AsyncJob = AddressOf RegisterUpdate
         AsyncResult = AsyncJob.BeginInvoke(RegCode, SetupCode, Nothing, Nothing)
         Do Until AsyncResult.IsCompleted
@@ -956,7 +956,7 @@ Partial Module PTPFunctions
     Public Sub CancelUpgrade()
         Dim ReturnValue As Integer
 
-        MyTrace(3, "")
+        MyTrace(TraceLevel.Info, "")
         ' There is no lazy reopen here, so the database must already be open.
         ReturnValue = PTPCancelUpgrade(PTPHandle)
         If ReturnValue <> 0 Then Throw New ProgramException(DLLErrorMessage(PTPHandle, ReturnValue), ReturnValue)
@@ -969,7 +969,7 @@ Partial Module PTPFunctions
     Public Sub SetEncryptionMethod(ByVal Method As String)
         Dim ReturnValue As Integer
 
-        MyTrace(3, "")
+        MyTrace(TraceLevel.Info, "")
         ' An unrecognised name leaves ReturnValue at 0, so no method is set and no error is
         ' raised.
         Select Case Method
@@ -996,7 +996,7 @@ Partial Module PTPFunctions
     Public Sub CreatePublicKey(Optional ByVal Path As String = "")
         Dim ReturnValue As Integer
 
-        MyTrace(3, "")
+        MyTrace(TraceLevel.Info, "")
         'create the file in the current working directory
         If Path.Length = 0 Then Path = WorkingPath
         If PTPHandle = 0 Then OpenDataBase(PTPPassword)
@@ -1010,7 +1010,7 @@ Partial Module PTPFunctions
     Public Sub CreateCommonKey(ByVal ContactID As String, Optional ByVal Path As String = "")
         Dim ReturnValue As Integer
 
-        MyTrace(3, "")
+        MyTrace(TraceLevel.Info, "")
         'create the file in the current working directory
         If Path.Length = 0 Then Path = WorkingPath
         If PTPHandle = 0 Then OpenDataBase(PTPPassword)
@@ -1040,7 +1040,7 @@ Partial Module PTPFunctions
         Dim ReturnValue As Integer = 0
         Dim EncryptFilePath As String = ""
 
-        MyTrace(3, FileName & "=>" & TargetPath)
+        MyTrace(TraceLevel.Info, FileName & "=>" & TargetPath)
         If PTPHandle = 0 Then OpenDataBase(PTPPassword)
         ' Naming follows EncryptFile: "x.doc" becomes "TargetPath\x.ptp". The pass phrase comes
         ' from the setting that /snpw writes.
@@ -1057,7 +1057,7 @@ Partial Module PTPFunctions
         Dim AsyncJob As AsyncSignFile
         Dim AsyncResult As IAsyncResult
 
-        MyTrace(3, "")
+        MyTrace(TraceLevel.Info, "")
         AsyncJob = AddressOf SignFile
         AsyncResult = AsyncJob.BeginInvoke(FileName, TargetPath, Nothing, Nothing)
         Do Until AsyncResult.IsCompleted
@@ -1083,7 +1083,7 @@ Partial Module PTPFunctions
         Dim CommonID(256) As Byte
         Dim IDType As ContactIDType
 
-        MyTrace(3, FileName & "=>" & TargetPath)
+        MyTrace(TraceLevel.Info, FileName & "=>" & TargetPath)
         If PTPHandle = 0 Then OpenDataBase(PTPPassword)
         ' A non-empty pass phrase selects the signed call, which reports neither IDType nor
         ' CommonID. In that case they keep their defaults (NormalID and zero bytes) in the trace
@@ -1109,10 +1109,10 @@ Partial Module PTPFunctions
                                       CommonID)
         End If
         If ReturnValue <> 0 Then
-            MyTrace(3, "returnvalue=" & ReturnValue.ToString)
+            MyTrace(TraceLevel.Info, "returnvalue=" & ReturnValue.ToString)
             Throw New ProgramException(DLLErrorMessage(PTPHandle, ReturnValue), ReturnValue)
         End If
-        MyTrace(3, "userid=" & Util.Byte2String(FromUserID) & ";idtype=" _
+        MyTrace(TraceLevel.Info, "userid=" & Util.Byte2String(FromUserID) & ";idtype=" _
                    & IDType.ToString & ";changeflag=" _
                    & ContactChangeFlag.ToString & ";filetype=" _
                    & InputFileType.ToString & ";commonid=" _
@@ -1140,7 +1140,7 @@ Partial Module PTPFunctions
         Dim AsyncJob As AsyncDecryptFile
         Dim AsyncResult As IAsyncResult
 
-        MyTrace(3, "")
+        MyTrace(TraceLevel.Info, "")
         AsyncJob = AddressOf DecryptFile
         ' The delegate is published in the module-level WaitDelegate before the call starts.
         WaitDelegate = AsyncJob
@@ -1170,17 +1170,17 @@ Partial Module PTPFunctions
 
         ' The trace reads CurrentContact.UserID before Contact is defaulted, so CurrentContact
         ' must be set even when a Contact is passed.
-        MyTrace(3, "sourcefile=" & FileName & ";targetpath=" & TargetPath & ";contact=" & CurrentContact.UserID)
+        MyTrace(TraceLevel.Info, "sourcefile=" & FileName & ";targetpath=" & TargetPath & ";contact=" & CurrentContact.UserID)
         If PTPHandle = 0 Then OpenDataBase(PTPPassword)
         If Contact Is Nothing Then Contact = CurrentContact
         ' The output format is set on the handle before every encryption, so a changed
         ' EncryptAscii setting applies to the next file. Passing 0 means ASCII and 1 means binary.
         If My.Settings.EncryptAscii Then
             PTPEncryptToBinary(PTPHandle, 0)
-            MyTrace(3, "Ascii")
+            MyTrace(TraceLevel.Info, "Ascii")
         Else
             PTPEncryptToBinary(PTPHandle, 1)
-            MyTrace(3, "Binary")
+            MyTrace(TraceLevel.Info, "Binary")
         End If
         ' Only the base name is kept, so "C:\docs\a.txt" with target "C:\out" gives
         ' "C:\out\a.ptp". It follows that "a.txt" and "a.doc" map to the same output file.
@@ -1204,7 +1204,7 @@ Partial Module PTPFunctions
         Dim AsyncJob As AsyncEncryptFile
         Dim AsyncResult As IAsyncResult
 
-        MyTrace(3, "")
+        MyTrace(TraceLevel.Info, "")
         AsyncJob = AddressOf EncryptFile
         AsyncResult = AsyncJob.BeginInvoke(FileName, TargetPath, Contact, ExpirationDate, Nothing, Nothing)
         Do Until AsyncResult.IsCompleted
@@ -1221,7 +1221,7 @@ Partial Module PTPFunctions
 #Region " specific command line commands and functions "
 
     Public Sub ParseContactID(ByVal ParsedCommand() As String)
-        MyTrace(3, StringArray2String(ParsedCommand))
+        MyTrace(TraceLevel.Info, StringArray2String(ParsedCommand))
         ' With no "=value", this raises IndexOutOfRangeException, unlike the Set... routines.
         AutoContactID = ParsedCommand(1)
     End Sub
@@ -1239,7 +1239,7 @@ Partial Module PTPFunctions
         Dim ContactRecordBuffer(1537) As Byte
         Dim ReturnValue As Integer
 
-        MyTrace(3, "")
+        MyTrace(TraceLevel.Info, "")
         ReturnValue = PTPExportContact(PTPHandle, ContactIndex, ContactIDBuffer, ContactIDBuffer.Length, ContactRecordBuffer, ContactRecordBuffer.Length)
         If ReturnValue <> 0 Then Throw New ProgramException(DLLErrorMessage(PTPHandle, ReturnValue), ReturnValue)
         UserID = Util.Byte2String(ContactIDBuffer)
@@ -1250,7 +1250,7 @@ Partial Module PTPFunctions
         Dim ReturnValue As Integer
         Dim NewContact As Integer
 
-        MyTrace(3, UserID)
+        MyTrace(TraceLevel.Info, UserID)
         ' The returned flag comes straight from the library's NewContactFlag output.
         ReturnValue = PTPImportContact(PTPHandle, String2Byte(UserID), String2Byte(ContactRecord), 1, NewContact)
         If ReturnValue <> 0 Then Throw New ProgramException(DLLErrorMessage(PTPHandle, ReturnValue), ReturnValue)

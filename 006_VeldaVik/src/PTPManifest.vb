@@ -33,7 +33,7 @@ Public Class PTPManifest
         Dim SR As IO.StreamReader
         SplitChrs(0) = ":"
         SplitChrs(1) = "/"
-        MyTrace(3, PTPFileName)
+        MyTrace(TraceLevel.Info, PTPFileName)
 
         SR = My.Computer.FileSystem.OpenTextFileReader(PTPFileName)
         Try

@@ -18,23 +18,23 @@ Option Compare Text
 
     Public Sub New(ByVal Message As String)
         MyBase.New(Message)
-        MyTrace(1, Message)
+        MyTrace(TraceLevel.Error, Message)
     End Sub
 
     Public Sub New(ByVal Message As String, ByVal ExceptionCode As Integer)
         MyBase.New(Message)
         Me.ExceptionCode = ExceptionCode
-        MyTrace(1, "(" & ExceptionCode.ToString & ") " & Message)
+        MyTrace(TraceLevel.Error, "(" & ExceptionCode.ToString & ") " & Message)
     End Sub
 
     Public Sub New(ByVal Message As String, ByVal InnerException As Exception)
         MyBase.New(Message, InnerException)
-        MyTrace(1, Message & " (" & InnerException.Message & ")")
+        MyTrace(TraceLevel.Error, Message & " (" & InnerException.Message & ")")
     End Sub
 
     Public Sub New(ByVal Message As String, ByVal Type As ErrorType)
         MyBase.New(Message)
-        If Type <> ErrorType.UserErrorNoTrace Then MyTrace(1, Message)
+        If Type <> ErrorType.UserErrorNoTrace Then MyTrace(TraceLevel.Error, Message)
     End Sub
 
     Protected Sub New(ByVal Info As Runtime.Serialization.SerializationInfo, ByVal Context As Runtime.Serialization.StreamingContext)

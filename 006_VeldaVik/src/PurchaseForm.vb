@@ -11,7 +11,7 @@ Public Class PurchaseForm
         Dim SR As IO.StreamReader
         Dim Stream As IO.Stream
 
-        MyTrace(3, "")
+        MyTrace(TraceLevel.Info, "")
         Me.Text = AssemblyTitle(True) & " " & Me.Text
         Me.Icon = Main.MainForm.Icon
         If FreeEdition Then
@@ -36,14 +36,14 @@ Public Class PurchaseForm
     Private Sub BuyButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BuyButton.Click
         Dim PinfO As New ProcessStartInfo
 
-        MyTrace(3, "")
+        MyTrace(TraceLevel.Info, "")
         PinfO.FileName = DistribWebLicense & "?id=" & OwnerContact.UserID
         PinfO.ErrorDialog = True
         ' With UseShellExecute the shell opens the address in the default browser. ErrorDialog
         ' shows a Windows error if it cannot be launched.
         PinfO.UseShellExecute = True
         ' Only the length of the address is traced, not the address carrying the user id.
-        MyTrace(4, PinfO.FileName.Length.ToString)
+        MyTrace(TraceLevel.Verbose, PinfO.FileName.Length.ToString)
         Process.Start(PinfO)
         Me.Close()
     End Sub

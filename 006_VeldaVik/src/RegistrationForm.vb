@@ -20,7 +20,7 @@ Public Class RegistrationForm
     End Enum
 
     Private Sub OK_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles OK.Click
-        MyTrace(3, "")
+        MyTrace(TraceLevel.Info, "")
         If Not ValidateControls() Then Exit Sub
 
         DisplayStatus("Registering License...", "working")
@@ -62,13 +62,13 @@ Public Class RegistrationForm
     End Sub
 
     Private Sub Cancel_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Cancel.Click
-        MyTrace(3, "")
+        MyTrace(TraceLevel.Info, "")
         DialogResult = Windows.Forms.DialogResult.Cancel
         Close()
     End Sub
 
     Private Sub RegistrationForm_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
-        MyTrace(3, "")
+        MyTrace(TraceLevel.Info, "")
         ' If we're closing and processing is in progress, cancel it
         If UpgradeInProgress Then
             PTPFunctions.CancelUpgrade()
@@ -99,7 +99,7 @@ Public Class RegistrationForm
         Dim SpecificFreeOps As Integer
         Dim MaxFreeOps As Integer
 
-        MyTrace(3, "")
+        MyTrace(TraceLevel.Info, "")
         Text = AssemblyTitle(True) & " " & Text
         Icon = Main.MainForm.Icon
 
@@ -197,10 +197,10 @@ Public Class RegistrationForm
             Msg = MsgObj.message
             ' Exceptions always get an icon, defaulting to "warning".
             If ImageKey.Length = 0 Then ImageKey = "warning"
-            MyTrace(3, MsgObj.ToString)
+            MyTrace(TraceLevel.Info, MsgObj.ToString)
         Else
             Msg = MsgObj
-            MyTrace(3, Msg)
+            MyTrace(TraceLevel.Info, Msg)
         End If
 
         StatusArea.Text = Msg
@@ -220,7 +220,7 @@ Public Class RegistrationForm
 
     Private Sub Control_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs)
         ' Display the tooltip of the object which has the focus.
-        MyTrace(3, sender.tag)
+        MyTrace(TraceLevel.Info, sender.tag)
         ' NoFocus starts True, so the first focus event does not replace the status message set in
         ' Form_load.
         If Not NoFocus Then DisplayStatus(sender.tag)
@@ -251,7 +251,7 @@ Public Class RegistrationForm
 
         '   Only display ToolTip if the ProgressBar is not active
 
-        MyTrace(3, e.AssociatedControl.Tag)
+        MyTrace(TraceLevel.Info, e.AssociatedControl.Tag)
         ToolTip.Tag = StatusArea.Text
         ' While the progress timer runs, tooltips leave the status area alone so the "Registering
         ' License..." message stays visible.
@@ -259,7 +259,7 @@ Public Class RegistrationForm
     End Sub
 
     Private Sub Control_MouseLeave(ByVal sender As Object, ByVal e As System.EventArgs)
-        MyTrace(3, FocusTag)
+        MyTrace(TraceLevel.Info, FocusTag)
         If Not ProgressTimer.Enabled Then DisplayStatus(FocusTag, FocusImageKey)
     End Sub
 
@@ -296,7 +296,7 @@ Public Class RegistrationForm
     Private Function ValidateControls() As Boolean
         Dim Ctrl As Control
 
-        MyTrace(3, "")
+        MyTrace(TraceLevel.Info, "")
         ' Each enabled TextBox gets CausesValidation True only while it is being checked, and it
         ' is reset to False on both paths. This keeps tabbing or clicking between fields from
         ' firing the Validating handlers. Checking stops at the first failure, in the order of the
@@ -323,7 +323,7 @@ Public Class RegistrationForm
     End Function
 
     Private Sub Button_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles FreeButton.Click, FullButton.Click, UpgradeButton.Click
-        MyTrace(3, sender.name)
+        MyTrace(TraceLevel.Info, sender.name)
 
         If sender Is FreeButton Then
             ' Disabled boxes are skipped by ValidateControls, so free registration needs no codes.

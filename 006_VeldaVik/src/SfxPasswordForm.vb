@@ -7,7 +7,7 @@ Public Class SfxPasswordForm
     Dim CancelFlag As Boolean
 
     Private Sub OK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OK.Click
-        Util.MyTrace(3, "")
+        Util.MyTrace(TraceLevel.Info, "")
         ' A short password keeps the dialog open with the warning shown.
         If Not ValidateControls() Then Exit Sub
         DialogResult = DialogResult.OK
@@ -15,7 +15,7 @@ Public Class SfxPasswordForm
     End Sub
 
     Private Sub Cancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Cancel.Click
-        Util.MyTrace(3, "")
+        Util.MyTrace(TraceLevel.Info, "")
         DialogResult = DialogResult.Cancel
         Close()
     End Sub
@@ -35,7 +35,7 @@ Public Class SfxPasswordForm
     End Sub
 
     Private Sub SfxPasswordForm_load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Util.MyTrace(3, "")
+        Util.MyTrace(TraceLevel.Info, "")
         Text = Util.AssemblyTitle(True) & " Self-Decrypting File"
         Icon = Main.MainForm.Icon
         For Each Ctrl As Control In [Controls] 'build tooltip list
@@ -67,10 +67,10 @@ Public Class SfxPasswordForm
             MsgText = MsgObj.message
             ' Exceptions without an explicit image get the warning icon.
             If ImageKey.Length = 0 Then ImageKey = "warning"
-            Util.MyTrace(3, MsgObj.ToString)
+            Util.MyTrace(TraceLevel.Info, MsgObj.ToString)
         Else
             MsgText = MsgObj
-            Util.MyTrace(3, MsgText)
+            Util.MyTrace(TraceLevel.Info, MsgText)
         End If
         StatusArea.Text = MsgText
         If ImageKey = "" Then
@@ -104,7 +104,7 @@ Public Class SfxPasswordForm
     End Sub
 
     Private Function ValidateControls() As Boolean
-        Util.MyTrace(3, "")
+        Util.MyTrace(TraceLevel.Info, "")
         ' Designer sets CausesValidation False so leaving the box never triggers the 6-character
         ' check, and Cancel stays usable. It is switched on only here, for one explicit check,
         ' then switched off again.

@@ -2,7 +2,7 @@ Option Compare Text
 Public Class SharingForm
     Private Sub Settings_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
-        Util.MyTrace(3, "")
+        Util.MyTrace(TraceLevel.Info, "")
 
         ' Set the form icon 
         Me.Icon = Main.MainForm.Icon
@@ -56,13 +56,13 @@ Public Class SharingForm
 
     Private Sub Settings_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
 
-        Util.MyTrace(3, "")
+        Util.MyTrace(TraceLevel.Info, "")
 
     End Sub
 
     Public Sub DisplayStatus(ByVal Msg As String, Optional ByVal ImageKey As String = "")
 
-        Util.MyTrace(3, Msg)
+        Util.MyTrace(TraceLevel.Info, Msg)
 
         ' Display status message
         StatusArea.Text = Msg
@@ -101,7 +101,7 @@ Public Class SharingForm
 
     Private Sub ButtonOK_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ButtonOK.Click
 
-        Util.MyTrace(3, "")
+        Util.MyTrace(TraceLevel.Info, "")
 
         ' Validate controls with causing validation property set to true and focus method called
         If Not ValidateControls() Then Exit Sub
@@ -130,7 +130,7 @@ Public Class SharingForm
 
     Private Function ValidateControls() As Boolean
 
-        Util.MyTrace(3, "")
+        Util.MyTrace(TraceLevel.Info, "")
 
         ' For each text box on this form, set the CausesValidation property to true and call the Focus() 
         ' method to trigger the Control.Validating() event. If the control is invalid, exit immediately 
@@ -181,7 +181,7 @@ Public Class SharingForm
 
     Private Sub ButtonCancel_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ButtonCancel.Click
 
-        Util.MyTrace(3, "")
+        Util.MyTrace(TraceLevel.Info, "")
 
         ' Close this form
         Me.Close()
@@ -234,7 +234,7 @@ Public Class SharingForm
         End If
     End Sub
     Private Sub SyncSystemBox_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles SyncSystemBox.Validating
-        Util.MyTrace(3, "")
+        Util.MyTrace(TraceLevel.Info, "")
         ' A system name is required only when sync is on.
         If SyncContactsBox.Checked And sender.Text.Length = 0 Then
             DisplayStatus("System name or IP address required.", "warning")
@@ -246,7 +246,7 @@ Public Class SharingForm
     ''' bad port still blocks saving.
     ''' </summary>
     Private Sub PortBox_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles PortBox.Validating
-        Util.MyTrace(3, "")
+        Util.MyTrace(TraceLevel.Info, "")
         If Not IsNumeric(sender.text) Then
             DisplayStatus("Must be numeric", "warning")
             e.Cancel = True

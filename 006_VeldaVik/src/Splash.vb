@@ -33,7 +33,7 @@ Public Class Splash
 #Region "Splash_Load"
 
     Private Sub Splash_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        MyTrace(3, "")
+        MyTrace(TraceLevel.Info, "")
         Me.Icon = Main.MainForm.Icon
         PictureBox.Image = Image.FromStream(Main.JPGStream)
         Me.Text = Application.ProductName & " " & AssemblyInfoVersion()
@@ -56,7 +56,7 @@ Public Class Splash
     ''' step runs.
     ''' </summary>
     Private Sub Timer_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Timer.Tick
-        MyTrace(3, "")
+        MyTrace(TraceLevel.Info, "")
         '----------------------------------
         'Init for next timer, but disable
         Me.TopMost = False
@@ -102,7 +102,7 @@ Public Class Splash
 #Region "Splash_Closed"
 
     Private Sub Splash_Closed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Closed
-        MyTrace(3, "")
+        MyTrace(TraceLevel.Info, "")
         Me.Visible = False
         ' Any false flag exits; failed settings leave PasswordOK and RegistrationOK false as well.
         If LicenseOK And SettingsOK And PasswordOK And RegistrationOK Then
@@ -117,7 +117,7 @@ Public Class Splash
 
 #Region "DisplayStatus"
     Private Sub DisplayStatus(Optional ByVal Msg As String = "")
-        MyTrace(3, Msg)
+        MyTrace(TraceLevel.Info, Msg)
         LoadStatus.Text = Msg
     End Sub
 #End Region

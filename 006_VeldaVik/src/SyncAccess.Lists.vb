@@ -6,7 +6,7 @@ Partial Public Class SyncAccess
     ''' The shared contacts this side lacks (by UserID), leaving out both owners.
     ''' </summary>
     Private Sub CreateDownLoadList()
-        Util.MyTrace(3, "")
+        Util.MyTrace(TraceLevel.Info, "")
         DownLoadContactList = SharedContactList.FindAll(Function(Remote) Not IsOwner(Remote) AndAlso Remote.UserID <> PTPFunctions.OwnerContact.UserID AndAlso
                                                             Not PTPFunctions.PTPContacts.Exists(Function(Local) Local.UserID = Remote.UserID))
     End Sub
@@ -15,7 +15,7 @@ Partial Public Class SyncAccess
     ''' This side's contacts the sharing side lacks (by UserID), leaving out both owners.
     ''' </summary>
     Private Sub CreateUpLoadList()
-        Util.MyTrace(3, "")
+        Util.MyTrace(TraceLevel.Info, "")
         UpLoadContactList = PTPFunctions.PTPContacts.FindAll(Function(Local) Not IsOwner(Local) AndAlso Local.UserID <> SharingUserID AndAlso
                                                                  Not SharedContactList.Exists(Function(Remote) Remote.UserID = Local.UserID))
     End Sub

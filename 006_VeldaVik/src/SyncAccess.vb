@@ -35,7 +35,7 @@ Partial Public Class SyncAccess
 
 #Region "Constructors, Destructors and Site Initialization"
     Public Sub New(ByVal MainForm As MainForm)
-        Util.MyTrace(3, "")
+        Util.MyTrace(TraceLevel.Info, "")
 
         _MainForm = MainForm
     End Sub
@@ -45,7 +45,7 @@ Partial Public Class SyncAccess
     Public Sub StartSharing()
         Dim binaryServerSinkProvider As New BinaryServerFormatterSinkProvider
         Dim serverSinkProvider As New ServerSinkProvider
-        Util.MyTrace(3, Format(My.Settings.SyncPort))
+        Util.MyTrace(TraceLevel.Info, Format(My.Settings.SyncPort))
 
         'set the server sink provider type for this channel
         binaryServerSinkProvider.TypeFilterLevel = Runtime.Serialization.Formatters.TypeFilterLevel.Low
@@ -59,7 +59,7 @@ Partial Public Class SyncAccess
         SyncObjectReference = RemotingServices.Marshal(SyncAccessObject, "SyncAccess.rem")
     End Sub
     Public Sub StopSharing()
-        Util.MyTrace(3, "")
+        Util.MyTrace(TraceLevel.Info, "")
 
         If Not (SyncObjectReference Is Nothing) Then
             'the following revokes this object from the remote client
@@ -76,7 +76,7 @@ Partial Public Class SyncAccess
 #Region "Connect and Disconnect"
     Public Function Connect(ByVal UserID As String, ByVal Password As String) As String
         Dim ErrorList() As String
-        Util.MyTrace(3, UserID)
+        Util.MyTrace(TraceLevel.Info, UserID)
 
         SyncAuthorized = False
         SynchronizingUserID = UserID
@@ -97,14 +97,14 @@ Partial Public Class SyncAccess
             Throw New ProgramException("Sharing user is not logged in.")
         End If
 
-        Util.MyTrace(3, "client address=" & SynchronizingIpAddress)
+        Util.MyTrace(TraceLevel.Info, "client address=" & SynchronizingIpAddress)
         Util.WriteToEventLog("Synchronization request from " & SynchronizingUserID & " on system " & SynchronizingIpAddress, EventLogEntryType.Information, "", "Application")
         SyncAuthorized = True
         Return PTPFunctions.OwnerContact.UserID
     End Function
 
     Public Sub Disconnect()
-        Util.MyTrace(3, "")
+        Util.MyTrace(TraceLevel.Info, "")
 
         SyncAuthorized = False
         SynchronizingUserID = ""
@@ -115,26 +115,26 @@ Partial Public Class SyncAccess
 #Region "Access by Other Objects in this Application Instance"
 
     Public Function GetSharedContactCount() As Integer
-        Util.MyTrace(3, "")
+        Util.MyTrace(TraceLevel.Info, "")
 
         Return PTPFunctions.PTPContacts.Count
     End Function
 
     Public Function GetSharedContact(ByVal ContactListIndex As Integer) As Contact
-        Util.MyTrace(3, Format(ContactListIndex))
+        Util.MyTrace(TraceLevel.Info, Format(ContactListIndex))
 
         On Error Resume Next
         GetSharedContact = PTPFunctions.PTPContacts.Item(ContactListIndex)
     End Function
 
     Public Sub GetContactRecord(ByVal DatabaseIndex As Integer, ByRef UserID As String, ByRef ContactRecord As String)
-        Util.MyTrace(3, Format(DatabaseIndex))
+        Util.MyTrace(TraceLevel.Info, Format(DatabaseIndex))
 
         PTPFunctions.GetContactExportRecord(DatabaseIndex, UserID, ContactRecord)
     End Sub
 
     Public Function GetUploadFlag() As Boolean
-        Util.MyTrace(3, CStr(My.Settings.AcceptContacts))
+        Util.MyTrace(TraceLevel.Info, CStr(My.Settings.AcceptContacts))
 
         GetUploadFlag = My.Settings.AcceptContacts
     End Function
@@ -144,7 +144,7 @@ Partial Public Class SyncAccess
     Private Sub DownloadSharedContacts()
         Dim Contact As Contact, SharedContact As Contact
         Dim i As Integer
-        Util.MyTrace(3, "")
+        Util.MyTrace(TraceLevel.Info, "")
 
         SharedContactList = New List(Of Contact)             'initialize contact list
 
@@ -153,7 +153,7 @@ Partial Public Class SyncAccess
             If Not SharedContact Is Nothing Then
                 Contact = SharedContact.ShallowCopy
                 SharedContactList.Add(Contact)
-                Util.MyTrace(3, Contact.ToString)
+                Util.MyTrace(TraceLevel.Info, Contact.ToString)
             End If
             System.Windows.Forms.Application.DoEvents()
         Next
@@ -164,7 +164,7 @@ Partial Public Class SyncAccess
         Dim ContactRecord As String, UserId As String
         Dim ContactAdded As Boolean
         Dim ErrorList() As String
-        Util.MyTrace(3, "")
+        Util.MyTrace(TraceLevel.Info, "")
 
         UserId = Nothing                       'initialize to nothing
         ContactRecord = Nothing                    'initialize to nothing
@@ -172,7 +172,7 @@ Partial Public Class SyncAccess
         'loop through the contact list for all contacts to be downloaded 
         ContactsDownloaded = 0
         For Each Contact In DownLoadContactList
-            Util.MyTrace(3, "downloading: " & Contact.UserID)
+            Util.MyTrace(TraceLevel.Info, "downloading: " & Contact.UserID)
 
             ContactAdded = False                        'initialize the add indicator flag to false
             Contact.Synched = True                      'set the matching contact to synched if it was not already
@@ -189,7 +189,7 @@ Partial Public Class SyncAccess
 
                     'first get the record data from the sharing user via sychronized user's physical PTP file
                     SyncObject.GetContactRecord(Contact.Index, UserId, ContactRecord)
-                    Util.MyTrace(3, "getrecord  : " & UserId)
+                    Util.MyTrace(TraceLevel.Info, "getrecord  : " & UserId)
 
                     'check that the database and data cache contact numbers match
                     If Contact.UserID.Equals(UserId) = False Then   'if the userids do not match
@@ -220,7 +220,7 @@ Partial Public Class SyncAccess
 
     End Sub
     Private Function ImportContact(ByRef Contact As Contact, ByVal ContactRecord As String) As Boolean
-        Util.MyTrace(3, Contact.UserID)
+        Util.MyTrace(TraceLevel.Info, Contact.UserID)
 
         'import unless the matching contact is the owner or one the user created (index 0)
         Dim MatchedContact As Contact = PTPFunctions.GetContact(Contact.UserID)
@@ -254,7 +254,7 @@ Partial Public Class SyncAccess
     End Function
 
     Public Function UploadContact(ByVal Contact As Contact, ByVal ContactRecord As String) As Boolean
-        Util.MyTrace(3, Contact.UserID)
+        Util.MyTrace(TraceLevel.Info, Contact.UserID)
 
         If Not SyncAuthorized OrElse Not My.Settings.AcceptContacts Then Return False
 
@@ -292,7 +292,7 @@ Partial Public Class SyncAccess
         Dim Contact As Contact
         Dim ContactRecord As String, UserId As String
 
-        Util.MyTrace(3, "")
+        Util.MyTrace(TraceLevel.Info, "")
 
         UserId = Nothing                       'initialize to nothing
         ContactRecord = Nothing                    'initialize to nothing
@@ -300,7 +300,7 @@ Partial Public Class SyncAccess
         'loop through the contact list for all contacts to be uploaded 
         ContactsUploaded = 0
         For Each Contact In UpLoadContactList
-            Util.MyTrace(3, "uploading: " & Contact.UserID)
+            Util.MyTrace(TraceLevel.Info, "uploading: " & Contact.UserID)
 
             If Contact.UserCreated Then             'if new contact on sharing system
                 ContactRecord = ""                      'leave contact record blank
@@ -315,7 +315,7 @@ Partial Public Class SyncAccess
     Public Function SyncContacts() As Boolean
         Dim SyncConnected As Boolean
         Dim ErrorMessage As String = ""
-        Util.MyTrace(3, My.Settings.SyncSystem & ":" & Format(My.Settings.SyncPort))
+        Util.MyTrace(TraceLevel.Info, My.Settings.SyncSystem & ":" & Format(My.Settings.SyncPort))
 
         _MainForm.DisplayStatus("Connecting to remote system " & My.Settings.SyncSystem & ":" & Format(My.Settings.SyncPort) & "...", "sync")
         Try
@@ -372,7 +372,7 @@ ErrorExit:
             Try
                 SyncObject.Disconnect()
             Catch DisconnectEx As Exception
-                Util.MyTrace(3, DisconnectEx.Message)
+                Util.MyTrace(TraceLevel.Info, DisconnectEx.Message)
             End Try
         End If
         SyncObject = Nothing
@@ -382,7 +382,7 @@ ErrorExit:
     Public Function SyncContactsPreview() As Boolean
         Dim SyncConnected As Boolean
         Dim ErrorMessage As String = ""
-        Util.MyTrace(3, My.Settings.SyncSystem & ":" & Format(My.Settings.SyncPort))
+        Util.MyTrace(TraceLevel.Info, My.Settings.SyncSystem & ":" & Format(My.Settings.SyncPort))
 
         _MainForm.DisplayStatus("Connecting to remote system " & My.Settings.SyncSystem & ":" & Format(My.Settings.SyncPort) & "...", "sync")
         Try
@@ -426,7 +426,7 @@ ErrorExit:
             Try
                 SyncObject.Disconnect()
             Catch DisconnectEx As Exception
-                Util.MyTrace(3, DisconnectEx.Message)
+                Util.MyTrace(TraceLevel.Info, DisconnectEx.Message)
             End Try
         End If
         SyncObject = Nothing
@@ -436,7 +436,7 @@ ErrorExit:
     Public Function SyncPreview() As Boolean
         Dim SyncConnected As Boolean
         Dim ErrorMessage As String = ""
-        Util.MyTrace(3, My.Settings.SyncSystem & ":" & Format(My.Settings.SyncPort))
+        Util.MyTrace(TraceLevel.Info, My.Settings.SyncSystem & ":" & Format(My.Settings.SyncPort))
 
         _MainForm.DisplayStatus("Connecting to remote system " & My.Settings.SyncSystem & ":" & Format(My.Settings.SyncPort) & "...", "sync")
         Try
@@ -486,7 +486,7 @@ ErrorExit:
             Try
                 SyncObject.Disconnect()
             Catch DisconnectEx As Exception
-                Util.MyTrace(3, DisconnectEx.Message)
+                Util.MyTrace(TraceLevel.Info, DisconnectEx.Message)
             End Try
         End If
         SyncObject = Nothing

@@ -234,7 +234,7 @@ Partial Module Util
     ''' Prints a picture of the form on the printer chosen in Printer Setup.
     ''' </summary>
     Public Sub PrintForm(ByVal Form As Form)
-        MyTrace(3, Form.Name)
+        MyTrace(TraceLevel.Info, Form.Name)
         PrintImage = New Bitmap(Form.Width, Form.Height)
         Form.DrawToBitmap(PrintImage, New Rectangle(0, 0, Form.Width, Form.Height))
         PrintScreenDocument.DocumentName = Form.Text
@@ -361,7 +361,7 @@ Partial Module Util
     ''' is made.
     ''' </summary>
     Public Sub ClearDirectory2(ByVal DirectoryPath As String, ByVal Recurse As Boolean, ByVal RemoveFolders As Boolean, ByVal Create As Boolean)
-        MyTrace(3, DirectoryPath)
+        MyTrace(TraceLevel.Info, DirectoryPath)
         If Not Directory.Exists(DirectoryPath) Then
             If Create Then Directory.CreateDirectory(DirectoryPath)
             Exit Sub
@@ -371,14 +371,14 @@ Partial Module Util
                 WipeFile(New FileInfo(FileName))
                 File.Delete(FileName)
             Catch ex As Exception
-                MyTrace(2, ex.Message)
+                MyTrace(TraceLevel.Warning, ex.Message)
             End Try
         Next
         If RemoveFolders Then ClearDirectory(DirectoryPath, True)
     End Sub
 
     Public Sub DeleteFilesInDirectory(ByVal DirectoryPath As String, ByVal Recurse As Boolean)
-        MyTrace(3, DirectoryPath)
+        MyTrace(TraceLevel.Info, DirectoryPath)
         If Not Directory.Exists(DirectoryPath) Then Exit Sub
         For Each FileName As String In Directory.GetFiles(DirectoryPath, "*", If(Recurse, SearchOption.AllDirectories, SearchOption.TopDirectoryOnly))
             File.Delete(FileName)
@@ -417,7 +417,7 @@ Partial Module Util
     ''' Overwrites a file with zeros; the caller deletes it.
     ''' </summary>
     Public Sub WipeFile(ByVal Target As FileInfo)
-        MyTrace(4, Target.FullName)
+        MyTrace(TraceLevel.Verbose, Target.FullName)
         If Not Target.Exists Then Exit Sub
         Target.Attributes = FileAttributes.Normal
         Using Stream As New FileStream(Target.FullName, FileMode.Open, FileAccess.Write)
@@ -464,7 +464,7 @@ Partial Module Util
             File.Delete(Probe)
             Return True
         Catch ex As Exception
-            MyTrace(2, ex.Message)
+            MyTrace(TraceLevel.Warning, ex.Message)
             Return False
         End Try
     End Function
@@ -473,7 +473,7 @@ Partial Module Util
     ''' Remembers where a vault file was extracted to ("name;path" under its name).
     ''' </summary>
     Public Sub RecordExtractedFile(ByVal FileName As String, ByVal FilePath As String)
-        MyTrace(3, FileName & ";" & FilePath)
+        MyTrace(TraceLevel.Info, FileName & ";" & FilePath)
         If Main.ExtractedFiles.Contains(FileName) Then Main.ExtractedFiles.Remove(FileName)
         Main.ExtractedFiles.Add(FileName & ";" & FilePath, FileName)
     End Sub
@@ -508,7 +508,7 @@ Partial Module Util
     ''' Zips those of Files that exist into ZipFileName, each under its own name.
     ''' </summary>
     Public Sub ZipFiles(ByVal ZipFileName As String, ByVal Files As ObjectModel.Collection(Of String))
-        MyTrace(3, ZipFileName)
+        MyTrace(TraceLevel.Info, ZipFileName)
         Using Zip As New ZipOutputStream(File.Create(ZipFileName))
             Zip.SetLevel(9)
             For Each FileName As String In Files
@@ -558,7 +558,7 @@ Partial Module Util
         Dim Settings As Net.Configuration.SmtpSection = CType(Configuration.ConfigurationManager.GetSection("system.net/mailSettings/smtp"), Net.Configuration.SmtpSection)
         Dim Sender As String = NullString(Settings.From)
 
-        MyTrace(3, Recipient & ": " & Subject)
+        MyTrace(TraceLevel.Info, Recipient & ": " & Subject)
         If Sender.Length = 0 AndAlso PTPFunctions.OwnerContact IsNot Nothing Then Sender = PTPFunctions.OwnerContact.EmailAddress
         If Sender.Length = 0 Then Sender = Environment.UserName & "@" & Environment.MachineName
         Using Message As New Net.Mail.MailMessage(), Client As New Net.Mail.SmtpClient()
@@ -605,7 +605,7 @@ Partial Module Util
     ''' request, whether or not the operation opened the event; with no add-in waiting there is none.
     ''' </summary>
     Public Sub SignalOutlook()
-        MyTrace(3, "")
+        MyTrace(TraceLevel.Info, "")
         Try
             If Main.WaitHandle Is Nothing Then Main.WaitHandle = Threading.EventWaitHandle.OpenExisting("PTPOutLook")
             Main.WaitHandle.Set()
@@ -637,7 +637,7 @@ Partial Module Util
             Main.SystemRegistryKey.SetValue("DecryptToWD", Main.SystemRegistryKey.GetValue("DecryptToWD", True))
             Return True
         Catch ex As Exception
-            MyTrace(3, ex.Message)
+            MyTrace(TraceLevel.Info, ex.Message)
             Return False
         End Try
     End Function
@@ -650,7 +650,7 @@ Partial Module Util
         Dim StartLink As String = Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & "\autostart\" & AssemblyProduct() & ".desktop"
         Dim Runtime As String = Process.GetCurrentProcess.MainModule.FileName
 
-        MyTrace(3, My.Settings.StartWithWindows.ToString)
+        MyTrace(TraceLevel.Info, My.Settings.StartWithWindows.ToString)
         If My.Settings.StartWithWindows Then
             Directory.CreateDirectory(Path.GetDirectoryName(StartLink))
             File.WriteAllText(StartLink, "[Desktop Entry]" & vbLf & "Type=Application" & vbLf & "Name=" & AssemblyTitle(True) & vbLf &

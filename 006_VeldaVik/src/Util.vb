@@ -42,7 +42,7 @@ Partial Module Util
         Catch ex As Exception
             ' A folder the user cannot write to leaves tracing off.
         End Try
-        MyTrace(3, AssemblyTitle(True) & " v" & AssemblyInfoVersion() & " " & Environment.OSVersion.ToString)
+        MyTrace(TraceLevel.Info, AssemblyTitle(True) & " v" & AssemblyInfoVersion() & " " & Environment.OSVersion.ToString)
     End Sub
 
     ''' <summary>
@@ -51,7 +51,7 @@ Partial Module Util
     Public Sub SaveException(ByVal Ex As Exception)
         Dim ExceptionFile As String = MyAssembly.Location & ".exc"
 
-        MyTrace(1, Ex.ToString)
+        MyTrace(TraceLevel.Error, Ex.ToString)
         SaveOldCopies(ExceptionFile)
         Try
             IO.File.WriteAllText(ExceptionFile, Now.ToString("yyyy-MM-dd HH:mm:ss") & " " & AssemblyTitle(True) & " v" & AssemblyInfoVersion() & vbCrLf & Ex.ToString & vbCrLf)
@@ -83,7 +83,7 @@ Partial Module Util
     ''' </summary>
     Public Function WriteToEventLog(ByVal Entry As String, ByVal EventType As EventLogEntryType, ByVal Source As String, ByVal LogName As String) As Boolean
         If Source.Length = 0 Then Source = AssemblyProduct()
-        MyTrace(3, EventType.ToString & ": " & Entry)
+        MyTrace(TraceLevel.Info, EventType.ToString & ": " & Entry)
         Try
             If Not EventLog.SourceExists(Source) Then EventLog.CreateEventSource(Source, LogName)
             Using Log As New EventLog(LogName)
@@ -92,7 +92,7 @@ Partial Module Util
             End Using
             Return True
         Catch ex As Exception
-            MyTrace(2, ex.Message)
+            MyTrace(TraceLevel.Warning, ex.Message)
             Return False
         End Try
     End Function
@@ -166,14 +166,14 @@ Partial Module Util
     ''' Files in use are left.
     ''' </summary>
     Public Sub ClearDirectory(ByVal DirectoryPath As String, Optional ByVal Recurse As Boolean = True)
-        MyTrace(3, DirectoryPath)
+        MyTrace(TraceLevel.Info, DirectoryPath)
         If Not IO.Directory.Exists(DirectoryPath) Then Exit Sub
         For Each FileName As String In IO.Directory.GetFiles(DirectoryPath)
             Try
                 IO.File.SetAttributes(FileName, IO.FileAttributes.Normal)
                 IO.File.Delete(FileName)
             Catch ex As Exception
-                MyTrace(2, ex.Message)
+                MyTrace(TraceLevel.Warning, ex.Message)
             End Try
         Next
         If Recurse Then
@@ -181,7 +181,7 @@ Partial Module Util
                 Try
                     IO.Directory.Delete(SubDirectory, True)
                 Catch ex As Exception
-                    MyTrace(2, ex.Message)
+                    MyTrace(TraceLevel.Warning, ex.Message)
                 End Try
             Next
         End If

@@ -45,7 +45,7 @@ Partial Public Class AddinModule
             ' When the add-in is disabled, the controls are left as they are.
             If Not AddInEnabled Then Exit Sub
 
-            Util.MyTrace(3, "item class=" + System.Enum.GetName(GetType(Outlook.OlObjectClass), OutlookInspector.CurrentItem.Class) + ",editor=" + OutlookInspector.EditorType.ToString() + ",caption=" + OutlookInspector.Caption + ",iswordmail=" + OutlookInspector.IsWordMail().ToString())
+            Util.MyTrace(TraceLevel.Info, "item class=" + System.Enum.GetName(GetType(Outlook.OlObjectClass), OutlookInspector.CurrentItem.Class) + ",editor=" + OutlookInspector.EditorType.ToString() + ",caption=" + OutlookInspector.Caption + ",iswordmail=" + OutlookInspector.IsWordMail().ToString())
 
             InspectorRibbonTab = CType(FindRibbonControl("adxRibbonTab_d932474277794246b83f5dc32feb971c"), AddinExpress.MSO.ADXRibbonTab)
 
@@ -54,7 +54,7 @@ Partial Public Class AddinModule
             If OutlookInspector.CurrentItem.Class = Outlook.OlObjectClass.olMail Then
                 OutLookMailItem = CType(OutlookInspector.CurrentItem, Outlook.MailItem)
                 If OutLookMailItem.Sent Then
-                    Util.MyTrace(3, "initialize toolbar/menu/ribbon for read")
+                    Util.MyTrace(TraceLevel.Info, "initialize toolbar/menu/ribbon for read")
                     InspectorTBEncryptContents.Visible = False
                     InspectorTBEncryptAttachments.Visible = False
                     InspectorTBEncryptImages.Visible = False
@@ -65,7 +65,7 @@ Partial Public Class AddinModule
                     ' activations then keep the states the user chose and are not reset from the
                     ' explorer toolbar.
                     If InspectorToolBar.Description.Length = 0 Then
-                        Util.MyTrace(3, "initialize toolbar/menu/ribbon for send")
+                        Util.MyTrace(TraceLevel.Info, "initialize toolbar/menu/ribbon for send")
                         InspectorToolBar.Description = "Set"
                         InspectorTBEncryptContents.State = ExplorerTBEncryptContents.State
                         InspectorTBEncryptAttachments.State = ExplorerTBEncryptAttachments.State
@@ -121,7 +121,7 @@ Partial Public Class AddinModule
             If InspectorRTContactEmail.Tag > 1 Then
                 EmailIndex = " " + InspectorRTContactEmail.Tag.ToString()
             End If
-            Util.MyTrace(3, "emailindex=" + EmailIndex)
+            Util.MyTrace(TraceLevel.Info, "emailindex=" + EmailIndex)
             OutLookContactItem = CType(OutLookInspector.CurrentItem, Outlook.ContactItem)
 
             OutLookModifiedCustomUserProperty = OutLookContactItem.UserProperties.Find("PTP Encrypt Contents" + EmailIndex)
@@ -130,7 +130,7 @@ Partial Public Class AddinModule
             If Not (OutLookModifiedCustomUserProperty Is Nothing) _
               AndAlso OutLookModifiedCustomUserProperty.Type = Outlook.OlUserPropertyType.olYesNo _
               Then
-                Util.MyTrace(3, OutLookModifiedCustomUserProperty.Name + "=" + OutLookModifiedCustomUserProperty.Value.ToString())
+                Util.MyTrace(TraceLevel.Info, OutLookModifiedCustomUserProperty.Name + "=" + OutLookModifiedCustomUserProperty.Value.ToString())
                 InspectorRTContactEncryptAll.Pressed = CType(OutLookModifiedCustomUserProperty.Value, Boolean)
             Else
                 InspectorRTContactEncryptAll.Pressed = False
@@ -140,7 +140,7 @@ Partial Public Class AddinModule
             If Not (OutLookModifiedCustomUserProperty Is Nothing) _
               AndAlso OutLookModifiedCustomUserProperty.Type = Outlook.OlUserPropertyType.olYesNo _
               Then
-                Util.MyTrace(3, OutLookModifiedCustomUserProperty.Name + "=" + OutLookModifiedCustomUserProperty.Value.ToString())
+                Util.MyTrace(TraceLevel.Info, OutLookModifiedCustomUserProperty.Name + "=" + OutLookModifiedCustomUserProperty.Value.ToString())
                 InspectorRTContactEncryptAttachments.Pressed = CType(OutLookModifiedCustomUserProperty.Value, Boolean)
             Else
                 InspectorRTContactEncryptAttachments.Pressed = False
@@ -157,7 +157,7 @@ Partial Public Class AddinModule
           Optional ByVal Icon As MessageBoxIcon = MessageBoxIcon.Information, _
           Optional ByVal Buttons As MessageBoxButtons = MessageBoxButtons.OK) As MessageBoxButtons
 
-            Util.MyTrace(3, Message)
+            Util.MyTrace(TraceLevel.Info, Message)
             Message = Util.RtfText(Message)
             Dim Timeout As Integer = 0
 
@@ -190,7 +190,7 @@ Partial Public Class AddinModule
           Optional ByVal Buttons As MessageBoxButtons = MessageBoxButtons.OK _
           ) As MessageBoxButtons
 
-            Util.MyTrace(3, Message)
+            Util.MyTrace(TraceLevel.Info, Message)
             If Buttons = MessageBoxButtons.OKCancel Then
                 Message += vbCrLf + vbCrLf + "Click OK to send the message WITHOUT encryption."
             End If
@@ -219,7 +219,7 @@ Partial Public Class AddinModule
             Dim SignalReceived As Integer
             Dim MessageReplacement As String = Nothing
 
-            Util.MyTrace(3, Util.AssemblyProduct() + ";op=" + Operation + ";ex=" + Execute.ToString() + ";targetfolder=" + TargetFolder + ";targetlist=" + TargetList)
+            Util.MyTrace(TraceLevel.Info, Util.AssemblyProduct() + ";op=" + Operation + ";ex=" + Execute.ToString() + ";targetfolder=" + TargetFolder + ";targetlist=" + TargetList)
             ' Cleared on each call so that a message from an earlier run is not reported again.
             ResultMessage = ""
             Result = True
@@ -227,7 +227,7 @@ Partial Public Class AddinModule
             Try
 
                 If (WaitHandle Is Nothing) Then
-                    Util.MyTrace(3, "creating wait handle")
+                    Util.MyTrace(TraceLevel.Info, "creating wait handle")
                     ' A named system event that is created once and reused on later calls. The
                     ' client process signals it by the name "PTPOutLook", so the name must match
                     ' on both sides.
@@ -239,7 +239,7 @@ Partial Public Class AddinModule
                 ' The client is found by process name, and a new one is started only when none is
                 ' running.
                 ProcessEx = Process.GetProcessesByName(Util.AssemblyProduct())
-                Util.MyTrace(3, "Existingprocess.Length=" + ProcessEx.Length.ToString())
+                Util.MyTrace(TraceLevel.Info, "Existingprocess.Length=" + ProcessEx.Length.ToString())
                 If ProcessEx.Length = 0 Then
                     Params = "/lo"
                     Dim StartInfo As ProcessStartInfo = New ProcessStartInfo(ExeFile, Params)
@@ -251,14 +251,14 @@ Partial Public Class AddinModule
                     ' when neither is signaled in time, which falls to the last branch.
                     WaitHandleArray(1) = New EventWaitHandle(False, EventResetMode.ManualReset, "PTPOutLookStartFailed")
                     WaitHandleArray(1).Reset()
-                    Util.MyTrace(3, "starting: " + ExeFile + " " + Params)
+                    Util.MyTrace(TraceLevel.Info, "starting: " + ExeFile + " " + Params)
                     Process.Start(StartInfo)
                     ' The registry value is in seconds and defaults to 45, so the wait is 45000
                     ' ms; a value of 30 gives 30000 ms.
                     Timeout = UserRegistryKey.GetValue("ClientStartTimeout", 45) * 1000
-                    Util.MyTrace(3, "waiting for client start(" + Timeout.ToString() + ")")
+                    Util.MyTrace(TraceLevel.Info, "waiting for client start(" + Timeout.ToString() + ")")
                     SignalReceived = Threading.WaitHandle.WaitAny(WaitHandleArray, Timeout, False)
-                    Util.MyTrace(3, "signal recd=" + SignalReceived.ToString())
+                    Util.MyTrace(TraceLevel.Info, "signal recd=" + SignalReceived.ToString())
                     If SignalReceived = 0 Then
                         ' success
                     ElseIf SignalReceived = 1 Then
@@ -274,12 +274,12 @@ Partial Public Class AddinModule
                     ' throws into the outer Catch.
                     ProcessEx = Process.GetProcessesByName(Util.AssemblyProduct())
                 End If
-                Util.MyTrace(3, ProcessEx(0).ProcessName + " active id=" + ProcessEx(0).Id.ToString())
+                Util.MyTrace(TraceLevel.Info, ProcessEx(0).ProcessName + " active id=" + ProcessEx(0).Id.ToString())
 
                 ' An empty Operation only makes sure the client is running, and nothing is sent to
                 ' it.
                 If Operation.Length = 0 Then
-                    Util.MyTrace(3, "end=" + Result.ToString())
+                    Util.MyTrace(TraceLevel.Info, "end=" + Result.ToString())
                     Return Result
                 End If
 
@@ -292,13 +292,13 @@ Partial Public Class AddinModule
                     ' the process, leads to the Catch below. That Catch sends the same operation
                     ' again without configuring.
                     RemotingConfiguration.Configure(DalveLixDllPath + ".config", False)
-                    Util.MyTrace(3, "remoting configuration completed")
+                    Util.MyTrace(TraceLevel.Info, "remoting configuration completed")
 
                     Dim rt As New RemotingProxy.RemoteAccess()
                     rt.SfxPassword = SfxPassword
                     rt.SetContextMenuOperation(Operation, TargetList, TargetFolder, Execute)
                     If Execute Then
-                        Util.MyTrace(3, "waiting for client")
+                        Util.MyTrace(TraceLevel.Info, "waiting for client")
                         Do
                             ' Waits in 3-second slices so that a client process that has exited
                             ' ends the wait with an exception. There is no overall limit: the loop
@@ -311,7 +311,7 @@ Partial Public Class AddinModule
                         ' A code of 0 means success. Any other code shows the client's message,
                         ' and the result is False.
                         SignalReceived = rt.LastErrorCode
-                        Util.MyTrace(3, "signal recd, code=" + SignalReceived.ToString())
+                        Util.MyTrace(TraceLevel.Info, "signal recd, code=" + SignalReceived.ToString())
                         ResultMessage = rt.LastErrorMessage
                         ' SfxPassword is ByRef, so the value the client returns reaches the
                         ' caller.
@@ -327,12 +327,12 @@ Partial Public Class AddinModule
 
                 Catch ex2 As Exception
                     Try
-                        Util.MyTrace(3, "remoting already configured")
+                        Util.MyTrace(TraceLevel.Info, "remoting already configured")
                         Dim rt As New RemotingProxy.RemoteAccess()
                         rt.SfxPassword = SfxPassword
                         rt.SetContextMenuOperation(Operation, TargetList, TargetFolder, Execute)
                         If Execute Then
-                            Util.MyTrace(3, "waiting for client")
+                            Util.MyTrace(TraceLevel.Info, "waiting for client")
                             Do
                                 ExitLoop = WaitHandle.WaitOne(3000, False)
                                 If Not ExitLoop AndAlso ProcessEx(0).HasExited Then
@@ -340,7 +340,7 @@ Partial Public Class AddinModule
                                 End If
                             Loop Until ExitLoop
                             SignalReceived = rt.LastErrorCode
-                            Util.MyTrace(3, "signal recd, code=" + SignalReceived.ToString())
+                            Util.MyTrace(TraceLevel.Info, "signal recd, code=" + SignalReceived.ToString())
                             ResultMessage = rt.LastErrorMessage
                             SfxPassword = rt.SfxPassword
                             MessageReplacement = rt.MessageReplacment
@@ -389,12 +389,12 @@ Partial Public Class AddinModule
                 Else
                     PTPSfxMessageReplacementText = MessageReplacementArray(0)
                 End If
-                Util.MyTrace(4, "replacementhtml=" + PTPMessageReplacementHtml)
-                Util.MyTrace(4, "replacementtext=" + PTPMessageReplacementText)
-                Util.MyTrace(4, "sfxreplacementtext=" + PTPSfxMessageReplacementText)
+                Util.MyTrace(TraceLevel.Verbose, "replacementhtml=" + PTPMessageReplacementHtml)
+                Util.MyTrace(TraceLevel.Verbose, "replacementtext=" + PTPMessageReplacementText)
+                Util.MyTrace(TraceLevel.Verbose, "sfxreplacementtext=" + PTPSfxMessageReplacementText)
             End If
 
-            Util.MyTrace(3, "end=" + Result.ToString())
+            Util.MyTrace(TraceLevel.Info, "end=" + Result.ToString())
             Return Result
 
         End Function
@@ -406,13 +406,13 @@ Partial Public Class AddinModule
         ''' </summary>
         Private Function GetPTPFileName(ByVal Directory As String, ByVal FileName As String) As String
             Dim PTPFileName As String = Directory + Path.GetFileNameWithoutExtension(FileName) + ".ptp"
-            Util.MyTrace(3, "trying: " + PTPFileName)
+            Util.MyTrace(TraceLevel.Info, "trying: " + PTPFileName)
             If Not IO.File.Exists(PTPFileName) Then
                 PTPFileName = Directory + Path.GetFileNameWithoutExtension(FileName) + ".ptx"
-                Util.MyTrace(3, "trying: " + PTPFileName)
+                Util.MyTrace(TraceLevel.Info, "trying: " + PTPFileName)
                 If Not IO.File.Exists(PTPFileName) Then
                     PTPFileName = Directory + Path.GetFileNameWithoutExtension(FileName) + ".exe"
-                    Util.MyTrace(3, "trying: " + PTPFileName)
+                    Util.MyTrace(TraceLevel.Info, "trying: " + PTPFileName)
                 End If
             End If
             Return PTPFileName
@@ -429,18 +429,18 @@ Partial Public Class AddinModule
             For Each fn In fc
                 If Path.GetFileNameWithoutExtension(fn) = Path.GetFileNameWithoutExtension(FileName) Then
                     If Not Path.GetExtension(fn).Equals(".ptp", StringComparison.InvariantCultureIgnoreCase) Then
-                        Util.MyTrace(3, fn)
+                        Util.MyTrace(TraceLevel.Info, fn)
                         Return fn
                     End If
                 End If
             Next
-            Util.MyTrace(3, "")
+            Util.MyTrace(TraceLevel.Info, "")
             Return ""
         End Function
 
         Private Sub OutlookEvents_NewMailEx(ByVal sender As Object, ByVal entryIDCollection As String) Handles OutlookEvents.NewMailEx
             If Not AddInEnabled Then Exit Sub
-            Util.MyTrace(3, "")
+            Util.MyTrace(TraceLevel.Info, "")
             ' The False argument is passed to NewMail as it stands.
             NewMail(entryIDCollection, False)
         End Sub

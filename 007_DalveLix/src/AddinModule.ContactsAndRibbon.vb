@@ -34,7 +34,7 @@ Partial Public Class AddinModule
         Dim NewContact As Outlook.ContactItem = Nothing
         Dim UserProp As Outlook.UserProperty = Nothing
 
-        Util.MyTrace(3, OutLookNS.Application.ActiveInspector.Caption)
+        Util.MyTrace(TraceLevel.Info, OutLookNS.Application.ActiveInspector.Caption)
         If OutLookNS.Application.ActiveInspector.CurrentItem.Class = Outlook.OlObjectClass.olContact Then
             NewContact = CType(OutLookNS.Application.ActiveInspector.CurrentItem, Outlook.ContactItem)
             ' Tag 0 and tag 1 both use the unsuffixed names, so slot 1 stays compatible with
@@ -43,7 +43,7 @@ Partial Public Class AddinModule
                 EmailIndex = " "
                 EmailIndex &= Me.InspectorRTContactEmail.Tag.ToString
             End If
-            Util.MyTrace(3, "emailindex=" & EmailIndex)
+            Util.MyTrace(TraceLevel.Info, "emailindex=" & EmailIndex)
 
             UserProp = NewContact.UserProperties.Find("PTP Contact" & EmailIndex)
             If UserProp Is Nothing Then
@@ -80,7 +80,7 @@ Partial Public Class AddinModule
 
         ' This trace sits outside the Try, so a failure reading the recipient here still reaches
         ' the caller.
-        Util.MyTrace(3, "name=" & Recipient.Name & ";addr=" & Recipient.Address)
+        Util.MyTrace(TraceLevel.Info, "name=" & Recipient.Name & ";addr=" & Recipient.Address)
 
         Try
             Contact = FindContactFolders(Recipient, EmailIndex, Folders)
@@ -88,7 +88,7 @@ Partial Public Class AddinModule
                 Contact = FindContactFolders(Recipient, EmailIndex, Folders, 2)
             End If
         Catch ex As System.Exception
-            Util.MyTrace(1, ex.ToString)
+            Util.MyTrace(TraceLevel.Error, ex.ToString)
         End Try
 
         Return Contact
@@ -106,7 +106,7 @@ Partial Public Class AddinModule
         Dim Exception As System.Exception
 
         If Indent = 0 Then
-            Util.MyTrace(3, "pass=" & Pass.ToString & ";name=" & Recipient.Name & ";addr=" & Recipient.Address)
+            Util.MyTrace(TraceLevel.Info, "pass=" & Pass.ToString & ";name=" & Recipient.Name & ";addr=" & Recipient.Address)
         End If
 
         If Folders Is Nothing Then
@@ -115,9 +115,9 @@ Partial Public Class AddinModule
         Folder = Folders.GetFirst
         While Not Folder Is Nothing
             Try
-                Util.MyTrace(4, Space(Indent + 1) & "folder=" & Folder.Name & ";itemtype=" & [Enum].GetName(GetType(Outlook.OlItemType), Folder.DefaultItemType))
+                Util.MyTrace(TraceLevel.Verbose, Space(Indent + 1) & "folder=" & Folder.Name & ";itemtype=" & [Enum].GetName(GetType(Outlook.OlItemType), Folder.DefaultItemType))
             Catch Exception
-                Util.MyTrace(3, Exception.ToString)
+                Util.MyTrace(TraceLevel.Info, Exception.ToString)
             End Try
 
             ' Only folders whose default item type is contacts are scanned for a match. Other
@@ -161,7 +161,7 @@ Partial Public Class AddinModule
         Dim ContactItems As Outlook.Items
         Dim Item As Object
 
-        Util.MyTrace(4, Space(Indent) & "folder=" & Folder.Name & ";itemtype=" & [Enum].GetName(GetType(Outlook.OlItemType), Folder.DefaultItemType) & ";items=" & Folder.Items.Count.ToString & ";folders=" & Folder.Folders.Count.ToString & ";pass=" & Pass.ToString)
+        Util.MyTrace(TraceLevel.Verbose, Space(Indent) & "folder=" & Folder.Name & ";itemtype=" & [Enum].GetName(GetType(Outlook.OlItemType), Folder.DefaultItemType) & ";items=" & Folder.Items.Count.ToString & ";folders=" & Folder.Folders.Count.ToString & ";pass=" & Pass.ToString)
         ContactItems = Folder.Items
         Item = ContactItems.GetFirst
         While Not Item Is Nothing
@@ -172,15 +172,15 @@ Partial Public Class AddinModule
             Else
                 Contact = CType(Item, Outlook.ContactItem)
 
-                Util.MyTrace(4, Space(Indent) & "  Contact: " & Contact.FullName)
+                Util.MyTrace(TraceLevel.Verbose, Space(Indent) & "  Contact: " & Contact.FullName)
 
-                Util.MyTrace(4, Space(Indent) & "   Email1: " & Util.NullString(Contact.Email1DisplayName) & "|" & Util.NullString(Contact.Email1Address) & "|" & Util.NullString(Contact.Email1AddressType))
+                Util.MyTrace(TraceLevel.Verbose, Space(Indent) & "   Email1: " & Util.NullString(Contact.Email1DisplayName) & "|" & Util.NullString(Contact.Email1Address) & "|" & Util.NullString(Contact.Email1AddressType))
                 ' Slots 2 and 3 are traced only when they have a display name.
                 If Not Contact.Email2DisplayName Is Nothing Then
-                    Util.MyTrace(4, Space(Indent) & "   Email2: " & Util.NullString(Contact.Email2DisplayName) & "|" & Util.NullString(Contact.Email2Address) & "|" & Util.NullString(Contact.Email2AddressType))
+                    Util.MyTrace(TraceLevel.Verbose, Space(Indent) & "   Email2: " & Util.NullString(Contact.Email2DisplayName) & "|" & Util.NullString(Contact.Email2Address) & "|" & Util.NullString(Contact.Email2AddressType))
                 End If
                 If Not Contact.Email3DisplayName Is Nothing Then
-                    Util.MyTrace(4, Space(Indent) & "   Email3: " & Util.NullString(Contact.Email3DisplayName) & "|" & Util.NullString(Contact.Email3Address) & "|" & Util.NullString(Contact.Email3AddressType))
+                    Util.MyTrace(TraceLevel.Verbose, Space(Indent) & "   Email3: " & Util.NullString(Contact.Email3DisplayName) & "|" & Util.NullString(Contact.Email3Address) & "|" & Util.NullString(Contact.Email3AddressType))
                 End If
 
                 If Pass = 1 Then  ' force name match first before generic email match
@@ -193,29 +193,29 @@ Partial Public Class AddinModule
                         ' order 1, 2, 3, and the first hit wins.
                         If OutlookContactStrictMatch = True Then
                             If Util.NullString(Contact.Email1DisplayName).Equals(Recipient.Name, StringComparison.OrdinalIgnoreCase) AndAlso Util.NullString(Contact.Email1Address).Equals(Recipient.Address, StringComparison.OrdinalIgnoreCase) Then
-                                Util.MyTrace(4, Space(Indent) & "namematch-1-strict")
+                                Util.MyTrace(TraceLevel.Verbose, Space(Indent) & "namematch-1-strict")
                                 EmailIndex = ""
                                 Return Contact
                             ElseIf Util.NullString(Contact.Email2DisplayName).Equals(Recipient.Name, StringComparison.OrdinalIgnoreCase) AndAlso Util.NullString(Contact.Email2Address).Equals(Recipient.Address, StringComparison.OrdinalIgnoreCase) Then
-                                Util.MyTrace(4, Space(Indent) & "namematch-2-strict")
+                                Util.MyTrace(TraceLevel.Verbose, Space(Indent) & "namematch-2-strict")
                                 EmailIndex = " 2"
                                 Return Contact
                             ElseIf Util.NullString(Contact.Email3DisplayName).Equals(Recipient.Name, StringComparison.OrdinalIgnoreCase) AndAlso Util.NullString(Contact.Email3Address).Equals(Recipient.Address, StringComparison.OrdinalIgnoreCase) Then
-                                Util.MyTrace(4, Space(Indent) & "namematch-3-strict")
+                                Util.MyTrace(TraceLevel.Verbose, Space(Indent) & "namematch-3-strict")
                                 EmailIndex = " 3"
                                 Return Contact
                             End If
                         Else
                             If Util.NullString(Contact.Email1DisplayName).Equals(Recipient.Name, StringComparison.OrdinalIgnoreCase) Then
-                                Util.MyTrace(4, Space(Indent) & "namematch-1")
+                                Util.MyTrace(TraceLevel.Verbose, Space(Indent) & "namematch-1")
                                 EmailIndex = ""
                                 Return Contact
                             ElseIf Util.NullString(Contact.Email2DisplayName).Equals(Recipient.Name, StringComparison.OrdinalIgnoreCase) Then
-                                Util.MyTrace(4, Space(Indent) & "namematch-2")
+                                Util.MyTrace(TraceLevel.Verbose, Space(Indent) & "namematch-2")
                                 EmailIndex = " 2"
                                 Return Contact
                             ElseIf Util.NullString(Contact.Email3DisplayName).Equals(Recipient.Name, StringComparison.OrdinalIgnoreCase) Then
-                                Util.MyTrace(4, Space(Indent) & "namematch-3")
+                                Util.MyTrace(TraceLevel.Verbose, Space(Indent) & "namematch-3")
                                 EmailIndex = " 3"
                                 Return Contact
                             End If
@@ -223,15 +223,15 @@ Partial Public Class AddinModule
                     End If
                 Else
                     If Util.NullString(Contact.Email1Address).Equals(Recipient.Address, StringComparison.OrdinalIgnoreCase) Then
-                        Util.MyTrace(4, Space(Indent) & "emailmatch-1")
+                        Util.MyTrace(TraceLevel.Verbose, Space(Indent) & "emailmatch-1")
                         EmailIndex = ""
                         Return Contact
                     ElseIf Util.NullString(Contact.Email2Address).Equals(Recipient.Address, StringComparison.OrdinalIgnoreCase) Then
-                        Util.MyTrace(4, Space(Indent) & "emailmatch-2")
+                        Util.MyTrace(TraceLevel.Verbose, Space(Indent) & "emailmatch-2")
                         EmailIndex = " 2"
                         Return Contact
                     ElseIf Util.NullString(Contact.Email3Address).Equals(Recipient.Address, StringComparison.OrdinalIgnoreCase) Then
-                        Util.MyTrace(4, Space(Indent) & "emailmatch-3")
+                        Util.MyTrace(TraceLevel.Verbose, Space(Indent) & "emailmatch-3")
                         EmailIndex = " 3"
                         Return Contact
                     End If
@@ -254,7 +254,7 @@ Partial Public Class AddinModule
         Dim Folders As Outlook.Folders
 
         If Indent = 0 Then
-            Util.MyTrace(3, "targetfolder=" & FolderName)
+            Util.MyTrace(TraceLevel.Info, "targetfolder=" & FolderName)
         End If
 
         If StartFolder Is Nothing Then
@@ -266,9 +266,9 @@ Partial Public Class AddinModule
         End If
         While Not Folder Is Nothing
             Try
-                Util.MyTrace(4, Space(Indent) & "folder=" & Folder.Name & ";desc=" & Folder.Description & ";itemtype=" & [Enum].GetName(GetType(Outlook.OlItemType), Folder.DefaultItemType) & ";defmsgcls=" & Folder.DefaultMessageClass)
+                Util.MyTrace(TraceLevel.Verbose, Space(Indent) & "folder=" & Folder.Name & ";desc=" & Folder.Description & ";itemtype=" & [Enum].GetName(GetType(Outlook.OlItemType), Folder.DefaultItemType) & ";defmsgcls=" & Folder.DefaultMessageClass)
             Catch Exception
-                Util.MyTrace(3, Exception.ToString)
+                Util.MyTrace(TraceLevel.Info, Exception.ToString)
             End Try
 
             If Folder.Name.Equals(FolderName, System.StringComparison.InvariantCultureIgnoreCase) Then
@@ -299,7 +299,7 @@ Partial Public Class AddinModule
     ''' </summary>
     Private Sub DecryptMessageContextButton_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles DecryptMessageContextButton.Click
         If AddInEnabled = False Then Exit Sub
-        Util.MyTrace(3, "")
+        Util.MyTrace(TraceLevel.Info, "")
         ExplorerTBDecryptMessage_Click(Nothing)
     End Sub
     ''' <summary>
@@ -315,7 +315,7 @@ Partial Public Class AddinModule
             ADXContrl.State = ADXMsoButtonState.adxMsoButtonUp
             ExplorerMBSaveOriginal.State = ADXContrl.State
         End If
-        Util.MyTrace(3, ADXContrl.Caption & "=" & ADXContrl.State.ToString)
+        Util.MyTrace(TraceLevel.Info, ADXContrl.Caption & "=" & ADXContrl.State.ToString)
     End Sub
 #End Region
 
@@ -333,9 +333,9 @@ Partial Public Class AddinModule
         Dim InspectorX As Outlook.Inspector = OutlookApp.ActiveInspector
 
         If AddInEnabled = False Then Exit Sub
-        Util.MyTrace(3, InspectorX.Caption)
+        Util.MyTrace(TraceLevel.Info, InspectorX.Caption)
         ItemX = InspectorX.CurrentItem()
-        Util.MyTrace(3, "item class=" & System.[Enum].GetName(GetType(Outlook.OlObjectClass), ItemX.class))
+        Util.MyTrace(TraceLevel.Info, "item class=" & System.[Enum].GetName(GetType(Outlook.OlObjectClass), ItemX.class))
 
         ExplorerTBDecryptMessage_Click(sender)
 
@@ -346,9 +346,9 @@ Partial Public Class AddinModule
         Dim InspectorX As Outlook.Inspector = OutlookApp.ActiveInspector
 
         If AddInEnabled = False Then Exit Sub
-        Util.MyTrace(3, InspectorX.Caption)
+        Util.MyTrace(TraceLevel.Info, InspectorX.Caption)
         ItemX = InspectorX.CurrentItem()
-        Util.MyTrace(3, "item class=" & System.[Enum].GetName(GetType(Outlook.OlObjectClass), ItemX.class))
+        Util.MyTrace(TraceLevel.Info, "item class=" & System.[Enum].GetName(GetType(Outlook.OlObjectClass), ItemX.class))
 
         ExplorerTBDecryptMessage_Click(sender)
 
@@ -360,7 +360,7 @@ Partial Public Class AddinModule
     Private Sub InspectorRTContactEmail1_OnClick(ByVal sender As Object, ByVal control As IRibbonControl, ByVal pressed As Boolean) Handles InspectorRTContactEmail1.OnClick
         Dim Button As ADXRibbonButton
         Button = sender
-        Util.MyTrace(3, Button.Caption & ";tag=" & Button.Tag.ToString)
+        Util.MyTrace(TraceLevel.Info, Button.Caption & ";tag=" & Button.Tag.ToString)
         Me.InspectorRTContactEmail.Caption = Button.Caption
         Me.InspectorRTContactEmail.Tag = Button.Tag
         DisplayContactProperties(OutLookNS.Application.ActiveInspector())
@@ -369,7 +369,7 @@ Partial Public Class AddinModule
     Private Sub InspectorRTContactEmail2_OnClick(ByVal sender As Object, ByVal control As IRibbonControl, ByVal pressed As Boolean) Handles InspectorRTContactEmail2.OnClick
         Dim Button As ADXRibbonButton
         Button = sender
-        Util.MyTrace(3, Button.Caption & ";tag=" & Button.Tag.ToString)
+        Util.MyTrace(TraceLevel.Info, Button.Caption & ";tag=" & Button.Tag.ToString)
         Me.InspectorRTContactEmail.Caption = Button.Caption
         Me.InspectorRTContactEmail.Tag = Button.Tag
         DisplayContactProperties(OutLookNS.Application.ActiveInspector())
@@ -378,7 +378,7 @@ Partial Public Class AddinModule
     Private Sub InspectorRTContactEmail3_OnClick(ByVal sender As Object, ByVal control As IRibbonControl, ByVal pressed As Boolean) Handles InspectorRTContactEmail3.OnClick
         Dim Button As ADXRibbonButton
         Button = sender
-        Util.MyTrace(3, Button.Caption & ";tag=" & Button.Tag.ToString)
+        Util.MyTrace(TraceLevel.Info, Button.Caption & ";tag=" & Button.Tag.ToString)
         Me.InspectorRTContactEmail.Caption = Button.Caption
         Me.InspectorRTContactEmail.Tag = Button.Tag
         DisplayContactProperties(OutLookNS.Application.ActiveInspector())
@@ -394,7 +394,7 @@ Partial Public Class AddinModule
         Dim nextButtonTo As ADXRibbonButton = Nothing
 
         nextButton = sender
-        Util.MyTrace(3, nextButton.Caption & ";tag=" & nextButton.Tag.ToString)
+        Util.MyTrace(TraceLevel.Info, nextButton.Caption & ";tag=" & nextButton.Tag.ToString)
         ' An unset Tag of 0 is taken as slot 1.
         If InspectorRTContactEmail.Tag = 0 Then
             InspectorRTContactEmail.Tag = 1
@@ -432,7 +432,7 @@ Partial Public Class AddinModule
                 ExplorerTBEncryptImages.State = ADXMsoButtonState.adxMsoButtonUp
             End If
         End If
-        Util.MyTrace(3, sender.caption + "=" + pressed.ToString)
+        Util.MyTrace(TraceLevel.Info, sender.caption + "=" + pressed.ToString)
     End Sub
 
     ''' <summary>
@@ -452,7 +452,7 @@ Partial Public Class AddinModule
                 ExplorerTBEncryptImages.State = ADXMsoButtonState.adxMsoButtonUp
             End If
         End If
-        Util.MyTrace(3, sender.caption + "=" + pressed.ToString)
+        Util.MyTrace(TraceLevel.Info, sender.caption + "=" + pressed.ToString)
     End Sub
 
     Private Sub ExplorerRTEncryptImages_OnClick(ByVal sender As Object, ByVal control As IRibbonControl, ByVal pressed As Boolean) Handles ExplorerRTEncryptImages.OnClick
@@ -467,7 +467,7 @@ Partial Public Class AddinModule
         Else
             ExplorerTBEncryptImages.State = ADXMsoButtonState.adxMsoButtonUp
         End If
-        Util.MyTrace(3, sender.caption + "=" + pressed.ToString)
+        Util.MyTrace(TraceLevel.Info, sender.caption + "=" + pressed.ToString)
     End Sub
     ''' <summary>
     ''' Keeps the toolbar button in the same state as the ribbon button.
@@ -478,7 +478,7 @@ Partial Public Class AddinModule
         Else
             ExplorerTBDecryptBody.State = ADXMsoButtonState.adxMsoButtonUp
         End If
-        Util.MyTrace(3, sender.caption + "=" + pressed.ToString)
+        Util.MyTrace(TraceLevel.Info, sender.caption + "=" + pressed.ToString)
     End Sub
     Private Sub ExplorerRTDecryptAttachments_OnClick(ByVal sender As Object, ByVal control As IRibbonControl, ByVal pressed As Boolean) Handles ExplorerRTDecryptAttachments.OnClick
         If pressed Then
@@ -486,7 +486,7 @@ Partial Public Class AddinModule
         Else
             ExplorerTBDecryptAttachments.State = ADXMsoButtonState.adxMsoButtonUp
         End If
-        Util.MyTrace(3, sender.caption + "=" + pressed.ToString)
+        Util.MyTrace(TraceLevel.Info, sender.caption + "=" + pressed.ToString)
     End Sub
     ''' <summary>
     ''' Mirrors the ribbon save-original choice onto the menu button that the explorer code reads.
@@ -497,20 +497,20 @@ Partial Public Class AddinModule
         Else
             ExplorerMBSaveOriginal.State = ADXMsoButtonState.adxMsoButtonUp
         End If
-        Util.MyTrace(3, sender.caption + "=" + pressed.ToString)
+        Util.MyTrace(TraceLevel.Info, sender.caption + "=" + pressed.ToString)
     End Sub
 
     Private Sub ExplorerRTSendKeyFile_OnClick(ByVal sender As Object, ByVal control As IRibbonControl, ByVal pressed As Boolean) Handles ExplorerRTSendKeyFile.OnClick
-        Util.MyTrace(3, sender.caption)
+        Util.MyTrace(TraceLevel.Info, sender.caption)
         ExplorerTBSendKeyFile_Click(sender)
     End Sub
     Private Sub ExplorerRTDecryptMessage_OnClick(ByVal sender As Object, ByVal control As IRibbonControl, ByVal pressed As Boolean) Handles ExplorerRTDecryptMessage.OnClick
-        Util.MyTrace(3, sender.caption)
+        Util.MyTrace(TraceLevel.Info, sender.caption)
         ExplorerTBDecryptMessage_Click(sender)
     End Sub
 
     Private Sub ExplorerRTLabel_OnClick(ByVal sender As Object, ByVal control As IRibbonControl, ByVal pressed As Boolean) Handles ExplorerRTLabel.OnClick
-        Util.MyTrace(3, sender.caption)
+        Util.MyTrace(TraceLevel.Info, sender.caption)
         ExplorerTBLabel_Click(sender)
     End Sub
 

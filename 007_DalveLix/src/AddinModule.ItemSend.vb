@@ -40,27 +40,27 @@ Partial Public Class AddinModule
         fni = Nothing
 
         Try
-            MyTrace(3, "Start----------------------------------------------------------------")
-            MyTrace(3, "class  =" & [Enum].GetName(GetType(Outlook.OlObjectClass), e.Item.Class))
+            MyTrace(TraceLevel.Info, "Start----------------------------------------------------------------")
+            MyTrace(TraceLevel.Info, "class  =" & [Enum].GetName(GetType(Outlook.OlObjectClass), e.Item.Class))
             If Not e.Item.Class = Outlook.OlObjectClass.olMail Then
                 Return
             End If
             mailcopy = e.Item
-            MyTrace(3, "from   =" + CObj(mailcopy).SenderEmailAddress + " (" + mailcopy.SenderName + ")")
-            MyTrace(3, "to     =" & mailcopy.To)
-            MyTrace(3, "subj   =" & mailcopy.Subject)
-            MyTrace(3, "format =" & [Enum].GetName(GetType(Outlook.OlEditorType), CObj(mailcopy).BodyFormat) & ";att=" & mailcopy.Attachments.Count.ToString)
-            MyTrace(3, "created=" & mailcopy.CreationTime & ";sent=" & mailcopy.SentOn & ";recd=" & mailcopy.ReceivedTime)
-            MyTrace(3, " folder=" & ParentPath(mailcopy.Parent))
-            MyTrace(3, "user properties(" & mailcopy.UserProperties.Count.ToString & ")")
+            MyTrace(TraceLevel.Info, "from   =" + CObj(mailcopy).SenderEmailAddress + " (" + mailcopy.SenderName + ")")
+            MyTrace(TraceLevel.Info, "to     =" & mailcopy.To)
+            MyTrace(TraceLevel.Info, "subj   =" & mailcopy.Subject)
+            MyTrace(TraceLevel.Info, "format =" & [Enum].GetName(GetType(Outlook.OlEditorType), CObj(mailcopy).BodyFormat) & ";att=" & mailcopy.Attachments.Count.ToString)
+            MyTrace(TraceLevel.Info, "created=" & mailcopy.CreationTime & ";sent=" & mailcopy.SentOn & ";recd=" & mailcopy.ReceivedTime)
+            MyTrace(TraceLevel.Info, " folder=" & ParentPath(mailcopy.Parent))
+            MyTrace(TraceLevel.Info, "user properties(" & mailcopy.UserProperties.Count.ToString & ")")
             For i = 1 To mailcopy.UserProperties.Count
                 cup = mailcopy.UserProperties.Item(i)
-                MyTrace(3, cup.Name & "=" & cup.Value.ToString)
+                MyTrace(TraceLevel.Info, cup.Name & "=" & cup.Value.ToString)
             Next
-            MyTrace(3, "recipients(" & mailcopy.Recipients.Count.ToString & ")")
+            MyTrace(TraceLevel.Info, "recipients(" & mailcopy.Recipients.Count.ToString & ")")
             For i = 1 To mailcopy.Recipients.Count
                 r = mailcopy.Recipients.Item(i)
-                MyTrace(3, "name=" & NullString(r.Name) & _
+                MyTrace(TraceLevel.Info, "name=" & NullString(r.Name) & _
                            ";addr=" & NullString(r.Address) & _
                         ";type=" & [Enum].GetName(GetType(Outlook.OlMailRecipientType), r.Type))
             Next
@@ -78,16 +78,16 @@ Partial Public Class AddinModule
             End If
 
             If OutlookContactLookUp Then
-                MyTrace(3, "")
+                MyTrace(TraceLevel.Info, "")
                 'using recipient default to first to address
                 de = FindContact(r, fni, Nothing)
-                MyTrace(3, "")
+                MyTrace(TraceLevel.Info, "")
             End If
             If Not de Is Nothing Then
-                MyTrace(3, "checking contact=" & de.FullName & ";emailindex=" & fni & ";propcnt=" & de.UserProperties.Count.ToString)
+                MyTrace(TraceLevel.Info, "checking contact=" & de.FullName & ";emailindex=" & fni & ";propcnt=" & de.UserProperties.Count.ToString)
                 For i = 1 To de.UserProperties.Count
                     cup = de.UserProperties.Item(i)
-                    MyTrace(3, "contact property: " & cup.Name & " (" & [Enum].GetName(GetType(Outlook.OlUserPropertyType), cup.Type) & ") = " & cup.Value.ToString)
+                    MyTrace(TraceLevel.Info, "contact property: " & cup.Name & " (" & [Enum].GetName(GetType(Outlook.OlUserPropertyType), cup.Type) & ") = " & cup.Value.ToString)
                     If cup.Name.Equals("ptp contact" & fni, StringComparison.InvariantCultureIgnoreCase) AndAlso _
                         CStr(cup.Value).Length Then
                         authtext = cup.Value
@@ -116,7 +116,7 @@ Partial Public Class AddinModule
                 Next
             End If
 
-            MyTrace(3, "encryptcontents=" & encryptcontents.ToString & ",encryptattachments=" & encryptatt.ToString & _
+            MyTrace(TraceLevel.Info, "encryptcontents=" & encryptcontents.ToString & ",encryptattachments=" & encryptatt.ToString & _
              ",encryptimages=" & encryptimages.ToString & ",encryptsfx=" & encryptsfx.ToString)
             If Not encryptcontents And Not encryptatt Then
                 If Not cup Is Nothing Then Marshal.ReleaseComObject(cup)
@@ -129,7 +129,7 @@ Partial Public Class AddinModule
             End If
 
             If Not RunProcess(VeldaVikExePath, "checklicense", "", "", True, MessageBoxButtons.OKCancel, response, "") Then
-                MyTrace(3, "checklicense failed")
+                MyTrace(TraceLevel.Info, "checklicense failed")
                 Marshal.ReleaseComObject(mailcopy)
                 If response = Windows.Forms.DialogResult.Cancel Then
                     e.Cancel = True
@@ -147,7 +147,7 @@ Partial Public Class AddinModule
             End If
 
             If CObj(mailcopy).bodyformat = Outlook.OlEditorType.olEditorRTF And mailcopy.Attachments.Count <> 0 Then
-                MyTrace(3, "RTF message")
+                MyTrace(TraceLevel.Info, "RTF message")
                 Marshal.ReleaseComObject(mailcopy)
                 response = MsgBox("Cannot encrypt RTF format messages with attachments.", MessageBoxIcon.Exclamation, MessageBoxButtons.OKCancel)
                 If response = Windows.Forms.DialogResult.Cancel Then
@@ -163,7 +163,7 @@ Partial Public Class AddinModule
                       Or current.FileName.Equals("MyPublicKey.ptp", StringComparison.InvariantCultureIgnoreCase) _
                       Or current.FileName.Equals("PTPTrace.zip", StringComparison.InvariantCultureIgnoreCase) Then
                         'contains a public key or a trace cannot be encrypted
-                        MyTrace(3, "public key/trace present")
+                        MyTrace(TraceLevel.Info, "public key/trace present")
                         If Not cup Is Nothing Then Marshal.ReleaseComObject(cup)
                         Marshal.ReleaseComObject(mailcopy)
                         Return
@@ -174,21 +174,21 @@ Partial Public Class AddinModule
 
             If Not encryptsfx Then
                 If Not RunProcess(VeldaVikExePath, "setcontact", authtext, "", True, MessageBoxButtons.YesNoCancel, response, "") Then
-                    MyTrace(3, "setcontact failed")
+                    MyTrace(TraceLevel.Info, "setcontact failed")
                     If Not cup Is Nothing Then Marshal.ReleaseComObject(cup)
                     If response = Windows.Forms.DialogResult.Yes Then
                         'send message without encryption
-                        MyTrace(3, "send without encryption")
+                        MyTrace(TraceLevel.Info, "send without encryption")
                         Marshal.ReleaseComObject(mailcopy)
                         Return
                     ElseIf response = Windows.Forms.DialogResult.Cancel Then
-                        MyTrace(3, "cancel message")
+                        MyTrace(TraceLevel.Info, "cancel message")
                         Marshal.ReleaseComObject(mailcopy)
                         e.Cancel = True
                         Return
                     End If
                     'response is no, encrypt as sfx
-                    MyTrace(3, "send self-decrypting")
+                    MyTrace(TraceLevel.Info, "send self-decrypting")
                     encryptsfx = True
                 End If
             End If
@@ -211,8 +211,8 @@ Partial Public Class AddinModule
                 Dim actt As Integer
                 If Not sua Is Nothing Then
                     actt = GetObjectProperty(sua, "AccountType")
-                    MyTrace(3, "mailitem account=" + GetObjectProperty(sua, "DisplayName"))
-                    MyTrace(3, "mailitem accounttype=" & actt.ToString)
+                    MyTrace(TraceLevel.Info, "mailitem account=" + GetObjectProperty(sua, "DisplayName"))
+                    MyTrace(TraceLevel.Info, "mailitem accounttype=" & actt.ToString)
                 End If
                 If actt <> 2 Then
                     'sent to an exchange account, will copy to PTP Sent items so we don't take up space on mail server
@@ -227,29 +227,29 @@ Partial Public Class AddinModule
                             subj = subj.Replace(ch, "_"c)
                         Next
                         fnsi = fnsi & subj & "-" & Now().ToString("yyyyMMddHHmm") & ".msg"
-                        MyTrace(3, "save original message copy to " & fnsi)
+                        MyTrace(TraceLevel.Info, "save original message copy to " & fnsi)
                         mailcopy.SaveAs(fnsi, Outlook.OlSaveAsType.olMSG)
                     Catch ex As Exception
-                        MyTrace(3, ex.ToString)
+                        MyTrace(TraceLevel.Info, ex.ToString)
                     End Try
                 Else
                     Try
-                        MyTrace(3, "save original message copy to sent items folder")
+                        MyTrace(TraceLevel.Info, "save original message copy to sent items folder")
                         mtx = mailcopy.Copy
                         mtx.UnRead = False
                         Try
                             If Not mailcopy.SaveSentMessageFolder Is Nothing Then
-                                MyTrace(3, "sentfolderparent=" + mailcopy.SaveSentMessageFolder.Parent.Name)
+                                MyTrace(TraceLevel.Info, "sentfolderparent=" + mailcopy.SaveSentMessageFolder.Parent.Name)
                                 RegisterSentItemsFolderEvents(mailcopy.SaveSentMessageFolder, Me)
                                 sto = mtx.Move(mailcopy.SaveSentMessageFolder)
                             End If
                         Catch ex As Exception
-                            MyTrace(3, ex.ToString)
+                            MyTrace(TraceLevel.Info, ex.ToString)
                         End Try
                         If Not sto Is Nothing Then
                             'mark encrypted message with link to original that was saved in sent items
                             mailcopy.UserProperties.Add("PTPOriginalID", Outlook.OlUserPropertyType.olText, True).Value = sto.EntryID
-                            MyTrace(3, "PTPOriginalID=" & sto.EntryID)
+                            MyTrace(TraceLevel.Info, "PTPOriginalID=" & sto.EntryID)
                             sto.Save()
                             Marshal.ReleaseComObject(sto)
                         End If
@@ -257,7 +257,7 @@ Partial Public Class AddinModule
                         sto = Nothing
                         mtx = Nothing
                     Catch ex As Exception
-                        MyTrace(3, ex.ToString)
+                        MyTrace(TraceLevel.Info, ex.ToString)
                     End Try
                 End If
             End If
@@ -278,7 +278,7 @@ Partial Public Class AddinModule
                 Catch
                     fno = Nothing
                 End Try
-                MyTrace(3, "save att(" & current.Index.ToString & ")=" & NullString(fno) & "," & current.DisplayName & "," & current.Type.ToString & "," & current.Position.ToString & "," & NullString(fntp))
+                MyTrace(TraceLevel.Info, "save att(" & current.Index.ToString & ")=" & NullString(fno) & "," & current.DisplayName & "," & current.Type.ToString & "," & current.Position.ToString & "," & NullString(fntp))
 
                 att = New AddinAttachment
                 att.Type = current.Type
@@ -300,7 +300,7 @@ Partial Public Class AddinModule
                     current.SaveAsFile(PTPTempDirectory & current.FileName)
                     filelist.Add(att)
                 Catch ex As Exception
-                    MyTrace(3, ex.ToString)
+                    MyTrace(TraceLevel.Info, ex.ToString)
                     Throw
                 End Try
                 If att.FileName.Equals("MessageContent.txt", StringComparison.InvariantCultureIgnoreCase) Or _
@@ -308,12 +308,12 @@ Partial Public Class AddinModule
                     att.FileName.Equals("MessageContent.rtf", StringComparison.InvariantCultureIgnoreCase) Or _
                     att.FileName.Equals("MessageContent.ptp", StringComparison.InvariantCultureIgnoreCase) Then
                     contentsattached = True
-                    MyTrace(3, "contents already attached")
+                    MyTrace(TraceLevel.Info, "contents already attached")
                 End If
             Next
             If Not mailcopy.Body Is Nothing AndAlso encryptcontents AndAlso Not contentsattached Then
                 'create an attachment for the body content so it can be encrypted
-                MyTrace(3, "adding body as attachment")
+                MyTrace(TraceLevel.Info, "adding body as attachment")
                 att = New AddinAttachment
                 Select Case CObj(mailcopy).BodyFormat
                     Case Outlook.OlEditorType.olEditorText
@@ -353,9 +353,9 @@ Partial Public Class AddinModule
                         ptphtmlbodychanged = True
                 End Select
             End If
-            MyTrace(3, "attcnt=" & mailcopy.Attachments.Count.ToString)
+            MyTrace(TraceLevel.Info, "attcnt=" & mailcopy.Attachments.Count.ToString)
             For i = mailcopy.Attachments.Count To 1 Step -1
-                MyTrace(3, "del att=" & i.ToString)
+                MyTrace(TraceLevel.Info, "del att=" & i.ToString)
                 Try
                     mailcopy.Attachments.Item(1).Delete()
                 Catch
@@ -386,13 +386,13 @@ Partial Public Class AddinModule
                           att.FileName.Equals("messagecontent.htm", StringComparison.InvariantCultureIgnoreCase) Then
                             'do not copy these files
                         Else
-                            MyTrace(3, "copying attachment (" & att.Type.ToString & ":" & att.Position.ToString & ") " & att.FileName)
+                            MyTrace(TraceLevel.Info, "copying attachment (" & att.Type.ToString & ":" & att.Position.ToString & ") " & att.FileName)
                             fntp = PTPTempDirectory & att.FileName
                             mailcopy.Attachments.Add(fntp, att.Type, att.Position, att.DisplayName)
                         End If
                     Else
                         fno = PTPTempDirectory & att.FileName
-                        MyTrace(3, "processing file=" & fno)
+                        MyTrace(TraceLevel.Info, "processing file=" & fno)
                         If encryptsfx Then
                             cmdarg = "encrypt-outlook-sfx"
                         Else
@@ -417,14 +417,14 @@ Partial Public Class AddinModule
                             End If
                         End If
                         If File.Exists(fntp) Then
-                            MyTrace(3, "adding encrypted attachment (" & att.Type.ToString & ":" & att.Position.ToString & ") " & _
+                            MyTrace(TraceLevel.Info, "adding encrypted attachment (" & att.Type.ToString & ":" & att.Position.ToString & ") " & _
                                     att.FileName & " as " & fntp)
                             If att.Type = Outlook.OlAttachmentType.olEmbeddeditem Then
                                 att.Type = Outlook.OlAttachmentType.olByValue
                             End If
                             newAtt = mailcopy.Attachments.Add(fntp, att.Type, att.Position, att.DisplayName)
                             If newAtt Is Nothing Then
-                                MyTrace(3, "failed to add attachment")
+                                MyTrace(TraceLevel.Info, "failed to add attachment")
                             End If
                         Else
                             encryptfailed = True
@@ -458,7 +458,7 @@ Partial Public Class AddinModule
             Marshal.ReleaseComObject(mailcopy)
 
         Catch ex As Exception
-            MyTrace(1, ex.ToString)
+            MyTrace(TraceLevel.Error, ex.ToString)
             If Not ProgressForm Is Nothing Then
                 ProgressForm.Close()
             End If
@@ -468,7 +468,7 @@ Partial Public Class AddinModule
             End If
             MsgBox(ex.Message, MessageBoxIcon.Exclamation, MessageBoxButtons.OK)
         End Try
-        MyTrace(3, "end-------------------------------------------------------------")
+        MyTrace(TraceLevel.Info, "end-------------------------------------------------------------")
 
     End Sub
 

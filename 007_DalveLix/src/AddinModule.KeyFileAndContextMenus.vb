@@ -34,10 +34,10 @@ Partial Public Class AddinModule
 
         If Not (AddInEnabled) Then Return
 
-        Util.MyTrace(3, Insp.Caption)
+        Util.MyTrace(TraceLevel.Info, Insp.Caption)
 
         Dim item As Object = CType(Insp.CurrentItem, Object)
-        Util.MyTrace(3, "item class=" & System.Enum.GetName(GetType(Outlook.OlObjectClass), item.class))
+        Util.MyTrace(TraceLevel.Info, "item class=" & System.Enum.GetName(GetType(Outlook.OlObjectClass), item.class))
 
         progress = New ProgressForm("Sending Public Key to recipient(s)...", "keyfile")
         progress.Show()
@@ -48,7 +48,7 @@ Partial Public Class AddinModule
             ' A failed or cancelled license check stops here. Every early exit closes the progress
             ' form and releases the current item.
             If Not (RunProcess(VeldaVikExePath, "checklicense", "", "", True, MessageBoxButtons.OKCancel, DialogResult.OK, "")) Then
-                Util.MyTrace(3, "checklicense failed")
+                Util.MyTrace(TraceLevel.Info, "checklicense failed")
                 progress.Close()
                 progress = Nothing
                 Marshal.ReleaseComObject(item)
@@ -58,7 +58,7 @@ Partial Public Class AddinModule
             ' The client writes the key file into PTPTempDirectory. It must succeed before the
             ' file is attached below, because the attachment path points to that file.
             If Not (RunProcess(VeldaVikExePath, "keyfile-outlook", "", PTPTempDirectory, True, MessageBoxButtons.OK, DialogResult.OK, "")) Then
-                Util.MyTrace(3, "keyfile-outlook failed")
+                Util.MyTrace(TraceLevel.Info, "keyfile-outlook failed")
                 progress.Close()
                 progress = Nothing
                 Marshal.ReleaseComObject(item)
@@ -84,9 +84,9 @@ Partial Public Class AddinModule
             If OutlookApp.Version.StartsWith("12") Or OutlookApp.Version.StartsWith("14") Or OutlookApp.Version.StartsWith("15") Or OutlookApp.Version.StartsWith("16") Then
                 Try
                     account = Msg.GetType().InvokeMember("SendUsingAccount", Reflection.BindingFlags.GetProperty, Nothing, Msg, Nothing)
-                    Util.MyTrace(3, "  sourceaccount=" + account.DisplayName + "/" + account.username + "/" + account.smtpaddress)
+                    Util.MyTrace(TraceLevel.Info, "  sourceaccount=" + account.DisplayName + "/" + account.username + "/" + account.smtpaddress)
                 Catch e1 As Exception
-                    Util.MyTrace(3, "  get invoke exception=" & e1.ToString)
+                    Util.MyTrace(TraceLevel.Info, "  get invoke exception=" & e1.ToString)
                 End Try
                 ' Stays Nothing when the read above throws before it assigns, so the write is
                 ' skipped.
@@ -94,7 +94,7 @@ Partial Public Class AddinModule
                     Try
                         account = MailItem.GetType().InvokeMember("SendUsingAccount", Reflection.BindingFlags.SetProperty, Nothing, MailItem, New Object() {account})
                     Catch e2 As Exception
-                        Util.MyTrace(3, "  set invoke exception=" & e2.ToString)
+                        Util.MyTrace(TraceLevel.Info, "  set invoke exception=" & e2.ToString)
                     End Try
                 End If
             End If
@@ -108,7 +108,7 @@ Partial Public Class AddinModule
                     MailItem.Display()
                 End If
             Catch eav As AccessViolationException
-                Util.MyTrace(3, eav.ToString())
+                Util.MyTrace(TraceLevel.Info, eav.ToString())
             Catch ex As Exception
                 PostException(ex)
             Finally
@@ -159,11 +159,11 @@ Partial Public Class AddinModule
 
         If Not (AddInEnabled) Then Return
 
-        Util.MyTrace(3, Insp.Caption)
+        Util.MyTrace(TraceLevel.Info, Insp.Caption)
 
         Dim item As Object = CType(Insp.CurrentItem, Object)
 
-        Util.MyTrace(3, "item class=" & System.Enum.GetName(GetType(Outlook.OlObjectClass), item.class))
+        Util.MyTrace(TraceLevel.Info, "item class=" & System.Enum.GetName(GetType(Outlook.OlObjectClass), item.class))
 
         progress = New ProgressForm("Sending Public Key to recipient(s)...", "keyfile")
         progress.Show()
@@ -171,7 +171,7 @@ Partial Public Class AddinModule
         If (item.class = Outlook.OlObjectClass.olContact) Then
 
             If Not (RunProcess(VeldaVikExePath, "checklicense", "", "", True, MessageBoxButtons.OKCancel, DialogResult.OK, "")) Then
-                Util.MyTrace(3, "checklicense failed")
+                Util.MyTrace(TraceLevel.Info, "checklicense failed")
                 Marshal.ReleaseComObject(item)
                 progress.Close()
                 progress = Nothing
@@ -179,7 +179,7 @@ Partial Public Class AddinModule
             End If
 
             If Not (RunProcess(VeldaVikExePath, "keyfile-outlook", "", PTPTempDirectory, True, MessageBoxButtons.OK, DialogResult.OK, "")) Then
-                Util.MyTrace(3, "keyfile-outlook failed")
+                Util.MyTrace(TraceLevel.Info, "keyfile-outlook failed")
                 Marshal.ReleaseComObject(item)
                 progress.Close()
                 progress = Nothing
@@ -199,7 +199,7 @@ Partial Public Class AddinModule
             ' A contact with no address at the chosen slot ends here, and nothing is sent or
             ' displayed.
             If MailItem.To = Nothing OrElse MailItem.To.Length = Nothing Then
-                Util.MyTrace(3, "Email address not defined")
+                Util.MyTrace(TraceLevel.Info, "Email address not defined")
                 Marshal.ReleaseComObject(MailItem)
                 Marshal.ReleaseComObject(item)
                 progress.Close()
@@ -241,7 +241,7 @@ Partial Public Class AddinModule
 
         If Not (AddInEnabled) Then Return
 
-        Util.MyTrace(3, "")
+        Util.MyTrace(TraceLevel.Info, "")
 
         ExplorerTBSendKeyFile_Click(sender)
 
@@ -250,7 +250,7 @@ Partial Public Class AddinModule
 
         If Not (AddInEnabled) Then Return
 
-        Util.MyTrace(3, "")
+        Util.MyTrace(TraceLevel.Info, "")
 
         ExplorerTBSendKeyFile_Click(sender)
 
@@ -270,18 +270,18 @@ Partial Public Class AddinModule
         If Not (AddInEnabled) Then Return
 
         If (Exp.CurrentFolder Is Nothing) Then
-            Util.MyTrace(3, Exp.Caption & ";cmdbar=" & cmdbar.Name)
+            Util.MyTrace(TraceLevel.Info, Exp.Caption & ";cmdbar=" & cmdbar.Name)
         Else
-            Util.MyTrace(3, Exp.Caption & ";cmdbar=" & cmdbar.Name & ",folder=" & Exp.CurrentFolder.Name)
+            Util.MyTrace(TraceLevel.Info, Exp.Caption & ";cmdbar=" & cmdbar.Name & ",folder=" & Exp.CurrentFolder.Name)
         End If
 
-        Util.MyTrace(3, sender.GetType().Name)
+        Util.MyTrace(TraceLevel.Info, sender.GetType().Name)
 
         Dim i As Integer
 
         For i = 1 To Sel.Count
             Dim SelItem As Object = CType(Sel.Item(i), Object)
-            Util.MyTrace(3, "item class=" & System.Enum.GetName(GetType(Outlook.OlObjectClass), SelItem.class))
+            Util.MyTrace(TraceLevel.Info, "item class=" & System.Enum.GetName(GetType(Outlook.OlObjectClass), SelItem.class))
         Next i
 
         ' Only the first selected item decides which entries appear, even when several are
@@ -297,7 +297,7 @@ Partial Public Class AddinModule
         Else
 
             For Each cmdbarbtn In cmdbar.Controls
-                Util.MyTrace(3, cmdbarbtn.Caption & ";id=" & Format(cmdbarbtn.Id, "") & ";idx=" & Format(cmdbarbtn.Index, ""))
+                Util.MyTrace(TraceLevel.Info, cmdbarbtn.Caption & ";id=" & Format(cmdbarbtn.Id, "") & ";idx=" & Format(cmdbarbtn.Index, ""))
             Next
 
             ' Finds the insertion point. For contacts it stops at the second control with Id
@@ -305,7 +305,7 @@ Partial Public Class AddinModule
             ' the loop stops on.
             i = 0
             For Each cmdbarbtn In cmdbar.Controls
-                Util.MyTrace(3, cmdbarbtn.Caption & ";id=" & Format(cmdbarbtn.Id, "") & ";idx=" & Format(cmdbarbtn.Index, ""))
+                Util.MyTrace(TraceLevel.Info, cmdbarbtn.Caption & ";id=" & Format(cmdbarbtn.Id, "") & ";idx=" & Format(cmdbarbtn.Index, ""))
                 If (TheItem.class = Outlook.OlObjectClass.olContact) Then
                     If (cmdbarbtn.Id = 32768) Then
                         i = i + 1
@@ -373,7 +373,7 @@ Partial Public Class AddinModule
         End If
     End Sub
     Private Sub ExplorerRTContextMenuDisplay(ByVal Item As Object)
-        Util.MyTrace(3, "")
+        Util.MyTrace(TraceLevel.Info, "")
         If (Item.class = Outlook.OlObjectClass.olContact) Or (Item.class = Outlook.OlObjectClass.olMail) Then
             ExplorerRTCSendKeyFile.Visible = True
         Else
@@ -397,7 +397,7 @@ Partial Public Class AddinModule
 
         If Not (AddInEnabled) Then Return
 
-        Util.MyTrace(3, "")
+        Util.MyTrace(TraceLevel.Info, "")
 
         ExplorerTBSendKeyFile_Click(Nothing)
 
@@ -406,7 +406,7 @@ Partial Public Class AddinModule
 
         If Not (AddInEnabled) Then Return
 
-        Util.MyTrace(3, "")
+        Util.MyTrace(TraceLevel.Info, "")
 
         ExplorerTBSendKeyFile_Click(Nothing)
 
@@ -414,7 +414,7 @@ Partial Public Class AddinModule
     Private Sub ExplorerRTCDecryptMessage_OnClick(ByVal sender As System.Object, ByVal control As AddinExpress.MSO.IRibbonControl, ByVal pressed As Boolean) Handles ExplorerRTCDecryptMessage.OnClick
         If Not (AddInEnabled) Then Return
 
-        Util.MyTrace(3, "")
+        Util.MyTrace(TraceLevel.Info, "")
 
         ExplorerTBDecryptMessage_Click(Nothing)
     End Sub
@@ -425,7 +425,7 @@ Partial Public Class AddinModule
         ' "C:\Temp\MyPublicKey.ptp". An empty path gives "\MyPublicKey.ptp".
         If Not (Path.EndsWith("\")) Then Path = Path & "\"
 
-        Util.MyTrace(3, Path & "MyPublicKey.ptp")
+        Util.MyTrace(TraceLevel.Info, Path & "MyPublicKey.ptp")
 
         Return (Path & "MyPublicKey.ptp")
 
@@ -441,7 +441,7 @@ Partial Public Class AddinModule
             InspectorRTContactEncryptAttachments.Pressed = False
         End If
 
-        Util.MyTrace(3, chkbox.Caption + "=" + chkbox.Pressed.ToString)
+        Util.MyTrace(TraceLevel.Info, chkbox.Caption + "=" + chkbox.Pressed.ToString)
 
         ' Called after the exclusivity step, so UpdateContact sees the final state of both boxes.
         UpdateContact()
@@ -457,7 +457,7 @@ Partial Public Class AddinModule
             InspectorRTContactEncryptAll.Pressed = False
         End If
 
-        Util.MyTrace(3, chkbox.Caption + "=" + chkbox.Pressed.ToString)
+        Util.MyTrace(TraceLevel.Info, chkbox.Caption + "=" + chkbox.Pressed.ToString)
 
         UpdateContact()
 

@@ -18,22 +18,22 @@ Partial Public Class AddinModule
 		Dim opt As MessageBoxButtons = MessageBoxButtons.OK
 
 		Try
-			MyTrace(3, "")
-			MyTrace(3, "Start-----------------------------------------------------------")
-			MyTrace(3, "forcedc=" & ForceDecrypt.ToString)
-			MyTrace(3, "ID     =" & entryIDCollection)
+			MyTrace(TraceLevel.Info, "")
+			MyTrace(TraceLevel.Info, "Start-----------------------------------------------------------")
+			MyTrace(TraceLevel.Info, "forcedc=" & ForceDecrypt.ToString)
+			MyTrace(TraceLevel.Info, "ID     =" & entryIDCollection)
 			Dim obj As Object
 			Try
 				obj = OutLookNS.GetItemFromID(entryIDCollection)
 			Catch comx As System.Runtime.InteropServices.COMException
 				If comx.ErrorCode = &H80040111 Then
-					MyTrace(3, comx.Message)
+					MyTrace(TraceLevel.Info, comx.Message)
 					Return
 				Else
 					Throw comx
 				End If
 			End Try
-			MyTrace(3, "class  =" & System.Enum.GetName(GetType(OlObjectClass), obj.class))
+			MyTrace(TraceLevel.Info, "class  =" & System.Enum.GetName(GetType(OlObjectClass), obj.class))
 
 			If Not obj.class = OlObjectClass.olMail Then Return
 			System.Runtime.InteropServices.Marshal.ReleaseComObject(obj)
@@ -41,7 +41,7 @@ Partial Public Class AddinModule
 				objMail = OutLookNS.GetItemFromID(entryIDCollection)
 			Catch comx As System.Runtime.InteropServices.COMException
 				If comx.ErrorCode = &H80040111 Then
-					MyTrace(3, comx.Message)
+					MyTrace(TraceLevel.Info, comx.Message)
 					Return
 				Else
 					Throw comx
@@ -49,18 +49,18 @@ Partial Public Class AddinModule
 			End Try
 
 			' --- write some log information to the debug viewer
-			MyTrace(3, "from   =" + objMail.SenderName + " (" + CType(objMail, Object).Senderemailaddress + ");to=" + objMail.To)
-			MyTrace(3, "subj   =" & objMail.Subject)
-			MyTrace(3, "format =" & System.Enum.GetName(GetType(OlEditorType), CType(objMail, Object).BodyFormat) & ";att=" & objMail.Attachments.Count.ToString)
-			MyTrace(3, "folder =" + objMail.Parent.folderpath)
-			MyTrace(3, "unread =" & objMail.UnRead.ToString)
-			MyTrace(3, "created=" & objMail.CreationTime & ";sent=" & objMail.SentOn & ";recd=" & objMail.ReceivedTime)
-			MyTrace(3, "size   =" & objMail.Size.ToString)
-			MyTrace(3, "attachm=" & objMail.Attachments.Count.ToString)
+			MyTrace(TraceLevel.Info, "from   =" + objMail.SenderName + " (" + CType(objMail, Object).Senderemailaddress + ");to=" + objMail.To)
+			MyTrace(TraceLevel.Info, "subj   =" & objMail.Subject)
+			MyTrace(TraceLevel.Info, "format =" & System.Enum.GetName(GetType(OlEditorType), CType(objMail, Object).BodyFormat) & ";att=" & objMail.Attachments.Count.ToString)
+			MyTrace(TraceLevel.Info, "folder =" + objMail.Parent.folderpath)
+			MyTrace(TraceLevel.Info, "unread =" & objMail.UnRead.ToString)
+			MyTrace(TraceLevel.Info, "created=" & objMail.CreationTime & ";sent=" & objMail.SentOn & ";recd=" & objMail.ReceivedTime)
+			MyTrace(TraceLevel.Info, "size   =" & objMail.Size.ToString)
+			MyTrace(TraceLevel.Info, "attachm=" & objMail.Attachments.Count.ToString)
 			For index As Integer = 1 To objMail.UserProperties.Count
 				Dim myUserDefinedProperty As Outlook.UserProperty
 				myUserDefinedProperty = objMail.UserProperties.Item(index)
-				MyTrace(3, myUserDefinedProperty.Name & "=" & myUserDefinedProperty.Value.ToString)
+				MyTrace(TraceLevel.Info, myUserDefinedProperty.Name & "=" & myUserDefinedProperty.Value.ToString)
 			Next
 
 			If Not objMail.Attachments.Count = 0 Then
@@ -78,7 +78,7 @@ Partial Public Class AddinModule
 					Catch ' KLUDGE: if attachment is an embedded message
 						strFile = Nothing
 					End Try
-					MyTrace(3, "att(" & attachment1.Index.ToString & ")=" & attachment1.FileName & "," & attachment1.DisplayName & "," & attachment1.Type.ToString & "," & attachment1.Position.ToString & "," & NullString(strFile))
+					MyTrace(TraceLevel.Info, "att(" & attachment1.Index.ToString & ")=" & attachment1.FileName & "," & attachment1.DisplayName & "," & attachment1.Type.ToString & "," & attachment1.Position.ToString & "," & NullString(strFile))
 					names.Add(attachment1.FileName)
 				Next
 				' only process the files with a name as ptp after the user has clicked on the button
@@ -90,7 +90,7 @@ Partial Public Class AddinModule
 					If ((ExplorerTBDecryptAttachments.State = AddinExpress.MSO.ADXMsoButtonState.adxMsoButtonDown) Or (ForceDecrypt)) And (Path.GetExtension(attachment1.FileName).Equals(".ptp", StringComparison.InvariantCultureIgnoreCase) And (Not attachment1.FileName.Equals("MessageContent.ptp", StringComparison.InvariantCultureIgnoreCase))) Or
 					(attachment1.FileName.Equals("MessageContent.ptp", StringComparison.InvariantCultureIgnoreCase) And ((ExplorerTBDecryptBody.State = AddinExpress.MSO.ADXMsoButtonState.adxMsoButtonDown) Or (ForceDecrypt))) Then
 						Dim strFile As String = PTPTempDirectory & Path.GetFileName(attachment1.FileName)
-						MyTrace(3, "decrypting file=" & strFile)
+						MyTrace(TraceLevel.Info, "decrypting file=" & strFile)
 						attachment1.SaveAsFile(strFile)
 						If Not RunProcess(VeldaVikExePath, "setsender", CType(objMail, Object).Senderemailaddress + "|" + objMail.SenderName, "", False, MessageBoxButtons.OK, DialogResult.OK, "") Then
 							Cancel = True
@@ -105,7 +105,7 @@ Partial Public Class AddinModule
 						If File.Exists(DeCryptedFile) Then
 							attachment1.Delete()
 							If Path.GetFileName(strFile).Equals("MessageContent.ptp", StringComparison.InvariantCultureIgnoreCase) Then
-								MyTrace(3, "replacing body")
+								MyTrace(TraceLevel.Info, "replacing body")
 								DeCrypted = True
 								Dim str As String = My.Computer.FileSystem.ReadAllText(DeCryptedFile)
 								Select Case CType(objMail, Object).BodyFormat
@@ -115,7 +115,7 @@ Partial Public Class AddinModule
 										objMail.HTMLBody = str
 								End Select
 							Else
-								MyTrace(3, "replacing attachment")
+								MyTrace(TraceLevel.Info, "replacing attachment")
 								objMail.Attachments.Add(DeCryptedFile)
 							End If
 
@@ -127,7 +127,7 @@ Partial Public Class AddinModule
 				Loop
 
 				If (Not Cancel) And DeCrypted Then
-					MyTrace(3, "delete ptp32.png")
+					MyTrace(TraceLevel.Info, "delete ptp32.png")
 					For index As Integer = 1 To objMail.Attachments.Count
 						attachment1 = objMail.Attachments.Item(index)
 						If (attachment1.DisplayName.Equals("ptp32.png", StringComparison.InvariantCultureIgnoreCase) And (attachment1.Index = 1)) Then
@@ -142,6 +142,6 @@ Partial Public Class AddinModule
 		Catch ex As System.Exception
 			PostException(ex)
 		End Try
-		MyTrace(3, "end-------------------------------------------------------------")
+		MyTrace(TraceLevel.Info, "end-------------------------------------------------------------")
 	End Sub ' NewMail
 End Class

@@ -14,7 +14,7 @@ Partial Public Class AddinModule
         Else
             btn.State = AddinExpress.MSO.ADXMsoButtonState.adxMsoButtonUp
         End If
-        MyTrace(3, btn.Caption & "=" & btn.State.ToString)
+        MyTrace(TraceLevel.Info, btn.Caption & "=" & btn.State.ToString)
         Me.ExplorerTBDecryptBody.State = btn.State
     End Sub
 
@@ -39,7 +39,7 @@ Partial Public Class AddinModule
                 Me.InspectorMBEncryptImages.State = AddinExpress.MSO.ADXMsoButtonState.adxMsoButtonUp
             End If
         End If
-        MyTrace(3, btn.Caption & "=" & btn.State.ToString)
+        MyTrace(TraceLevel.Info, btn.Caption & "=" & btn.State.ToString)
         Me.InspectorTBEncryptContents.State = btn.State
     End Sub
 
@@ -62,7 +62,7 @@ Partial Public Class AddinModule
                 Me.InspectorMBEncryptImages.State = AddinExpress.MSO.ADXMsoButtonState.adxMsoButtonUp
             End If
         End If
-        MyTrace(3, btn.Caption & "=" & btn.State.ToString)
+        MyTrace(TraceLevel.Info, btn.Caption & "=" & btn.State.ToString)
         Me.InspectorTBEncryptAttachments.State = btn.State
     End Sub
 
@@ -84,7 +84,7 @@ Partial Public Class AddinModule
         Else
             btn.State = AddinExpress.MSO.ADXMsoButtonState.adxMsoButtonUp
         End If
-        MyTrace(3, btn.Caption & "=" & btn.State.ToString)
+        MyTrace(TraceLevel.Info, btn.Caption & "=" & btn.State.ToString)
         Me.InspectorTBEncryptImages.State = btn.State
     End Sub
 
@@ -107,7 +107,7 @@ Partial Public Class AddinModule
                 Me.InspectorMBEncryptImages.State = AddinExpress.MSO.ADXMsoButtonState.adxMsoButtonUp
             End If
         End If
-        MyTrace(3, btn.Caption & "=" & btn.State.ToString)
+        MyTrace(TraceLevel.Info, btn.Caption & "=" & btn.State.ToString)
         Me.InspectorMBEncryptContents.State = btn.State
     End Sub
 
@@ -129,7 +129,7 @@ Partial Public Class AddinModule
                 Me.InspectorMBEncryptImages.State = AddinExpress.MSO.ADXMsoButtonState.adxMsoButtonUp
             End If
         End If
-        MyTrace(3, btn.Caption & "=" & btn.State.ToString)
+        MyTrace(TraceLevel.Info, btn.Caption & "=" & btn.State.ToString)
         Me.InspectorMBEncryptAttachments.State = btn.State
     End Sub
 
@@ -151,7 +151,7 @@ Partial Public Class AddinModule
         Else
             btn.State = AddinExpress.MSO.ADXMsoButtonState.adxMsoButtonUp
         End If
-        MyTrace(3, btn.Caption & "=" & btn.State.ToString)
+        MyTrace(TraceLevel.Info, btn.Caption & "=" & btn.State.ToString)
         Me.InspectorMBEncryptImages.State = btn.State
     End Sub
 
@@ -166,7 +166,7 @@ Partial Public Class AddinModule
         ElseIf Not Me.InspectorRTEncryptAttachments.Pressed Then
             Me.InspectorRTEncryptImages.Pressed = False
         End If
-        MyTrace(3, btn.Caption & "=" & btn.Pressed.ToString)
+        MyTrace(TraceLevel.Info, btn.Caption & "=" & btn.Pressed.ToString)
     End Sub
 
     ''' <summary>
@@ -180,7 +180,7 @@ Partial Public Class AddinModule
         ElseIf Not Me.InspectorRTEncryptContents.Pressed Then
             Me.InspectorRTEncryptImages.Pressed = False
         End If
-        MyTrace(3, btn.Caption & "=" & btn.Pressed.ToString)
+        MyTrace(TraceLevel.Info, btn.Caption & "=" & btn.Pressed.ToString)
     End Sub
 
     Private Sub InspectorRTEncryptImages_OnClick(ByVal sender As System.Object, ByVal control As AddinExpress.MSO.IRibbonControl, ByVal pressed As Boolean) Handles InspectorRTEncryptImages.OnClick
@@ -188,7 +188,7 @@ Partial Public Class AddinModule
         If btn.Pressed Then
         Else
         End If
-        MyTrace(3, btn.Caption & "=" & btn.Pressed.ToString)
+        MyTrace(TraceLevel.Info, btn.Caption & "=" & btn.Pressed.ToString)
     End Sub
 
     ''' <summary>
@@ -197,7 +197,7 @@ Partial Public Class AddinModule
     ''' </summary>
     Private Sub OutlookEvents_CommandBarsUpdate(ByVal sender As Object, ByVal e As System.EventArgs) Handles OutlookEvents.CommandBarsUpdate
         If Not Me.AddInEnabled Then Return
-        MyTrace(3, "")
+        MyTrace(TraceLevel.Info, "")
         Dim contextBarSendKeyFileButton As Office.CommandBarControl = Nothing
         Dim explorer As Outlook.Explorer = Nothing
         Dim currentSelection As Outlook.Selection = Nothing
@@ -229,7 +229,7 @@ Partial Public Class AddinModule
                         ' the first with Id 356 for a mail. If no anchor is found, the loop ends
                         ' on the last control and the entries go at the end of the menu.
                         For Each contextControl In contextBar.Controls
-                            MyTrace(3, "  " & contextControl.Caption & ";id=" & contextControl.Id.ToString)
+                            MyTrace(TraceLevel.Info, "  " & contextControl.Caption & ";id=" & contextControl.Id.ToString)
                             If obj.class = Outlook.OlObjectClass.olContact Then
                                 If contextControl.Id = 32768 Then
                                     counter += 1
@@ -259,7 +259,7 @@ Partial Public Class AddinModule
                                 CType(contextBarSendKeyFileButton, Object).CopyFace()
                                 Me.SendKeyFileContextButton.PasteFace()
                             Catch ex As Exception
-                                MyTrace(3, ex.ToString)
+                                MyTrace(TraceLevel.Info, ex.ToString)
                             End Try
                             ' The found control is not kept, so its reference is released right
                             ' after the copy.
@@ -279,7 +279,7 @@ Partial Public Class AddinModule
                                 CType(contextBarDecryptMessageButton, Object).CopyFace()
                                 Me.DecryptMessageContextButton.PasteFace()
                             Catch ex As Exception
-                                MyTrace(3, ex.ToString)
+                                MyTrace(TraceLevel.Info, ex.ToString)
                             End Try
                             System.Runtime.InteropServices.Marshal.ReleaseComObject(contextBarDecryptMessageButton)
                             ' The group line moves to the first of the two entries, so both sit in
@@ -290,7 +290,7 @@ Partial Public Class AddinModule
                     End If
                 End If
             Catch ex As Exception
-                MyTrace(3, ex.ToString)
+                MyTrace(TraceLevel.Info, ex.ToString)
             Finally
                 ' References taken in this call are released even when a step above threw.
                 Me.CommandBarsObj = Nothing
@@ -309,15 +309,15 @@ Partial Public Class AddinModule
         Dim adxctlButton As AddinExpress.MSO.ADXCommandBarButton = Nothing
         Dim contextControl As Office.CommandBarControl = _
            ContextBar.FindControl(Office.MsoControlType.msoControlButton, System.Type.Missing, ControlTag, System.Type.Missing, System.Type.Missing)
-        MyTrace(3, Caption & ";tag=" & ControlTag & ";before=" & Before.ToString)
+        MyTrace(TraceLevel.Info, Caption & ";tag=" & ControlTag & ";before=" & Before.ToString)
         If contextControl Is Nothing Then
-            MyTrace(3, "  adding context menu button: " & Caption & "," & ControlTag)
+            MyTrace(TraceLevel.Info, "  adding context menu button: " & Caption & "," & ControlTag)
             ' Protection is cleared so the bar accepts a new control.
             ContextBar.Protection = Office.MsoBarProtection.msoBarNoProtection
             ' One wrapper command bar is created, bound to the first context bar passed in, and
             ' reused on later calls.
             If Me.adxCommandBar Is Nothing Then
-                MyTrace(3, "  adding adxCommandBar")
+                MyTrace(TraceLevel.Info, "  adding adxCommandBar")
                 Me.adxCommandBar = New AddinExpress.MSO.ADXCommandBar
                 Me.adxCommandBar.CommandBarObj = ContextBar
             Else
@@ -325,7 +325,7 @@ Partial Public Class AddinModule
                 ' and removed, so only one wrapper holds this tag.
                 adxctlButton = TryCast(Me.adxCommandBar.Controls.GetControlByControlTag(ControlTag, True), AddinExpress.MSO.ADXCommandBarButton)
                 If Not adxctlButton Is Nothing Then
-                    MyTrace(3, "  adxNewButton found")
+                    MyTrace(TraceLevel.Info, "  adxNewButton found")
                     adxctlButton.ControlObj = Nothing
                     Me.adxCommandBar.Controls.RemoveAt(Me.adxCommandBar.Controls.IndexOf(adxctlButton))
                 End If
@@ -343,7 +343,7 @@ Partial Public Class AddinModule
             End If
             ' The Office control is created only if the wrapper accepted the button.
             If Not Me.adxCommandBar.Controls.Add(adxctlButton) Is Nothing Then
-                MyTrace(3, "  adxNewButton added")
+                MyTrace(TraceLevel.Info, "  adxNewButton added")
                 If adxctlButton.Before > 0 Then
                     Before = adxctlButton.Before
                 Else
@@ -374,12 +374,12 @@ Partial Public Class AddinModule
         If Not Me.AddInEnabled Then Return
         Try
             If myExplorer.CurrentFolder Is Nothing Then
-                MyTrace(3, myExplorer.Caption)
+                MyTrace(TraceLevel.Info, myExplorer.Caption)
             Else
-                MyTrace(3, myExplorer.Caption & ",folder=" & myExplorer.CurrentFolder.Name)
+                MyTrace(TraceLevel.Info, myExplorer.Caption & ",folder=" & myExplorer.CurrentFolder.Name)
             End If
         Catch ex As Exception
-            MyTrace(3, ex.ToString)
+            MyTrace(TraceLevel.Info, ex.ToString)
         End Try
     End Sub
 
@@ -387,9 +387,9 @@ Partial Public Class AddinModule
         Dim myExplorer As Outlook.Explorer = explorer
         If Not Me.AddInEnabled Then Return
         If myExplorer.CurrentFolder Is Nothing Then
-            MyTrace(3, myExplorer.Caption)
+            MyTrace(TraceLevel.Info, myExplorer.Caption)
         Else
-            MyTrace(3, myExplorer.Caption & ",folder=" & myExplorer.CurrentFolder.Name)
+            MyTrace(TraceLevel.Info, myExplorer.Caption & ",folder=" & myExplorer.CurrentFolder.Name)
         End If
     End Sub
 
@@ -398,12 +398,12 @@ Partial Public Class AddinModule
         If Not Me.AddInEnabled Then Return
         Try
             If myExplorer.CurrentFolder Is Nothing Then
-                MyTrace(3, myExplorer.Caption)
+                MyTrace(TraceLevel.Info, myExplorer.Caption)
             Else
-                MyTrace(3, myExplorer.Caption & ",folder=" & myExplorer.CurrentFolder.Name)
+                MyTrace(TraceLevel.Info, myExplorer.Caption & ",folder=" & myExplorer.CurrentFolder.Name)
             End If
         Catch ex As Exception
-            MyTrace(3, ex.ToString)
+            MyTrace(TraceLevel.Info, ex.ToString)
         End Try
     End Sub
 
@@ -412,12 +412,12 @@ Partial Public Class AddinModule
         If Not Me.AddInEnabled Then Return
         Try
             If myExplorer.CurrentFolder Is Nothing Then
-                MyTrace(3, myExplorer.Caption)
+                MyTrace(TraceLevel.Info, myExplorer.Caption)
             Else
-                MyTrace(3, myExplorer.Caption & ";folder=" & myExplorer.CurrentFolder.Name)
+                MyTrace(TraceLevel.Info, myExplorer.Caption & ";folder=" & myExplorer.CurrentFolder.Name)
             End If
         Catch ex As Exception
-            MyTrace(3, ex.ToString)
+            MyTrace(TraceLevel.Info, ex.ToString)
         End Try
     End Sub
 
@@ -431,9 +431,9 @@ Partial Public Class AddinModule
         Dim myExplorer As Outlook.Explorer = explorer
         If Not Me.AddInEnabled Then Return
         If myExplorer.CurrentFolder Is Nothing Then
-            MyTrace(3, myExplorer.Caption)
+            MyTrace(TraceLevel.Info, myExplorer.Caption)
         Else
-            MyTrace(3, myExplorer.Caption & ";folder=" & myExplorer.CurrentFolder.Name)
+            MyTrace(TraceLevel.Info, myExplorer.Caption & ";folder=" & myExplorer.CurrentFolder.Name)
             If myExplorer.CurrentFolder.DefaultItemType = Outlook.OlItemType.olContactItem Then
                 Me.ExplorerTBEncryptContents.Visible = False
                 Me.ExplorerTBEncryptAttachments.Visible = False
@@ -471,7 +471,7 @@ Partial Public Class AddinModule
     Private Sub OutlookEvents_NewInspector(ByVal sender As Object, ByVal inspector As Object, ByVal folderName As String) Handles OutlookEvents.NewInspector
         Dim myInspector As Outlook.Inspector = inspector
         If Not Me.AddInEnabled Then Return
-        MyTrace(3, myInspector.EditorType.ToString & "," & myInspector.Caption)
+        MyTrace(TraceLevel.Info, myInspector.EditorType.ToString & "," & myInspector.Caption)
         ' Each new inspector starts with an empty toolbar description.
         Me.InspectorToolBar.Description = ""
     End Sub

@@ -19,7 +19,7 @@ Partial Public Class AddinModule
         ElseIf Not ResponseRTEncryptAttachments.Pressed Then
             ResponseRTEncryptImages.Pressed = False
         End If
-        Util.MyTrace(3, btn.Caption & "=" & btn.Pressed.ToString)
+        Util.MyTrace(TraceLevel.Info, btn.Caption & "=" & btn.Pressed.ToString)
 
     End Sub
 
@@ -34,7 +34,7 @@ Partial Public Class AddinModule
         ElseIf Not ResponseRTEncryptContents.Pressed Then
             ResponseRTEncryptImages.Pressed = False
         End If
-        Util.MyTrace(3, btn.Caption & "=" & btn.Pressed.ToString)
+        Util.MyTrace(TraceLevel.Info, btn.Caption & "=" & btn.Pressed.ToString)
 
     End Sub
 
@@ -45,7 +45,7 @@ Partial Public Class AddinModule
     Private Sub ResponseRTEncryptImages_OnClick(ByVal sender As System.Object, ByVal control As AddinExpress.MSO.IRibbonControl, ByVal pressed As System.Boolean) Handles ResponseRTEncryptImages.OnClick
         Dim btn As AddinExpress.MSO.ADXRibbonCheckBox = sender
 
-        Util.MyTrace(3, btn.Caption & "=" & btn.Pressed.ToString)
+        Util.MyTrace(TraceLevel.Info, btn.Caption & "=" & btn.Pressed.ToString)
     End Sub
 
     Private Sub OutlookEvents_ExplorerInlineResponse(ByVal sender As Object, ByVal itemObject As Object) Handles OutlookEvents.ExplorerInlineResponse
@@ -53,7 +53,7 @@ Partial Public Class AddinModule
         ' When the add-in is off, the reply keeps whatever the ribbon checkboxes held before.
         If Not AddInEnabled Then Return
         ' itemObject.class is late bound, which relies on Option Strict Off.
-        Util.MyTrace(3, "item class=" & [Enum].GetName(GetType(Outlook.OlObjectClass), itemObject.class))
+        Util.MyTrace(TraceLevel.Info, "item class=" & [Enum].GetName(GetType(Outlook.OlObjectClass), itemObject.class))
         ' Any toolbar state other than up counts as checked. The three values are copied as they
         ' stand, without the click handlers' exclusion rule.
         ResponseRTEncryptContents.Pressed = ExplorerTBEncryptContents.State <> AddinExpress.MSO.ADXMsoButtonState.adxMsoButtonUp

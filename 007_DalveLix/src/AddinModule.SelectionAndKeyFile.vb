@@ -15,7 +15,7 @@ Partial Public Class AddinModule
     ''' </summary>
     Private Sub OutBoxTimer_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles OutBoxTimer.Tick
         OutBoxTimer.Enabled = False
-        MyTrace(3, CStr(OutBoxTimer.Tag))
+        MyTrace(TraceLevel.Info, CStr(OutBoxTimer.Tag))
         Dim MailItem As Outlook.MailItem = Nothing
         MailItem = OutLookNS.GetItemFromID(CStr(OutBoxTimer.Tag))
         MailItem.Send()
@@ -30,9 +30,9 @@ Partial Public Class AddinModule
         Attachment = Nothing
         If AddInEnabled = False Then Exit Sub
         If OutlookExplorer.CurrentFolder Is Nothing Then
-            MyTrace(3, (OutlookExplorer.Caption))
+            MyTrace(TraceLevel.Info, (OutlookExplorer.Caption))
         Else
-            MyTrace(3, (OutlookExplorer.Caption & ",folder=" & OutlookExplorer.CurrentFolder.Name))
+            MyTrace(TraceLevel.Info, (OutlookExplorer.Caption & ",folder=" & OutlookExplorer.CurrentFolder.Name))
         End If
         Try
             ' The send-key buttons are hidden when nothing is selected or when the default
@@ -75,7 +75,7 @@ Partial Public Class AddinModule
             If OutlookExplorer.Selection.Count <> 0 AndAlso (OutlookExplorer.CurrentFolder Is Nothing OrElse OutlookExplorer.CurrentFolder.EntryID <> OutLookNS.GetDefaultFolder(Outlook.OlDefaultFolders.olFolderOutbox).EntryID) Then
                 ' Only the first selected item decides whether the decrypt buttons appear.
                 Dim Obj As Object = OutlookExplorer.Selection.Item(1)
-                MyTrace(3, "item class=" & [Enum].GetName(GetType(Outlook.OlObjectClass), Obj.class))
+                MyTrace(TraceLevel.Info, "item class=" & [Enum].GetName(GetType(Outlook.OlObjectClass), Obj.class))
                 If Not Obj.class = Outlook.OlObjectClass.olMail Then
                     Runtime.InteropServices.Marshal.ReleaseComObject(Obj)
                     Exit Sub
@@ -87,9 +87,9 @@ Partial Public Class AddinModule
                     Exit Sub
                 End Try
                 Try
-                    MyTrace(3, "item id=" + Obj.EntryID)
+                    MyTrace(TraceLevel.Info, "item id=" + Obj.EntryID)
                 Catch ex As Exception
-                    MyTrace(3, ex.ToString)
+                    MyTrace(TraceLevel.Info, ex.ToString)
                     Runtime.InteropServices.Marshal.ReleaseComObject(Obj)
                     Exit Sub
                 End Try
@@ -111,7 +111,7 @@ Partial Public Class AddinModule
                     ' The .ptp attachment that ends the loop is released below, with the mail.
                     Runtime.InteropServices.Marshal.ReleaseComObject(Attachment)
                 Next Idx
-                MyTrace(3, "ptpfound=" + ptpfound.ToString)
+                MyTrace(TraceLevel.Info, "ptpfound=" + ptpfound.ToString)
                 If ptpfound Then
                     ' The toolbar decrypt button uses the same version rule as the toolbar
                     ' send-key button.
@@ -156,7 +156,7 @@ Partial Public Class AddinModule
 
     Private Sub ExplorerMBDecryptMessage_Click(ByVal sender As Object) Handles ExplorerMBDecryptMessage.Click
         If AddInEnabled = False Then Exit Sub
-        MyTrace(3, "")
+        MyTrace(TraceLevel.Info, "")
         ' AddInEnabled is checked again inside the toolbar handler.
         ExplorerTBDecryptMessage_Click(sender)
     End Sub
@@ -169,13 +169,13 @@ Partial Public Class AddinModule
         Dim Obj As Object = Nothing
         If AddInEnabled = False Then Exit Sub
         If Explorer.CurrentFolder Is Nothing Then
-            MyTrace(3, (Explorer.Caption))
+            MyTrace(TraceLevel.Info, (Explorer.Caption))
         Else
-            MyTrace(3, (Explorer.Caption & ",folder=" & Explorer.CurrentFolder.Name))
+            MyTrace(TraceLevel.Info, (Explorer.Caption & ",folder=" & Explorer.CurrentFolder.Name))
         End If
         ' Only the first selected item is decrypted, even when several are selected.
         Obj = Explorer.Selection.Item(1)
-        MyTrace(3, "item class=" & [Enum].GetName(GetType(Outlook.OlObjectClass), Obj.class))
+        MyTrace(TraceLevel.Info, "item class=" & [Enum].GetName(GetType(Outlook.OlObjectClass), Obj.class))
         If Not Obj.class = Outlook.OlObjectClass.olMail Then
             Runtime.InteropServices.Marshal.ReleaseComObject(Obj)
             Exit Sub
@@ -198,7 +198,7 @@ Partial Public Class AddinModule
 
     Private Sub ExplorerTBLabel_Click(ByVal sender As Object) Handles ExplorerTBLabel.Click, InspectorTBLabel.Click
         ' Startup VeldaVik
-        MyTrace(3, "")
+        MyTrace(TraceLevel.Info, "")
         RunProcess(VeldaVikExePath, "", "", "", False, MessageBoxButtons.OK, DialogResult.OK, "")
     End Sub
 
@@ -217,20 +217,20 @@ Partial Public Class AddinModule
 
         If AddInEnabled = False Then Exit Sub
         If Explorer.CurrentFolder Is Nothing Then
-            MyTrace(3, (Explorer.Caption))
+            MyTrace(TraceLevel.Info, (Explorer.Caption))
         Else
-            MyTrace(3, (Explorer.Caption & ",folder=" & Explorer.CurrentFolder.Name))
+            MyTrace(TraceLevel.Info, (Explorer.Caption & ",folder=" & Explorer.CurrentFolder.Name))
         End If
         ' The license check comes first. Cancelling or failing it stops before any key file is
         ' made.
         If Not RunProcess(VeldaVikExePath, "checklicense", "", "", True, MessageBoxButtons.OKCancel, DialogResult.OK, "") Then
-            MyTrace(3, "checklicense failed")
+            MyTrace(TraceLevel.Info, "checklicense failed")
             Exit Sub
         End If
         ' This must succeed before any mail is built, because every key mail attaches
         ' PublicKeyFilePath(PTPTempDirectory).
         If Not RunProcess(VeldaVikExePath, "keyfile-outlook", "", PTPTempDirectory, True, MessageBoxButtons.OK, DialogResult.OK, "") Then
-            MyTrace(3, "keyfile-outlook failed")
+            MyTrace(TraceLevel.Info, "keyfile-outlook failed")
             Exit Sub
         End If
         ProgressForm = New ProgressForm("Sending Public Key to recipient(s)...", "keyfile")
@@ -241,14 +241,14 @@ Partial Public Class AddinModule
                 ' DoEvents lets the progress form repaint between items.
                 Application.DoEvents()
                 Obj = Explorer.Selection.Item(ItemIndex)
-                MyTrace(3, "item class=" & [Enum].GetName(GetType(Outlook.OlObjectClass), Obj.class))
+                MyTrace(TraceLevel.Info, "item class=" & [Enum].GetName(GetType(Outlook.OlObjectClass), Obj.class))
                 ' For a mail item, the key goes to that mail's sender address. Items that are
                 ' neither mail nor contact are skipped but still released.
                 If Obj.class = Outlook.OlObjectClass.olMail Then
                     ' Mail Item
                     MailItem = CType(Obj, Outlook.MailItem)
                     KeyMailItem = OutlookApp.CreateItem(Outlook.OlItemType.olMailItem)
-                    MyTrace(3, "recipient name=" & MailItem.SenderName & ";email=" & CObj(MailItem).senderemailaddress)
+                    MyTrace(TraceLevel.Info, "recipient name=" & MailItem.SenderName & ";email=" & CObj(MailItem).senderemailaddress)
                     KeyMailItem.To = CObj(MailItem).senderemailaddress
                     SetKeyFileMessageBody(KeyMailItem)
                     KeyMailItem.Attachments.Add(PublicKeyFilePath(PTPTempDirectory))
@@ -265,16 +265,16 @@ Partial Public Class AddinModule
                             ' this is only traced, and the key mail keeps Outlook's default
                             ' account.
                             SmtpPropertyAccount = MailItem.GetType.InvokeMember("SendUsingAccount", System.Reflection.BindingFlags.GetProperty, Nothing, MailItem, Nothing)
-                            MyTrace(3, "  sourceaccount=" & SmtpPropertyAccount.DisplayName & "/" & SmtpPropertyAccount.username & "/" & SmtpPropertyAccount.smtpaddress)
+                            MyTrace(TraceLevel.Info, "  sourceaccount=" & SmtpPropertyAccount.DisplayName & "/" & SmtpPropertyAccount.username & "/" & SmtpPropertyAccount.smtpaddress)
                         Catch invokeGexcept As Exception
-                            MyTrace(3, "  get invoke exception=" & invokeGexcept.ToString)
+                            MyTrace(TraceLevel.Info, "  get invoke exception=" & invokeGexcept.ToString)
                         End Try
                         If Not SmtpPropertyAccount Is Nothing Then
                             Try
                                 ' need to set again to sync to this mail item in case user changes mailbox name before sending template instance
                                 SmtpPropertyAccount = KeyMailItem.GetType.InvokeMember("SendUsingAccount", System.Reflection.BindingFlags.SetProperty, Nothing, KeyMailItem, New Object() {SmtpPropertyAccount})
                             Catch invokeSexcept As Exception
-                                MyTrace(3, "  set invoke exception=" & invokeSexcept.ToString)
+                                MyTrace(TraceLevel.Info, "  set invoke exception=" & invokeSexcept.ToString)
                             End Try
                         End If
                     End If
@@ -287,7 +287,7 @@ Partial Public Class AddinModule
                             KeyMailItem.Display()
                         End If
                     Catch ex2 As System.AccessViolationException
-                        MyTrace(3, ex2.ToString)
+                        MyTrace(TraceLevel.Info, ex2.ToString)
                     Catch ex2 As System.Exception
                         PostException(ex2)
                     Finally
@@ -311,7 +311,7 @@ Partial Public Class AddinModule
                     Else
                         KeyMailItem = OutlookApp.CreateItem(Outlook.OlItemType.olMailItem)
                         KeyMailOpen = True
-                        MyTrace(3, "contact=" & ContactItem.Email1DisplayName & ";" & ContactItem.Email1Address)
+                        MyTrace(TraceLevel.Info, "contact=" & ContactItem.Email1DisplayName & ";" & ContactItem.Email1Address)
                         KeyMailItem.To = ContactItem.Email1Address
                         Recipient = KeyMailItem.Recipients.Add(ContactItem.Email1Address)
                         ' The address type is copied from the contact so the recipient resolves
@@ -331,7 +331,7 @@ Partial Public Class AddinModule
                                 KeyMailItem.Display()
                             End If
                         Catch ex2 As System.AccessViolationException
-                            MyTrace(3, ex2.ToString)
+                            MyTrace(TraceLevel.Info, ex2.ToString)
                         Catch ex2 As System.Exception
                             PostException(ex2)
                         Finally
@@ -349,7 +349,7 @@ Partial Public Class AddinModule
             ' Any other exception ends the loop. It is kept and shown only after the progress form
             ' has closed.
             LastException = ex
-            MyTrace(1, ex.ToString)
+            MyTrace(TraceLevel.Error, ex.ToString)
             If Not Recipient Is Nothing Then Runtime.InteropServices.Marshal.ReleaseComObject(Recipient)
             If Not Obj Is Nothing Then Runtime.InteropServices.Marshal.ReleaseComObject(Obj)
         End Try
@@ -371,7 +371,7 @@ Partial Public Class AddinModule
 
     Private Sub ExplorerMBSendKeyFile_Click(ByVal sender As Object) Handles ExplorerMBSendKeyFile.Click
         If AddInEnabled = False Then Exit Sub
-        MyTrace(3, "")
+        MyTrace(TraceLevel.Info, "")
         ExplorerTBSendKeyFile_Click(sender)
 
 

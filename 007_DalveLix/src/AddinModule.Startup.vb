@@ -85,26 +85,26 @@ Partial Public Class AddinModule
             Util.OpenTrace()
         End If
 
-        Util.MyTrace(3, "Compiled in debug mode")
+        Util.MyTrace(TraceLevel.Info, "Compiled in debug mode")
 
         If IntPtr.Size = 8 Then
-            Util.MyTrace(3, "execution mode         =x64")
+            Util.MyTrace(TraceLevel.Info, "execution mode         =x64")
         Else
-            Util.MyTrace(3, "execution mode         =x86")
+            Util.MyTrace(TraceLevel.Info, "execution mode         =x86")
         End If
-        Util.MyTrace(3, "Add-In Assembly Version=" + Util.AssemblyVersion)
-        Util.MyTrace(3, "OutLook Version        =" + Me.OutlookApp.Version)
-        Util.MyTrace(3, "OutLook Name           =" + Me.OutlookApp.Name)
-        Util.MyTrace(3, "OutLook Product Code   =" + Me.OutlookApp.ProductCode)
+        Util.MyTrace(TraceLevel.Info, "Add-In Assembly Version=" + Util.AssemblyVersion)
+        Util.MyTrace(TraceLevel.Info, "OutLook Version        =" + Me.OutlookApp.Version)
+        Util.MyTrace(TraceLevel.Info, "OutLook Name           =" + Me.OutlookApp.Name)
+        Util.MyTrace(TraceLevel.Info, "OutLook Product Code   =" + Me.OutlookApp.ProductCode)
 
-        Util.MyTrace(3, "VeldaVikExePath       =" + Me.VeldaVikExePath)
-        Util.MyTrace(3, "DalveLixDllPath =" + Me.DalveLixDllPath)
-        Util.MyTrace(3, "BRIROTECTempDirectory       =" + Me.PTPTempDirectory)
+        Util.MyTrace(TraceLevel.Info, "VeldaVikExePath       =" + Me.VeldaVikExePath)
+        Util.MyTrace(TraceLevel.Info, "DalveLixDllPath =" + Me.DalveLixDllPath)
+        Util.MyTrace(TraceLevel.Info, "BRIROTECTempDirectory       =" + Me.PTPTempDirectory)
 
         ' Defaults to False: with no registry value the add-in stays off. In that case every
         ' startup, shutdown and quit handler returns at once.
         Me.AddInEnabled = CBool(Me.UserRegistryKey.GetValue("EmailEnabled", False))
-        Util.MyTrace(3, "AddInEnabled           =" + Me.AddInEnabled.ToString)
+        Util.MyTrace(TraceLevel.Info, "AddInEnabled           =" + Me.AddInEnabled.ToString)
 
         If Me.AddInEnabled = False Then
             ' With the add-in off, the toolbars, menus and ribbon tabs are taken out of the
@@ -118,13 +118,13 @@ Partial Public Class AddinModule
 
         Else
             Me.SendKeyFileDefault = CBool(Me.UserRegistryKey.GetValue("SendKeyFileDefault", True))
-            Util.MyTrace(3, "SendKeyFileDefault     =" + Me.SendKeyFileDefault.ToString)
+            Util.MyTrace(TraceLevel.Info, "SendKeyFileDefault     =" + Me.SendKeyFileDefault.ToString)
 
             Me.OutlookContactLookUp = CBool(Me.UserRegistryKey.GetValue("OLContactLookUp", True))
-            Util.MyTrace(3, "OLContactLookUp        =" + Me.OutlookContactLookUp.ToString)
+            Util.MyTrace(TraceLevel.Info, "OLContactLookUp        =" + Me.OutlookContactLookUp.ToString)
 
             Me.OutlookContactStrictMatch = CBool(Me.UserRegistryKey.GetValue("OLStrictContactMatch", True))
-            Util.MyTrace(3, "OLStrictContactMatch   =" + Me.OutlookContactStrictMatch.ToString)
+            Util.MyTrace(TraceLevel.Info, "OLStrictContactMatch   =" + Me.OutlookContactStrictMatch.ToString)
 
             ' Outlook 14 to 16 use the ribbon, so the explorer command bars are not shown there
             ' and the ribbon tab is used instead.
@@ -134,7 +134,7 @@ Partial Public Class AddinModule
             End If
 
             Me.PTPUrl = CStr(Me.UserRegistryKey.GetValue("DownloadUrl"))
-            Util.MyTrace(3, "BRIROTECUrl                 =" + Me.PTPUrl)
+            Util.MyTrace(TraceLevel.Info, "BRIROTECUrl                 =" + Me.PTPUrl)
 
             ' Falls back to the assembly's informational version when the installer has written no
             ' version.
@@ -163,17 +163,17 @@ Partial Public Class AddinModule
                 Me.ExplorerMBSaveOriginal.State = CType([Enum].Parse(GetType(ADXMsoButtonState), CType(Me.UserRegistryKey.GetValue("OLSaveOriginal", "adxMsoButtonUp"), String)), ADXMsoButtonState)
 
             Catch ex As Exception
-                Util.MyTrace(3, ex.ToString)
+                Util.MyTrace(TraceLevel.Info, ex.ToString)
             End Try
 
-            Util.MyTrace(3, "OLEncryptContent       =" + Me.ExplorerTBEncryptContents.State.ToString)
-            Util.MyTrace(3, "OLEncryptAttachments   =" + Me.ExplorerTBEncryptAttachments.State.ToString)
-            Util.MyTrace(3, "OLEncryptImages        =" + Me.ExplorerTBEncryptImages.State.ToString)
+            Util.MyTrace(TraceLevel.Info, "OLEncryptContent       =" + Me.ExplorerTBEncryptContents.State.ToString)
+            Util.MyTrace(TraceLevel.Info, "OLEncryptAttachments   =" + Me.ExplorerTBEncryptAttachments.State.ToString)
+            Util.MyTrace(TraceLevel.Info, "OLEncryptImages        =" + Me.ExplorerTBEncryptImages.State.ToString)
 
-            Util.MyTrace(3, "OLDecryptBody          =" + Me.ExplorerTBDecryptBody.State.ToString)
-            Util.MyTrace(3, "OLDecryptAttachments   =" + Me.ExplorerTBDecryptAttachments.State.ToString)
+            Util.MyTrace(TraceLevel.Info, "OLDecryptBody          =" + Me.ExplorerTBDecryptBody.State.ToString)
+            Util.MyTrace(TraceLevel.Info, "OLDecryptAttachments   =" + Me.ExplorerTBDecryptAttachments.State.ToString)
 
-            Util.MyTrace(3, "OLSaveOriginal         =" + Me.ExplorerMBSaveOriginal.State.ToString)
+            Util.MyTrace(TraceLevel.Info, "OLSaveOriginal         =" + Me.ExplorerMBSaveOriginal.State.ToString)
 
 
             ' The toolbar buttons are the only states read from and saved to the registry. The
@@ -243,13 +243,13 @@ Partial Public Class AddinModule
             Exit Sub
         End If
 
-        Util.MyTrace(3, "")
+        Util.MyTrace(TraceLevel.Info, "")
 
         ' The MAPI namespace kept here is released in AddinBeginShutdown.
         Me.OutLookNS = Me.OutlookApp.GetNamespace("MAPI")
 
         If Util.TraceFlag.Level <> System.Diagnostics.TraceLevel.Off Then
-            Util.MyTrace(3, "folder listing:")
+            Util.MyTrace(TraceLevel.Info, "folder listing:")
             ' The folder listing is written only to the trace, so it is skipped when tracing is
             ' off.
             Me.FindFolder("", Nothing, 0)
@@ -271,7 +271,7 @@ Partial Public Class AddinModule
             Exit Sub
         End If
 
-        Util.MyTrace(3, "")
+        Util.MyTrace(TraceLevel.Info, "")
         ' WaitHandle is closed both here and in AddinFinalize, so either step may be the one that
         ' runs first.
         If Not Me.WaitHandle Is Nothing Then
@@ -323,7 +323,7 @@ Partial Public Class AddinModule
             Exit Sub
         End If
 
-        Util.MyTrace(3, "")
+        Util.MyTrace(TraceLevel.Info, "")
         If Not Me.WaitHandle Is Nothing Then
             Me.WaitHandle.Close()
         End If
@@ -342,7 +342,7 @@ Partial Public Class AddinModule
             Exit Sub
         End If
 
-        Util.MyTrace(3, "")
+        Util.MyTrace(TraceLevel.Info, "")
 
         ' With this shutdown behavior, Quit runs the begin-shutdown and finalize steps itself,
         ' which also saves the toggle states to the registry.
@@ -369,7 +369,7 @@ Partial Public Class AddinModule
         ' Logs to trace, to a saved file and to the Application event log, then rethrows. Code
         ' after a call to this method never runs, so a failure reported here still ends the
         ' caller.
-        Util.MyTrace(1, Ex.ToString)
+        Util.MyTrace(TraceLevel.Error, Ex.ToString)
         Util.SaveException(Ex)
         Util.WriteToEventLog(Ex.ToString, EventLogEntryType.Error, "", "Application")
 
@@ -409,7 +409,7 @@ Partial Public Class AddinModule
             End If
         End If
 
-        Util.MyTrace(3, button.Caption + "=" + button.State.ToString)
+        Util.MyTrace(TraceLevel.Info, button.Caption + "=" + button.State.ToString)
 
         Me.ExplorerMBEncryptContents.State = button.State
     End Sub
@@ -435,7 +435,7 @@ Partial Public Class AddinModule
             button.State = ADXMsoButtonState.adxMsoButtonUp
         End If
 
-        Util.MyTrace(3, button.Caption + "=" + button.State.ToString)
+        Util.MyTrace(TraceLevel.Info, button.Caption + "=" + button.State.ToString)
 
         Me.ExplorerMBEncryptImages.State = button.State
     End Sub
@@ -463,7 +463,7 @@ Partial Public Class AddinModule
 
         End If
 
-        Util.MyTrace(3, button.Caption + "=" + button.State.ToString)
+        Util.MyTrace(TraceLevel.Info, button.Caption + "=" + button.State.ToString)
 
         Me.ExplorerMBEncryptAttachments.State = button.State
     End Sub
@@ -483,7 +483,7 @@ Partial Public Class AddinModule
         End If
 
 
-        Util.MyTrace(3, button.Caption + "=" + button.State.ToString)
+        Util.MyTrace(TraceLevel.Info, button.Caption + "=" + button.State.ToString)
 
         Me.ExplorerMBDecryptAttachments.State = button.State
 
@@ -499,7 +499,7 @@ Partial Public Class AddinModule
             button.State = ADXMsoButtonState.adxMsoButtonUp
         End If
 
-        Util.MyTrace(3, button.Caption + "=" + button.State.ToString)
+        Util.MyTrace(TraceLevel.Info, button.Caption + "=" + button.State.ToString)
 
         Me.ExplorerMBDecryptBody.State = button.State
     End Sub
@@ -526,7 +526,7 @@ Partial Public Class AddinModule
             End If
         End If
 
-        Util.MyTrace(3, button.Caption + "=" + button.State.ToString)
+        Util.MyTrace(TraceLevel.Info, button.Caption + "=" + button.State.ToString)
 
         Me.ExplorerTBEncryptContents.State = button.State
 
@@ -550,7 +550,7 @@ Partial Public Class AddinModule
             End If
         End If
 
-        Util.MyTrace(3, button.Caption + "=" + button.State.ToString)
+        Util.MyTrace(TraceLevel.Info, button.Caption + "=" + button.State.ToString)
 
         Me.ExplorerTBEncryptAttachments.State = button.State
 
@@ -573,7 +573,7 @@ Partial Public Class AddinModule
             button.State = ADXMsoButtonState.adxMsoButtonUp
         End If
 
-        Util.MyTrace(3, button.Caption + "=" + button.State.ToString)
+        Util.MyTrace(TraceLevel.Info, button.Caption + "=" + button.State.ToString)
 
         Me.ExplorerTBEncryptImages.State = button.State
 
@@ -590,7 +590,7 @@ Partial Public Class AddinModule
             button.State = ADXMsoButtonState.adxMsoButtonUp
         End If
 
-        Util.MyTrace(3, button.Caption + "=" + button.State.ToString)
+        Util.MyTrace(TraceLevel.Info, button.Caption + "=" + button.State.ToString)
 
         Me.ExplorerTBDecryptAttachments.State = button.State
     End Sub

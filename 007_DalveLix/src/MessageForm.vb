@@ -14,7 +14,7 @@ Public Class MessageForm
 
         ' This call is required by the Windows Form Designer.
         InitializeComponent()
-        Util.MyTrace(3, [Message] & "(" & Icon.ToString & "," & Buttons.ToString & ")")
+        Util.MyTrace(TraceLevel.Info, [Message] & "(" & Icon.ToString & "," & Buttons.ToString & ")")
 
         ' Add any initialization after the InitializeComponent() call.
 

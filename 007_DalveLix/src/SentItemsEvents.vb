@@ -25,13 +25,13 @@ Public Class SentItemsEvents
         If Not Me.AddInModule.AddInEnabled Then
             Return
         End If
-        Util.MyTrace(3, "itemclass=" + [Enum].GetName(GetType(Outlook.OlObjectClass), Item.class))
+        Util.MyTrace(TraceLevel.Info, "itemclass=" + [Enum].GetName(GetType(Outlook.OlObjectClass), Item.class))
         If Item.class <> Outlook.OlObjectClass.olMail Then
             Return
         End If
         newmail = CType(Item, Outlook.MailItem)
-        Util.MyTrace(3, "mailid=" + newmail.EntryID.ToString())
-        Util.MyTrace(3, _
+        Util.MyTrace(TraceLevel.Info, "mailid=" + newmail.EntryID.ToString())
+        Util.MyTrace(TraceLevel.Info, _
                      "to=" + newmail.To() + ",from=" + newmail.SenderName() + _
                      ",subj=" + newmail.Subject() + ",ct=" + newmail.CreationTime.ToString() + _
                      ",so=" + newmail.SentOn.ToString() + ",ur=" + newmail.UnRead.ToString() + _
@@ -41,7 +41,7 @@ Public Class SentItemsEvents
             ' used.
             For i = 1 To newmail.UserProperties.Count
                 propitem = newmail.UserProperties.Item(i)
-                Util.MyTrace(3, propitem.Name + "=" + propitem.Value.ToString())
+                Util.MyTrace(TraceLevel.Info, propitem.Name + "=" + propitem.Value.ToString())
                 If propitem.Name.Equals("ptporiginalid", StringComparison.InvariantCultureIgnoreCase) = True Then
                     origid = CType(propitem.Value, String)
                     ' Removing shifts the later indexes, so the loop must exit right after. The
@@ -55,15 +55,15 @@ Public Class SentItemsEvents
                 propitem = Nothing
             Next
             If Not origid Is Nothing Then
-                Util.MyTrace(3, "Locating PTPOriginalID=" + origid)
+                Util.MyTrace(TraceLevel.Info, "Locating PTPOriginalID=" + origid)
                 Try
                     origmail = CType(Me.AddInModule.OutLookNS.GetItemFromID(origid), Outlook.MailItem)
                 Catch ex As Exception
-                    Util.MyTrace(3, ex.ToString())
+                    Util.MyTrace(TraceLevel.Info, ex.ToString())
                     newmail.Save()
                 End Try
                 If Not origmail Is Nothing Then
-                    Util.MyTrace(3, "Attaching PTPOriginalID=" + origid)
+                    Util.MyTrace(TraceLevel.Info, "Attaching PTPOriginalID=" + origid)
 
                     Try
                         ' Attach, then save, then delete: the original is only removed once the
@@ -78,7 +78,7 @@ Public Class SentItemsEvents
                         Marshal.ReleaseComObject(rmtmail)
                         rmtmail = Nothing
                     Catch ex As Exception
-                        Util.MyTrace(3, ex.ToString())
+                        Util.MyTrace(TraceLevel.Info, ex.ToString())
                     End Try
                     Marshal.ReleaseComObject(origmail)
                     origmail = Nothing
@@ -96,14 +96,14 @@ Public Class SentItemsEvents
         If Not Me.AddInModule.AddInEnabled Then
             Return
         End If
-        Util.MyTrace(3, "itemclass=" + [Enum].GetName(GetType(Outlook.OlObjectClass), Item.class))
+        Util.MyTrace(TraceLevel.Info, "itemclass=" + [Enum].GetName(GetType(Outlook.OlObjectClass), Item.class))
         If Item.class <> Outlook.OlObjectClass.olMail Then
             Return
         End If
         Try
             m = CType(Item, Outlook.MailItem)
-            Util.MyTrace(3, "mailid=" + m.EntryID.ToString())
-            Util.MyTrace(3, _
+            Util.MyTrace(TraceLevel.Info, "mailid=" + m.EntryID.ToString())
+            Util.MyTrace(TraceLevel.Info, _
                          "to=" + m.To() + ",from=" + m.SenderName() + _
                          ",subj=" + m.Subject() + ",ct=" + m.CreationTime.ToString() + _
                          ",so=" + m.SentOn.ToString() + ",ur=" + m.UnRead.ToString() + _
@@ -111,7 +111,7 @@ Public Class SentItemsEvents
             Marshal.ReleaseComObject(m)
             m = Nothing
         Catch ex As Exception
-            Util.MyTrace(3, ex.ToString())
+            Util.MyTrace(TraceLevel.Info, ex.ToString())
         End Try
     End Sub
 
@@ -121,6 +121,6 @@ Public Class SentItemsEvents
             Return
         End If
         ' Outlook passes no item on removal, so only the event itself is traced.
-        Util.MyTrace(3, "")
+        Util.MyTrace(TraceLevel.Info, "")
     End Sub
 End Class

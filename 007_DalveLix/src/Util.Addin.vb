@@ -17,7 +17,7 @@ Partial Module Util
         Try
             Return CallByName(Obj, PropertyName, CallType.Get)
         Catch ex As MissingMemberException
-            MyTrace(3, ex.Message)
+            MyTrace(TraceLevel.Info, ex.Message)
             Return Nothing
         End Try
     End Function
@@ -54,7 +54,7 @@ Partial Module Util
         Dim SentItemsEvt As New SentItemsEvents(ADXModule)
         SentItemsEvt.ConnectTo(SentItemsFolder)
         ADXModule.SentItemsEventsList.Add(SentItemsEvt, SentItemsFolder.EntryID)
-        MyTrace(3, "sentitems folder=" & SentItemsFolder.Name)
+        MyTrace(TraceLevel.Info, "sentitems folder=" & SentItemsFolder.Name)
     End Sub
 
 End Module
