@@ -280,7 +280,7 @@ Partial Public Class MainForm
                 ' Code 49 means the names match but the records do not belong to the same person.
                 ' The user is told and the existing contact is left untouched. Any other
                 ' ProgramException is rethrown.
-                If ex.ExceptionCode = 49 Then
+                If ex.ExceptionCode = AppExceptionCode.Contactalreadyexists Then
                     Util.xMsgBox("Imported Contact \b " & UserIDElement.InnerText & "\b0  matches a Contact in your Contact List." & vbCrLf & vbCrLf & "However, these two Contacts do not appear to represent the same person and" & vbCrLf & "cannot be synchronized. If you wish to use the shared Contact, you will need" & vbCrLf & "to delete your existing Contact and import again.", MessageBoxIcon.Exclamation, MessageBoxButtons.OK, "", 0)
                     Exit Sub
                 End If
