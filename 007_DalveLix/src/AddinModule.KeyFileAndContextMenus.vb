@@ -36,7 +36,7 @@ Partial Public Class AddinModule
 
         Util.MyTrace(TraceLevel.Info, Insp.Caption)
 
-        Dim item As Object = CType(Insp.CurrentItem, Object)
+        Dim item As Object = Insp.CurrentItem
         Util.MyTrace(TraceLevel.Info, "item class=" & System.Enum.GetName(GetType(Outlook.OlObjectClass), item.class))
 
         progress = New ProgressForm("Sending Public Key to recipient(s)...", "keyfile")
@@ -161,7 +161,7 @@ Partial Public Class AddinModule
 
         Util.MyTrace(TraceLevel.Info, Insp.Caption)
 
-        Dim item As Object = CType(Insp.CurrentItem, Object)
+        Dim item As Object = Insp.CurrentItem
 
         Util.MyTrace(TraceLevel.Info, "item class=" & System.Enum.GetName(GetType(Outlook.OlObjectClass), item.class))
 
@@ -280,13 +280,13 @@ Partial Public Class AddinModule
         Dim i As Integer
 
         For i = 1 To Sel.Count
-            Dim SelItem As Object = CType(Sel.Item(i), Object)
+            Dim SelItem As Object = Sel.Item(i)
             Util.MyTrace(TraceLevel.Info, "item class=" & System.Enum.GetName(GetType(Outlook.OlObjectClass), SelItem.class))
         Next i
 
         ' Only the first selected item decides which entries appear, even when several are
         ' selected.
-        Dim TheItem As Object = CType(Sel.Item(1), Object)
+        Dim TheItem As Object = Sel.Item(1)
 
         ' Outlook 14 and later use the ribbon context menu. Earlier versions get temporary
         ' command-bar buttons inserted into the menu instead.
