@@ -85,7 +85,9 @@ Partial Public Class AddinModule
             Util.OpenTrace()
         End If
 
+#If DEBUG Then
         Util.MyTrace(TraceLevel.Info, "Compiled in debug mode")
+#End If
 
         If IntPtr.Size = 8 Then
             Util.MyTrace(TraceLevel.Info, "execution mode         =x64")
