@@ -1003,7 +1003,12 @@ Module Main
 
             If TargetDirectory.Length Then
                 WorkingPath = TargetDirectory
-                MainForm.DisplayWorkingDirectory(WorkingPath, False)
+                ' A call that comes on a remoting thread fills the file list on the window's own.
+                If MainForm.InvokeRequired Then
+                    MainForm.Invoke(New MethodInvoker(Sub() MainForm.DisplayWorkingDirectory(WorkingPath, False)))
+                Else
+                    MainForm.DisplayWorkingDirectory(WorkingPath, False)
+                End If
             End If
 
             ' Check for remote control key operation.
