@@ -251,26 +251,14 @@ Imports System.Windows.Forms
                         WriteToEventLog(ex.ToString, EventLogEntryType.Error)
                     End Try
 
-                    EventLog.DeleteEventSource(AssemblyProduct)
-                    diRemoveDir = My.Computer.FileSystem.GetDirectoryInfo(TargetDir)
-                    For Each fiRemoveFile In diRemoveDir.GetFiles("EventLogMsgs.dll")
-                        fiRemoveFile.Delete()
-                    Next
-
-                Else
-                    EventLog.DeleteEventSource(AssemblyProduct)
-                    diRemoveDir = My.Computer.FileSystem.GetDirectoryInfo(TargetDir)
-                    For Each fiRemoveFile In diRemoveDir.GetFiles("EventLogMsgs.dll")
-                        fiRemoveFile.Delete()
-                    Next
                 End If
-            Else
-                EventLog.DeleteEventSource(AssemblyProduct)
-                diRemoveDir = My.Computer.FileSystem.GetDirectoryInfo(TargetDir)
-                For Each fiRemoveFile In diRemoveDir.GetFiles("EventLogMsgs.dll")
-                    fiRemoveFile.Delete()
-                Next
             End If
+            'every answer removes the event source and its message DLL
+            EventLog.DeleteEventSource(AssemblyProduct)
+            diRemoveDir = My.Computer.FileSystem.GetDirectoryInfo(TargetDir)
+            For Each fiRemoveFile In diRemoveDir.GetFiles("EventLogMsgs.dll")
+                fiRemoveFile.Delete()
+            Next
 
         Catch ex As Exception
             WriteToEventLog(ex.ToString, EventLogEntryType.Error)

@@ -320,12 +320,11 @@ Imports System.Threading
         ' backslash for the file names built from it.
         Dim targetdir As String = savedState("TargetDir")
         Try
-            ' Any value other than No (Yes, an upgrade, or a value left by the running-process
-            ' prompt) takes the Else branch, which removes only the event source and its message
-            ' DLL.
+            ' Only No and then Yes at the confirmation take the complete uninstall, which returns.
+            ' Every other answer (Yes, an upgrade, a value left by the running-process prompt, or
+            ' No at the confirmation) goes on below the If, which removes only the event source and
+            ' its message DLL, so files and registry keys remain.
             If MyResult = MsgBoxResult.No Then
-                ' If this second prompt returns No, only the event source and its message DLL
-                ' are removed, so files and registry keys remain.
                 If MsgBox("Click YES to confirm complete removal of " & AssemblyTitle(True) & " from your system." & vbCrLf & vbCrLf & _
                     "Click NO to keep your Database.", _
                     MsgBoxStyle.YesNo + MsgBoxStyle.Question + MsgBoxStyle.SystemModal, AssemblyTitle(True)) = MsgBoxResult.Yes Then
@@ -411,20 +410,13 @@ Imports System.Threading
                         File.Delete()
                     Next
                     Return
-                Else
-                    EventLog.DeleteEventSource(AssemblyProduct)
-                    RootTargetDir = My.Computer.FileSystem.GetDirectoryInfo(targetdir)
-                    For Each File In RootTargetDir.GetFiles("EventLogMsgs.dll")
-                        File.Delete()
-                    Next
                 End If
-            Else
-                EventLog.DeleteEventSource(AssemblyProduct)
-                RootTargetDir = My.Computer.FileSystem.GetDirectoryInfo(targetdir)
-                For Each File In RootTargetDir.GetFiles("EventLogMsgs.dll")
-                    File.Delete()
-                Next
             End If
+            EventLog.DeleteEventSource(AssemblyProduct)
+            RootTargetDir = My.Computer.FileSystem.GetDirectoryInfo(targetdir)
+            For Each File In RootTargetDir.GetFiles("EventLogMsgs.dll")
+                File.Delete()
+            Next
         Catch ex As Exception
             WriteToEventLog(ex.ToString, EventLogEntryType.Error)
         End Try
