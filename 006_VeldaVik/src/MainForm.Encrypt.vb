@@ -237,8 +237,6 @@ Partial Public Class MainForm
                 Next
                 If CLIMode And CLIUpdate Then
                     ZipDirUpdate(ZipFile, TempPath, True)
-                    ZipFile.Close()
-                    ZipFile = Nothing
                 Else
                     ZipDir(TempPath, Result, True)
                 End If

@@ -500,7 +500,6 @@ Partial Public Class MainForm
                 Application.DoEvents()
                 ZipEntry = ZipStream.GetNextEntry
             End While
-            ZipStream.Close()
             ManageProcessingListButtons(False)
             DisplayStatus("Done.", "")
         Catch ex As Exception

@@ -70,7 +70,6 @@ Partial Public Class MainForm
                 End Try
             Next
             ZipStream.Finish()
-            ZipStream.Close()
         End Using
 
         Return FileName
@@ -164,7 +163,6 @@ Partial Public Class MainForm
                             streamWriter.Write(buffer, 0, size)
                         Loop While size > 0
                         streamWriter.Flush()
-                        streamWriter.Close()
                     End Using
                     If CLIMode Then
                         CSharpUtility.ADSFile.Write(Name, DirectoryPath & "\" & FileName2, "PTPSourcePath")
@@ -172,7 +170,6 @@ Partial Public Class MainForm
                 End If
                 Entry = ZipInputStream.GetNextEntry()
             Loop
-            ZipInputStream.Close()
         End Using
         If CLIMode Then
             DisplayStatus(FileCount.ToString & " file(s) selected from container.", "")
@@ -220,7 +217,6 @@ Partial Public Class MainForm
                     End If
                     Entry = Zip.GetNextEntry()
                 Loop
-                Zip.Close()
             End Using
             Length += 2
             For Each Item As KeyValuePair(Of String, ZipEntry) In EntryList
