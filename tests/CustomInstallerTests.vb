@@ -65,6 +65,9 @@ Public Class CustomInstallerTests
             ' What the client keeps for its user: its data folder and settings key.
             Directory.CreateDirectory(Data)
             Directory.CreateDirectory(UserKey)
+            ' A user's own folder whose name begins with the product's is not the application's.
+            Dim Letters As String = Directory.CreateDirectory(Path.Combine(Home, "Documents", "VeldaVik Letters")).FullName
+            File.WriteAllText(Path.Combine(Letters, "letter.txt"), "Dear Bob")
             Dim Uninstall = ClientSession.StartHost("mono", "Uninstall", User, {"InstallerHost.exe", "uninstall", Path.Combine(Target, "CustomInstaller.dll"), "/UpgradeCode=", "/TargetDir=" & Target & "/", "/MsiLogFile=" & Path.Combine(Target, "msi.log")})
             Try
                 Answer(Uninstall.Driver, "Keep your Database?", DialogResult.No)
@@ -75,6 +78,7 @@ Public Class CustomInstallerTests
             End Try
             Assert.Equal({"CustomInstaller.dll"}, Directory.GetFiles(Target).Select(AddressOf Path.GetFileName))
             Assert.False(Directory.Exists(Data))
+            Assert.True(File.Exists(Path.Combine(Letters, "letter.txt")))
             Assert.False(Directory.Exists(UserKey))
             Assert.False(Directory.Exists(Path.Combine(Root, "registry", "LocalMachine", "software", "brirotec security", "veldavik")))
         Finally

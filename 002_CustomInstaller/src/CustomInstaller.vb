@@ -267,10 +267,10 @@ Imports System.Windows.Forms
     End Sub
 
     Private Sub SearchAndDeleteDirectories(ByVal Directory As DirectoryInfo, Optional ByVal DeleteName As String = "", Optional ByVal Recurse As Boolean = False)
-        'Deletes the subdirectories whose names start with DeleteName
+        'Deletes the subdirectories whose names start with DeleteName, with their contents only inside the company's or the temp folder
         Try
             For Each di As DirectoryInfo In Directory.GetDirectories
-                If di.Name.StartsWith(DeleteName) Then
+                If di.Name.StartsWith(DeleteName) AndAlso (Not Recurse OrElse Directory.Name = AssemblyCompany OrElse Directory.Name = AssemblyCompany.Replace(" ", "_") OrElse Directory.Name = "Temp") Then
                     If Recurse Then
                         di.Delete(True)
                     Else
@@ -313,11 +313,11 @@ Imports System.Windows.Forms
         Try
             Dim TargetDirectorySecurity As DirectorySecurity = Directory.GetAccessControl(savedState.Item("TargetDir").ToString)
             Dim TargetFileSecurity As FileSecurity = File.GetAccessControl(savedState.Item("TargetDir").ToString & MyAssembly.GetName().Name & ".InstallState")
-            Dim TargetDirectoryRule As New FileSystemAccessRule(UsersRule, FileSystemRights.Modify, InheritanceFlags.ContainerInherit Or InheritanceFlags.ObjectInherit, PropagationFlags.None, AccessControlType.Allow)
+            Dim TargetDirectoryRule As New FileSystemAccessRule(UsersRule, FileSystemRights.ReadAndExecute, InheritanceFlags.ContainerInherit Or InheritanceFlags.ObjectInherit, PropagationFlags.None, AccessControlType.Allow)
             TargetDirectorySecurity.AddAccessRule(TargetDirectoryRule)
             Directory.SetAccessControl(savedState.Item("TargetDir").ToString, TargetDirectorySecurity)
 
-            Dim TargetFileRule As New FileSystemAccessRule(UsersRule, FileSystemRights.FullControl, InheritanceFlags.None, PropagationFlags.None, AccessControlType.Allow)
+            Dim TargetFileRule As New FileSystemAccessRule(UsersRule, FileSystemRights.Read, InheritanceFlags.None, PropagationFlags.None, AccessControlType.Allow)
             TargetFileSecurity.AddAccessRule(TargetFileRule)
             File.SetAccessControl(savedState.Item("TargetDir").ToString & MyAssembly.GetName().Name & ".InstallState", TargetFileSecurity)
 

@@ -435,8 +435,10 @@ Imports System.Threading
             ' path-length and not-found errors end it silently.
             For Each SubDirectory In Directory.GetDirectories()
                 ' This is a prefix match with String.StartsWith, which is case-sensitive whatever
-                ' Option Compare says. An empty DeleteName matches every subdirectory.
-                If SubDirectory.Name.StartsWith(DeleteName) Then
+                ' Option Compare says. An empty DeleteName matches every subdirectory. A folder
+                ' deleted with its contents matches only inside the company's or the temp folder,
+                ' where the application keeps its data, settings and temporary files.
+                If SubDirectory.Name.StartsWith(DeleteName) AndAlso (Not Recurse OrElse Directory.Name = AssemblyCompany OrElse Directory.Name = AssemblyCompany.Replace(" ", "_") OrElse Directory.Name = "Temp") Then
                     If Recurse Then
                         SubDirectory.Delete(True)
                     Else
@@ -486,13 +488,12 @@ Imports System.Threading
         Try
             'adjust file security on install state file
             'the custominstaller runs in-process but with administrator security context since the installer is run elevated
-            'by setting the security to allow full rights from Users, the application when run from an Administrator account can
-            'replace the InstallState file under Users security context since Admin is a member of Users
-            'thus we do not have to worry about set elevated privilege to perform updates to this file
+            'Users may read the InstallState file but not change it, since the elevated uninstall acts on the
+            'target folder that it records
             Dim FileSecurity As FileSecurity = File.GetAccessControl(savedState("TargetDir").ToString & MyAssembly.GetName.Name & ".InstallState")
-            ' This grants Users full control on "<TargetDir><assembly name>.InstallState".
+            ' This grants Users read access on "<TargetDir><assembly name>.InstallState".
             ' TargetDir must end in a backslash.
-            Dim FileSystemAccessRule As FileSystemAccessRule = New FileSystemAccessRule(BuiltinUsersSid, FileSystemRights.FullControl, InheritanceFlags.None, PropagationFlags.None, AccessControlType.Allow)
+            Dim FileSystemAccessRule As FileSystemAccessRule = New FileSystemAccessRule(BuiltinUsersSid, FileSystemRights.Read, InheritanceFlags.None, PropagationFlags.None, AccessControlType.Allow)
             FileSecurity.AddAccessRule(FileSystemAccessRule)
             File.SetAccessControl(savedState("TargetDir").ToString & MyAssembly.GetName.Name & ".InstallState", FileSecurity)
         Catch ex As UnauthorizedAccessException
