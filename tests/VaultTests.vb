@@ -110,15 +110,20 @@ Public Class VaultTests
             Dim Letter As String = Path.Combine(Client.UserFolder, "work", "letter.txt")
             Dim Letters As String = Directory.CreateDirectory(Path.Combine(Client.UserFolder, "work", "letters")).FullName
             File.WriteAllText(Path.Combine(Letters, "memo.txt"), "Call Bob")
+            ' A folder with a file that cannot be added is kept.
+            Dim Drafts As String = Directory.CreateDirectory(Path.Combine(Client.UserFolder, "work", "drafts")).FullName
+            File.WriteAllText(Path.Combine(Drafts, "naïve.txt"), "Draft")
             UserFolder = Client.UserFolder
-            ' Explorer's "Add to Vault" with Shift held on a file and a folder, as its call reaches the client's remoting object.
-            D.CallAndWait("Main", "RemoteAccessObject.SetContextMenuOperation", "addvault+shift", Letter & "|" & Letters, Path.GetDirectoryName(Letter), True)
+            ' Explorer's "Add to Vault" with Shift held on a file and folders, as its call reaches the client's remoting object.
+            D.CallAndWait("Main", "RemoteAccessObject.SetContextMenuOperation", "addvault+shift", Letter & "|" & Letters & "|" & Drafts, Path.GetDirectoryName(Letter), True)
             Assert.True(D.WaitForForm("MessageForm"))
             D.Click("MessageForm", "ButtonLayoutPanel.Controls(0)")
+            Assert.Equal("File name contains unsupported characters, cannot process.", VaultSteps.Answer(D))
             Assert.True(D.WaitFor("MainForm", "StatusArea.Text", "3 file(s) in Vault."))
             VaultSteps.Idle(D)
             Assert.False(File.Exists(Letter))
             Assert.False(Directory.Exists(Letters))
+            Assert.True(File.Exists(Path.Combine(Drafts, "naïve.txt")))
             ' Settings > Display Vault on Login.
             D.Click("MainForm", "ToolStripSettings")
             Assert.True(D.WaitForForm("SettingsForm"))

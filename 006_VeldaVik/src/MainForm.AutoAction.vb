@@ -290,14 +290,14 @@ Partial Public Class MainForm
                             If My.Computer.FileSystem.FileExists(files(i)) Then
                                 'add file, and optionally delete original
                                 If AddFileToVault(Path.GetFileName(files(i)), Path.GetDirectoryName(files(i)), "", True, True) AndAlso RemoteShiftKey Then
-                                    ' With RemoteShiftKey set, the original file is deleted once
-                                    ' it has been added to the vault.
+                                    ' With RemoteShiftKey set, the original file is wiped and
+                                    ' deleted once it has been added to the vault.
+                                    WipeFile(My.Computer.FileSystem.GetFileInfo(files(i)))
                                     My.Computer.FileSystem.DeleteFile(Path.GetDirectoryName(files(i)) & "\" & Path.GetFileName(files(i)))
                                 End If
                             ElseIf My.Computer.FileSystem.DirectoryExists(files(i)) Then
-                                VaultRecurseFolder(My.Computer.FileSystem.GetDirectoryInfo(files(i)))
-                                'optionally delete original
-                                If RemoteShiftKey Then
+                                'optionally delete original, once all of its files have been added
+                                If VaultRecurseFolder(My.Computer.FileSystem.GetDirectoryInfo(files(i)), RemoteShiftKey) AndAlso RemoteShiftKey Then
                                     My.Computer.FileSystem.DeleteDirectory(My.Computer.FileSystem.GetDirectoryInfo(files(i)).FullName, FileIO.DeleteDirectoryOption.DeleteAllContents)
                                 End If
                             End If

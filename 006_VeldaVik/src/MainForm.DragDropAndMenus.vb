@@ -42,10 +42,9 @@ Partial Public Class MainForm
                 For Each PLItem In DroppedItems
                     If PLItem.ImageKey.StartsWith(".folder") Then
                         Dir = My.Computer.FileSystem.GetDirectoryInfo(PLItem.Tag + "\" + PLItem.Text)
-                        VaultRecurseFolder(Dir)
-                        ' On a move, the whole source folder and its contents are deleted once
-                        ' VaultRecurseFolder returns.
-                        If e.Effect = DragDropEffects.Move Then
+                        ' On a move, each added file is wiped and deleted, and the source folder
+                        ' is deleted once all of its files have been added.
+                        If VaultRecurseFolder(Dir, e.Effect = DragDropEffects.Move) AndAlso e.Effect = DragDropEffects.Move Then
                             My.Computer.FileSystem.DeleteDirectory _
                                 (Dir.FullName, FileIO.DeleteDirectoryOption.DeleteAllContents)
                         End If

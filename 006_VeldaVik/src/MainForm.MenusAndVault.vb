@@ -702,15 +702,12 @@ Partial Public Class MainForm
                     ' Handle folders because their contents are not already expanded and are not already in the vault
 
                     DirInfo = My.Computer.FileSystem.GetDirectoryInfo(CStr(LV.Tag + "\" + LV.Text))
-                    VaultRecurseFolder(DirInfo)
-
                     ' If the delete source files option has been specified, delete the folder
+                    ' once all of its files have been added
 
-                    If DeleteSourceFiles Then
+                    If VaultRecurseFolder(DirInfo, DeleteSourceFiles) AndAlso DeleteSourceFiles Then
                         Try
-                            ' The folder and everything under it is deleted once
-                            ' VaultRecurseFolder returns. A delete failure is only traced, and the
-                            ' next item is processed.
+                            ' A delete failure is only traced, and the next item is processed.
                             My.Computer.FileSystem.DeleteDirectory(DirInfo.FullName, Microsoft.VisualBasic.FileIO.DeleteDirectoryOption.DeleteAllContents)
                         Catch ex As Exception
                             Util.MyTrace(TraceLevel.Error, ex.ToString)
@@ -757,23 +754,30 @@ Partial Public Class MainForm
     End Sub
 
     ''' <summary>
-    ''' Works depth-first: every subfolder is handled before the files of this folder.
-    ''' AddFileToVault results are ignored here, and an empty folder adds nothing.
+    ''' Works depth-first: every subfolder is handled before the files of this folder. With
+    ''' DeleteSource, each added file is wiped and deleted; the result is True when every file was
+    ''' added, and an empty folder adds nothing.
     ''' </summary>
-    Friend Sub VaultRecurseFolder(ByVal Folder As System.IO.DirectoryInfo)
+    Friend Function VaultRecurseFolder(ByVal Folder As System.IO.DirectoryInfo, Optional ByVal DeleteSource As Boolean = False) As Boolean
 
         ' Add the folder contents to the data vault recursively
 
         Util.MyTrace(TraceLevel.Info, Folder.FullName)
+        VaultRecurseFolder = True
         Dim SubFolderList() As System.IO.DirectoryInfo = Folder.GetDirectories
         For Each SubFolder As System.IO.DirectoryInfo In SubFolderList
-            VaultRecurseFolder(SubFolder)
+            If Not VaultRecurseFolder(SubFolder, DeleteSource) Then VaultRecurseFolder = False
         Next
         Dim FileList() As System.IO.FileInfo = Folder.GetFiles()
         For Each ThisFile As System.IO.FileInfo In FileList
-            AddFileToVault(ThisFile.Name, ThisFile.DirectoryName, "", True, True)
+            If Not AddFileToVault(ThisFile.Name, ThisFile.DirectoryName, "", True, True) Then
+                VaultRecurseFolder = False
+            ElseIf DeleteSource Then
+                WipeFile(ThisFile)
+                ThisFile.Delete()
+            End If
         Next
-    End Sub
+    End Function
 
 #End Region
 
