@@ -49,6 +49,8 @@ Public Class SyncTests
             Using Syncer As ClientSession = SyncingClient("bob@example.org", "wrong-pass")
                 Assert.True(Syncer.Driver.WaitFor("MainForm", "ExtendedStatusMsg", "Connect to remote system failed.|Synchronization password is not valid."))
                 Assert.False(CBool(Syncer.Driver.GetValue("MainForm", "DownloadButton.Visible")))
+                ' The shared contacts are handed out only after a Connect with the password.
+                Assert.Equal(0, CInt(Sharer.Driver.CallAndWait("Main", "SyncAccessObject.GetSharedContactCount")))
             End Using
         End Using
     End Sub

@@ -117,12 +117,14 @@ Partial Public Class SyncAccess
     Public Function GetSharedContactCount() As Integer
         Util.MyTrace(TraceLevel.Info, "")
 
+        If Not SyncAuthorized Then Return 0
         Return PTPFunctions.PTPContacts.Count
     End Function
 
     Public Function GetSharedContact(ByVal ContactListIndex As Integer) As Contact
         Util.MyTrace(TraceLevel.Info, Format(ContactListIndex))
 
+        If Not SyncAuthorized Then Return Nothing
         On Error Resume Next
         GetSharedContact = PTPFunctions.PTPContacts.Item(ContactListIndex)
     End Function
@@ -130,6 +132,7 @@ Partial Public Class SyncAccess
     Public Sub GetContactRecord(ByVal DatabaseIndex As Integer, ByRef UserID As String, ByRef ContactRecord As String)
         Util.MyTrace(TraceLevel.Info, Format(DatabaseIndex))
 
+        If Not SyncAuthorized Then Return
         PTPFunctions.GetContactExportRecord(DatabaseIndex, UserID, ContactRecord)
     End Sub
 
