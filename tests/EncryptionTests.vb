@@ -153,6 +153,16 @@ Public Class EncryptionTests
             Client.Driver.SetValue("My.MySettings", "Default.EncryptAscii", False)
             Client.Driver.SetValue("My.MySettings", "Default.EncryptionExpirationDays", 30)
             ProcessFor(Client, Bob, "ToolStripEncrypt", Parts)
+            ' A file of 2 GB gets as far as the question whether to overwrite its .ptp, answered No.
+            WriteFile(Folders.Alice, "big.ptp")
+            Using Big As New FileStream(Path.Combine(WorkFolder(Folders.Alice), "big"), FileMode.Create)
+                Big.SetLength(1L << 31)
+            End Using
+            Queue(Client, Path.Combine(WorkFolder(Folders.Alice), "big"))
+            Client.Driver.Click("MainForm", "ToolStripEncrypt")
+            Assert.True(Client.Driver.WaitForForm(""))
+            Client.Driver.SetValue("", "DialogResult", DialogResult.No)
+            Assert.True(Client.Driver.WaitFor("MainForm", "StatusArea.Text", "Encryption cancelled."))
         End Using
         Dim Sealed As String = Path.Combine(WorkFolder(Folders.Alice), "letter.ptp")
         Assert.True(File.ReadAllBytes(Sealed).All(Function(Character) Character < 128))

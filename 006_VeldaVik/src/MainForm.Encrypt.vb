@@ -133,7 +133,7 @@ Partial Public Class MainForm
         ' is passed on as is.
         Dim ExpirationDate As DateTime = Nothing
         Dim Item As ListViewItem
-        Dim TotalSize As Integer
+        Dim TotalSize As Long
         MyTrace(TraceLevel.Info, "count=" + ProcessingListBox.Items.Count.ToString)
         ' TempPath must start empty, because the whole directory is zipped later. Leftover files
         ' would end up inside the archive.
@@ -147,7 +147,7 @@ Partial Public Class MainForm
         ' EncryptFileAndWait.
         If ProcessingListBox.Items.Count = 1 Then
             Item = ProcessingListBox.Items.Item(0)
-            TotalSize = CInt(My.Computer.FileSystem.GetFileInfo(Item.ToolTipText + "\" + Item.Text).Length)
+            TotalSize = My.Computer.FileSystem.GetFileInfo(Item.ToolTipText + "\" + Item.Text).Length
             If CLIMode = True Then
                 DisplayStatus("Encrypting " + Item.Text + " (" + FormatFileSize(TotalSize, True) + ")", "working")
             Else
@@ -218,7 +218,7 @@ Partial Public Class MainForm
                     ElseIf CLIMode = True And CLIUpdate = True AndAlso SourceAndTargetSame(ZipFile, Item.ToolTipText, Item.Text) Then
                         Item.Tag += "skip"
                     Else
-                        TotalSize = CInt(My.Computer.FileSystem.GetFileInfo(Item.ToolTipText + "\" + Item.Text).Length)
+                        TotalSize = My.Computer.FileSystem.GetFileInfo(Item.ToolTipText + "\" + Item.Text).Length
                         DisplayStatus("Encrypting " + Item.Text + " (" + FormatFileSize(TotalSize, True) + ")", "working")
                         Try
                             EncryptFileAndWait(Item.ToolTipText + "\" + Item.Text, TempPath, Nothing, ExpirationDate)
@@ -294,7 +294,7 @@ Partial Public Class MainForm
         Dim Result As String = ""
         Dim ExeDir As String = ""
         Dim SfxPasswordScreen As New SfxPasswordForm
-        Dim TotalSize As Integer
+        Dim TotalSize As Long
         Dim RunOptions As String = ""
         MyTrace(TraceLevel.Info, "count=" & ProcessingListBox.Items.Count.ToString + ";ext=" + Extension + ";tf=" & TargetFile)
         Util.ClearDirectory(TempPath, True)
@@ -340,7 +340,7 @@ Partial Public Class MainForm
         End If
         If ProcessingListBox.Items.Count = 1 Then
             Item = ProcessingListBox.Items.Item(0)
-            TotalSize = CInt(My.Computer.FileSystem.GetFileInfo(Item.ToolTipText + "\" + Item.Text).Length)
+            TotalSize = My.Computer.FileSystem.GetFileInfo(Item.ToolTipText + "\" + Item.Text).Length
             If CLIMode = True Then
                 DisplayStatus("Encrypting " + Path.GetFileNameWithoutExtension(Item.Text) + "." + Extension + " (" + FormatFileSize(TotalSize, True) + ")", "working")
             Else
@@ -359,7 +359,7 @@ Partial Public Class MainForm
                     Throw New StatusException("Encryption cancelled.")
                 End If
             End If
-            TotalSize = CInt(My.Computer.FileSystem.GetFileInfo(Item.ToolTipText + "\" + Item.Text).Length)
+            TotalSize = My.Computer.FileSystem.GetFileInfo(Item.ToolTipText + "\" + Item.Text).Length
             If CLIMode = False Then
                 StartProgressBar("Encrypting:" + vbCrLf + Item.Text + " (" + FormatFileSize(TotalSize, False) + ")", "encrypt")
             End If
@@ -405,7 +405,7 @@ Partial Public Class MainForm
             Next
         End If
         ZipDir(TempPath, ExeDir, False)
-        TotalSize = CInt(My.Computer.FileSystem.GetFileInfo(ExeDir).Length)
+        TotalSize = My.Computer.FileSystem.GetFileInfo(ExeDir).Length
         DisplayStatus("Encrypting " + Path.GetFileName(Result) + " (" + FormatFileSize(TotalSize, True) + ")", "encrypt")
         ' The password goes through QuoteArgument, so quotes or backslashes in it still reach
         ' sfx.exe as one argument.

@@ -21,7 +21,7 @@ Partial Public Class MainForm
         Dim ZipEx As SharpZip.Zip.ZipExtraData
         Dim PurchaseHandle As Object
         Dim FilePath As String
-        Dim fsize As Integer
+        Dim fsize As Long
         If Path.EndsWith("\") Then Path = Path.TrimEnd("\")
         FilePath = Path & "\" & FileName
         MyTrace(TraceLevel.Verbose, FileName)
@@ -40,8 +40,6 @@ Partial Public Class MainForm
             If IO.Path.GetExtension(FileName).StartsWith(".ptp", StringComparison.InvariantCultureIgnoreCase) Then
                 SourceHandle = New ZipFileSource(FilePath)
             Else
-                ' Length is a Long assigned to an Integer, so a file of 2 GB or more raises an
-                ' overflow here, which is reported as an add failure.
                 fsize = My.Computer.FileSystem.GetFileInfo(FilePath).Length
                 StartProgressBar("Encrypting:" & vbNewLine & FileName & " (" & FormatFileSize(fsize, False) & ")", "encrypt")
                 ' Zero-length files are stored unencrypted. The extract functions detect this by

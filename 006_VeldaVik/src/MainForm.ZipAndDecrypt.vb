@@ -222,7 +222,7 @@ Partial Public Class MainForm
             For Each Item As KeyValuePair(Of String, ZipEntry) In EntryList
                 ZipEx = New ZipExtraData(Item.Value.ExtraData)
                 Name = CStr(GetZipExDataValue(ZipEx, ZipExDataID.FileSourcePath, Nothing, Nothing))
-                Dim Size As Integer = CInt(GetZipExDataValue(ZipEx, ZipExDataID.FileSize, Nothing, Nothing))
+                Dim Size As Long = CLng(GetZipExDataValue(ZipEx, ZipExDataID.FileSize, Nothing, Nothing))
                 Select Case CLIFormat
                     Case CLIFormats.Short
                         DisplayStatus(Name & " (" & FormatFileSize(Size, True) & ")", "")
@@ -262,7 +262,7 @@ Partial Public Class MainForm
         Dim ContactChanged As ContactChangeFlag
         Dim EncryptPath As String
         Dim FileExt As String
-        Dim FileSize As Integer
+        Dim FileSize As Long
         Dim TargetPath As String
         Dim ContactID As String = ""
         MyTrace(TraceLevel.Info, "")
@@ -289,7 +289,7 @@ Partial Public Class MainForm
             End If
             EncryptPath = ProcessingListBox.Items(0).ToolTipText & "\" & ProcessingListBox.Items(0).Text
             FileExt = Path.GetExtension(EncryptPath)
-            FileSize = CInt(My.Computer.FileSystem.GetFileInfo(EncryptPath).Length)
+            FileSize = My.Computer.FileSystem.GetFileInfo(EncryptPath).Length
             If Not CLIMode Then
                 StartProgressBar("Decrypting:" & ControlChars.CrLf & ProcessingListBox.Items(0).Text & " (" & FormatFileSize(FileSize, False) & ")", "decrypt")
             End If
