@@ -228,9 +228,9 @@ Partial Module PTPFunctions
         Dim ErrorMessage As String
 
         Util.MyTrace(TraceLevel.Info, "")
-        ' Opening with an empty password skips both the password check and the contact load in
-        ' OpenDataBase.
-        If PTPHandle = 0 Then OpenDataBase("")
+        ' Before a login the password is empty, and OpenDataBase skips both the password check
+        ' and the contact load.
+        If PTPHandle = 0 Then OpenDataBase(PTPPassword)
         ReturnValue = PTPRegistrationStatus(PTPHandle, Status)
         If ReturnValue <> 0 Then Throw New ProgramException(DLLErrorMessage(PTPHandle, ReturnValue), ReturnValue)
         Util.MyTrace(TraceLevel.Info, "=" & Status.ToString)
@@ -359,8 +359,7 @@ Partial Module PTPFunctions
                 Count = ThisUnzipFile.Read(Buffer, 0, Buffer.Length)
                 OutStream.Write(Buffer, 0, Count)
                 System.Windows.Forms.Application.DoEvents()
-                If Count < Buffer.Length Then Exit Do
-            Loop
+            Loop Until Count = 0
             OutStream.Flush()
             OutStream.Close()
             ZipEntry = ThisUnzipFile.GetNextEntry
