@@ -236,7 +236,7 @@ Public NotInheritable Class ClientDriver
     End Function
 
     Public Function OpenForms() As String()
-        Return OnUI(Function() Application.OpenForms.Cast(Of Form).Select(Function(Open) Open.Name).ToArray)
+        Return OnUI(Function() Forms().Select(Function(Open) Open.Name).ToArray)
     End Function
 
     ''' <summary>Reads a member of a window, a control or a module: "MainForm.ContactListBox.Items.Count", or "PTPFunctions.WorkingPath".</summary>
@@ -334,7 +334,7 @@ Public NotInheritable Class ClientDriver
         Dim Until As Date = Now.AddSeconds(TimeoutSeconds)
         Do Until OnUI(Function()
                           ' Mono's common dialogs show a form that keeps its dialog in "owner".
-                          Dim Dialog As Form = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(Open) Open.Modal AndAlso Open.GetType.GetField("owner", Members) IsNot Nothing)
+                          Dim Dialog As Form = Forms().LastOrDefault(Function(Open) Open.Modal AndAlso Open.GetType.GetField("owner", Members) IsNot Nothing)
                           If Dialog Is Nothing Then Return False
                           SetMember(Dialog.GetType.GetField("owner", Members).GetValue(Dialog), Choice, Value)
                           Dialog.DialogResult = DialogResult.OK
@@ -394,7 +394,7 @@ Public NotInheritable Class ClientDriver
     ''' </summary>
     Public Sub Invoke(FormName As String, MethodName As String, ParamArray Arguments() As Object)
         Dim Target As Object = Owner(FormName)
-        Dim Form As Form = If(FindForm(FormName), Application.OpenForms.Cast(Of Form).First)
+        Dim Form As Form = If(FindForm(FormName), Forms().First)
         Form.BeginInvoke(New MethodInvoker(Sub() CallMember(Target, MethodName, Arguments)))
     End Sub
 
@@ -414,13 +414,13 @@ Public NotInheritable Class ClientDriver
                 ' One step a time, as a user does: first the topmost dialog is cancelled, then
                 ' the last window is closed.
                 OnUI(Function()
-                         Dim Open As Form = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(Candidate) Candidate.Modal)
+                         Dim Open As Form = Forms().LastOrDefault(Function(Candidate) Candidate.Modal)
                          If Open IsNot Nothing Then
                              Open.DialogResult = DialogResult.Cancel
                          Else
                              ' Closing may ask something first (a message box): that is answered
                              ' in the next step, so the close isn't waited for here.
-                             Dim Last As Form = Application.OpenForms.Cast(Of Form).Last
+                             Dim Last As Form = Forms().Last
                              Last.BeginInvoke(New MethodInvoker(AddressOf Last.Close))
                          End If
                          Return Nothing
@@ -437,7 +437,7 @@ Public NotInheritable Class ClientDriver
 
     Private Function FindForm(FormName As String) As Form
         Try
-            Return OnUI(Function() Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(Open) Open.Name = FormName AndAlso Open.Visible))
+            Return OnUI(Function() Forms().FirstOrDefault(Function(Open) Open.Name = FormName AndAlso Open.Visible))
         Catch ex As InvalidOperationException
             Return Nothing
         End Try
@@ -445,7 +445,7 @@ Public NotInheritable Class ClientDriver
 
     ''' <summary>A window by its name, or else a module of the client, or a type of Windows Forms (System.Windows.Forms.Clipboard), by its name.</summary>
     Private Function Owner(Name As String) As Object
-        Dim Form As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(Open) Open.Name = Name)
+        Dim Form As Form = Forms().FirstOrDefault(Function(Open) Open.Name = Name)
         If Form IsNot Nothing Then Return Form
         Dim [Module] As Type = If(Client.GetType("VeldaVik." & Name, False, True), GetType(Form).Assembly.GetType(Name, False, True))
         If [Module] Is Nothing Then Throw New InvalidOperationException(Name & " is neither an open window nor a module; open: " & String.Join(", ", OpenForms))
@@ -514,13 +514,24 @@ Public NotInheritable Class ClientDriver
         End Try
     End Function
 
+    ''' <summary>
+    ''' The client's open windows, read under the lock that Windows Forms takes on the list when a
+    ''' window of another thread opens or closes, so that the list does not change while it is read.
+    ''' </summary>
+    Private Shared Function Forms() As Form()
+        SyncLock Application.OpenForms
+            Return Application.OpenForms.Cast(Of Form).ToArray
+        End SyncLock
+    End Function
+
     ''' <summary>Runs Work on the client's UI thread (through its main window or any open window).</summary>
     Private Function OnUI(Of T)(Work As Func(Of T)) As T
         Dim Form As Form = Nothing
         Dim Until As Date = Now.AddSeconds(60)
         Do
             Try
-                Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(Open) Open.IsHandleCreated)
+                ' A window whose handle is made but whose thread is not yet recorded would run Work here.
+                Form = Forms().FirstOrDefault(Function(Open) Open.IsHandleCreated AndAlso Open.InvokeRequired)
             Catch ex As InvalidOperationException
             End Try
             If Form IsNot Nothing Then Exit Do
