@@ -529,11 +529,8 @@ Public NotInheritable Class ClientDriver
         Dim Form As Form = Nothing
         Dim Until As Date = Now.AddSeconds(60)
         Do
-            Try
-                ' A window whose handle is made but whose thread is not yet recorded would run Work here.
-                Form = Forms().FirstOrDefault(Function(Open) Open.IsHandleCreated AndAlso Open.InvokeRequired)
-            Catch ex As InvalidOperationException
-            End Try
+            ' A window whose handle is made but whose thread is not yet recorded would run Work here.
+            Form = Forms().FirstOrDefault(Function(Open) Open.IsHandleCreated AndAlso Open.InvokeRequired)
             If Form IsNot Nothing Then Exit Do
             If Not UIThread.IsAlive Then Throw New InvalidOperationException("The client has ended." & If(Failure IsNot Nothing, " " & Failure.ToString, ""))
             If Now > Until Then Throw New TimeoutException("The client opened no window.")

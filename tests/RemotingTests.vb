@@ -17,10 +17,7 @@ Public Class RemotingTests
     Private Shared Function Send(Client As ClientSession, Operation As String, FileName As String, Optional Answer As DialogResult = DialogResult.OK, Optional Contact As String = Nothing) As String
         ' As a user does, waits until the client has finished the last operation: one that comes
         ' while the client ends the last one (AutoAction not yet cleared) is lost.
-        Dim Until As Date = Now.AddSeconds(60)
-        Do Until CStr(Client.Driver.GetValue("PTPFunctions", "AutoAction")) = "" OrElse Now > Until
-            Threading.Thread.Sleep(200)
-        Loop
+        Assert.True(UserSteps.Eventually(Function() CStr(Client.Driver.GetValue("PTPFunctions", "AutoAction")) = "", 60))
         Client.Driver.SetValue("MainForm", "StatusArea.Text", "")
         RunningClient().SetContextMenuOperation(Operation, FileName, Path.GetDirectoryName(FileName), True)
         Assert.True(Client.Driver.WaitForForm("MessageForm"))
